@@ -1,0 +1,40 @@
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+using FenveTor.AssetManagement.Models;
+using FenveTor.InnoCielo.Interop.ICTagExtractor;
+using FenveTor.InnoCielo.Interop.ICMeridian;
+
+namespace AMStationEx
+{
+    public partial class CAssetsRoot : IIcAcadAssets
+    {
+        public virtual ictResultCode UpdateHotspots()
+        {
+            Module1.AmCMD_UpdateHotspots();
+            // Always reports ictrsOK; nothing from the hotspot update is passed back.
+            return ictResultCode.ictrsOK;
+            
+        }
+        [IndexerName("AssetsCollection")]
+        public virtual IIcAssetsCollection this[ref ictResultCode ResCode]
+        {
+            get
+            {
+                // A null collection is still returned, but the caller gets ictrsWrongParameter
+                // instead of ictrsOK, so callers must check ResCode before using the result.
+                ResCode = ((m_pAssetsCollection == null) ? (ictResultCode.ictrsWrongParameter) : (ictResultCode.ictrsOK));
+                return m_pAssetsCollection;
+            }
+        }
+        public virtual bool CanModifyDrawing
+        {
+            // Marshals the bool as a single byte for interop callers.
+            [return: MarshalAs(UnmanagedType.U1)]
+            get
+            {
+                return m_fCanModify;
+            }
+        }
+    }
+}

@@ -1,0 +1,87 @@
+using System;
+using System.IO;
+
+namespace LotusManager
+{
+    public class FileStorage
+    {
+        public string TempFolder { get; private set; }
+
+        UserSettings Settings = new UserSettings();
+
+        public FileStorage()
+        {
+            // Fixed name under the user's temp path, so every FileStorage instance shares one
+            // folder.
+            TempFolder = Path.Combine(Path.GetTempPath(), "LotusManagerUI");
+        }
+
+        /// <summary>
+        /// Runs on the finalizer thread at garbage collection time and removes the shared folder
+        /// for all instances, unless the Debug setting keeps it.
+        /// </summary>
+        ~FileStorage()
+        {
+            if (!Settings.Debug)
+            {
+                DeleteFolder(TempFolder);
+            }
+        }
+
+        public bool CreateFolder(string folder)
+        {
+            if (string.IsNullOrEmpty(folder))
+                return false;
+
+            // Check if the folder exists, if not create it
+            if (!Directory.Exists(folder))
+            {
+                try
+                {
+                    Directory.CreateDirectory(folder);
+                }
+                catch (Exception)
+                {
+                    // Just ignore here, because the folder might exist already
+                    // or just failed to create with too many ...
+                }
+            }
+            // Returns false only for an empty name; a failed creation still returns true.
+            return true;
+        }
+
+        public void DeleteFolder(string folder)
+        {
+            if (!string.IsNullOrEmpty(folder) && Directory.Exists(folder))
+            {
+                try
+                {
+                    Directory.Delete(folder, true);
+                }
+                catch (Exception)
+                {
+                    // Just ignore here, because the folder might currently be in use
+                    // or just failed to delete with too many ...
+                }
+            }
+        }
+
+        public string GetTempFolder(string pathInVault)
+        {
+            string str = TempFolder;
+            if (!string.IsNullOrEmpty(pathInVault))
+            {
+                // Path.Combine drops the first part when the second is rooted, so one leading
+                // backslash is removed: "\Projects\A" gives TempFolder\Projects\A.
+                if (pathInVault[0] == '\\')
+                {
+                    pathInVault = pathInVault.Substring(1);
+                }
+                str = Path.Combine(TempFolder, pathInVault);
+            }
+
+            CreateFolder(str);
+            return str;
+        }
+    }
+}
