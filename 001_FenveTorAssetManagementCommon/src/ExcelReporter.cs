@@ -191,14 +191,14 @@ namespace FenveTor.AssetManagement.Common
                                 // runtime-callable-wrapper reference to the sheet is dropped; this
                                 // finally runs before the workbook and application releases,
                                 // matching the order the objects were obtained.
-                                while (Marshal.ReleaseComObject(worksheet) > 0) { }
+                                while (Marshal.IsComObject(worksheet) && Marshal.ReleaseComObject(worksheet) > 0) { }
 
                                 worksheet = null;
                             }
                         }
                         finally
                         {
-                            while (Marshal.ReleaseComObject(workbook) > 0) { }
+                            while (Marshal.IsComObject(workbook) && Marshal.ReleaseComObject(workbook) > 0) { }
 
                             workbook = null;
                         }
@@ -210,7 +210,7 @@ namespace FenveTor.AssetManagement.Common
                 }
                 finally
                 {
-                    while (Marshal.ReleaseComObject(application) > 0) { }
+                    while (Marshal.IsComObject(application) && Marshal.ReleaseComObject(application) > 0) { }
 
                     application = null;
                 }

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Server;
 
 namespace FenveTor.AssetManagement.Common
 {

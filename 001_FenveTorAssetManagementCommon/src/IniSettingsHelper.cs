@@ -1,8 +1,8 @@
 using System;
 using System.Runtime.InteropServices;
 using System.Text;
-using FenveTor.IxvoRa.Meridian.Client;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Client;
+using FenveTor.InnoCielo.Meridian.Server;
 
 namespace FenveTor.AssetManagement.Common
 {
@@ -19,8 +19,31 @@ namespace FenveTor.AssetManagement.Common
         private static string szVaultPath;
         private static int _iIniSettingsFlags;
 
-        [DllImport("kernel32", CharSet = CharSet.Unicode)]
-        private static extern int GetPrivateProfileString(string section, string key, string def, StringBuilder retVal, int size, string filePath);
+        // Managed replacement of kernel32's GetPrivateProfileString, which Mono lacks: the value of key in
+        // [section] of the file (names without case), else def; at most size - 1 characters; returns the length copied.
+        private static int GetPrivateProfileString(string section, string key, string def, StringBuilder retVal, int size, string filePath)
+        {
+            string value = def, current = null;
+            if (System.IO.File.Exists(filePath))
+            {
+                foreach (var raw in System.IO.File.ReadAllLines(filePath))
+                {
+                    var line = raw.Trim();
+                    int eq = line.IndexOf('=');
+                    if (line.StartsWith("[") && line.EndsWith("]"))
+                        current = line.Substring(1, line.Length - 2).Trim();
+                    else if (eq > 0 && string.Equals(current, section, StringComparison.OrdinalIgnoreCase) && string.Equals(line.Substring(0, eq).Trim(), key, StringComparison.OrdinalIgnoreCase))
+                    {
+                        value = line.Substring(eq + 1).Trim();
+                        break;
+                    }
+                }
+            }
+            if (value.Length > size - 1)
+                value = value.Substring(0, size - 1);
+            retVal.Clear().Append(value);
+            return value.Length;
+        }
 
         /// <summary>
         /// The buffer holds 512 characters, so longer values come back cut short; a missing key
