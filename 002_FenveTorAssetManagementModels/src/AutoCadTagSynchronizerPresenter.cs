@@ -1525,7 +1525,7 @@ namespace FenveTor.AssetManagement.Models
                                 // drops every reference and the COM object goes at once rather
                                 // than at garbage collection. Release order is tag, then
                                 // collection, then extractor.
-                                while (Marshal.ReleaseComObject(tag) > 0)
+                                while (Marshal.IsComObject(tag) && Marshal.ReleaseComObject(tag) > 0)
                                 {
                                 }
                                 tag = null;
@@ -1534,7 +1534,7 @@ namespace FenveTor.AssetManagement.Models
                     }
                     finally
                     {
-                        while (Marshal.ReleaseComObject(tagCollection) > 0)
+                        while (Marshal.IsComObject(tagCollection) && Marshal.ReleaseComObject(tagCollection) > 0)
                         {
                         }
                         tagCollection = null;
@@ -1542,7 +1542,7 @@ namespace FenveTor.AssetManagement.Models
                 }
                 finally
                 {
-                    while (Marshal.ReleaseComObject(tagExtractor) > 0)
+                    while (Marshal.IsComObject(tagExtractor) && Marshal.ReleaseComObject(tagExtractor) > 0)
                     {
                     }
                     tagExtractor = null;
@@ -1636,7 +1636,7 @@ namespace FenveTor.AssetManagement.Models
                 }
                 finally
                 {
-                    while (Marshal.ReleaseComObject(tagExtractor) > 0)
+                    while (Marshal.IsComObject(tagExtractor) && Marshal.ReleaseComObject(tagExtractor) > 0)
                     {
                     }
                     tagExtractor = null;

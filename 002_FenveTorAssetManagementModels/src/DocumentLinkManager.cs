@@ -5,7 +5,6 @@ using System.Linq;
 using System.Windows.Forms;
 
 using FenveTor.InnoCielo.Interop.AMEdm;
-using FenveTor.InnoCielo.Interop.AMEdmUI;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Settings;
 using FenveTor.InnoCielo.Meridian;
@@ -185,7 +184,7 @@ namespace FenveTor.AssetManagement.Models
         // instance disposed.
         if (disposing)
         {
-          auditTrailer.Dispose();
+          ((IDisposable)auditTrailer).Dispose();
         }
         this.Disposed = true;
       }
@@ -558,7 +557,7 @@ namespace FenveTor.AssetManagement.Models
         }
         else
         {
-          exception = (objectCanBeUnlinked ? null : new AssetManagementException("AssetManagement_Models.ReferenceIsNotFound"));
+          exception = (objectCanBeUnlinked ? null : new AssetManagementException(AssetManagement_Models.ReferenceIsNotFound));
         }
 
         if (exception != null)
@@ -597,7 +596,7 @@ namespace FenveTor.AssetManagement.Models
         object[] refValues = (object[])references.GetMultipleRowColumns(0, -1);
         foreach (object[] refValue in refValues)
         {
-          string objectId = (string)refValue[RefrenceCollectionIndexes.SourceId];
+          string objectId = (string)refValue[RefrenceCollectionIndexes.DestinationId];
           if (objectIdHash.Contains(objectId))
           {
             List<string> refIds;
@@ -656,7 +655,7 @@ namespace FenveTor.AssetManagement.Models
           }
           else
           {
-            curFailure = (objectCanBeUnlinked ? null : new AssetManagementException("AssetManagement_Models.ReferenceIsNotFound"));
+            curFailure = (objectCanBeUnlinked ? null : new AssetManagementException(AssetManagement_Models.ReferenceIsNotFound));
           }
 
           if (curFailure != null)

@@ -1,6 +1,6 @@
 using System.Collections.Generic;
 using FenveTor.AssetManagement.Common;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 
 namespace FenveTor.AssetManagement.Models
 {

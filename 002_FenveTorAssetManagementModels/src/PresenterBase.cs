@@ -1,15 +1,16 @@
 using System.Data;
 
 using FenveTor.AssetManagement.Common;
-using FenveTor.AssetManagement.Common.Names;
+using static FenveTor.AssetManagement.Common.Names;
 using FenveTor.AssetManagement.Settings.ApplicationLink;
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.Settings.Environment.Implementation;
-using FenveTor.IxvoRa.Meridian.Client;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Client;
+using FenveTor.InnoCielo.Meridian.Server;
 
 using log4net;
+using Resources = FenveTor.AssetManagement.Models;
 
 using System;
 using System.Collections.Generic;
@@ -202,7 +203,7 @@ namespace FenveTor.AssetManagement.Models
 					{
 						// Normally "name" is same as "displayname",
 						// because navigation view collection name is based on internal name.
-						int navViewCollectionIndex = navigationViewCollection.IndexOf(displayName);
+						int navViewCollectionIndex = navigationViewCollection.IndexOf((string)displayName);
 
 						if (navViewCollectionIndex < 0)
 						{
@@ -225,7 +226,7 @@ namespace FenveTor.AssetManagement.Models
 			// Get a list of properties that are defined in the collection named 'NavigationView' 
 			using (BCCollection<BCStoredPropertyDefCollection> storedColl = environ.StoredPropertyDefCollections)
 			{
-				int storedCollIndex = storedColl.IndexOf(this.DefaultViewStoredPropertyCollectionName);
+				int storedCollIndex = storedColl.IndexOf((string)this.DefaultViewStoredPropertyCollectionName);
 				if (storedCollIndex < 0)
 				{
 					throw new AssetManagement.Common.AssetManagementException(Resources.AssetManagement_Models.Assets_ErrorMsg_StoredPropertyCollectionForDefaultNavigationViewIsNotFound);

@@ -2,9 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using FenveTor.AssetManagement.Common;
-using FenveTor.AssetManagement.Common.Names;
-using FenveTor.IxvoRa.Meridian.Server;
-using FenveTor.AssetManagement.Common.Names.Propeties;
+using static FenveTor.AssetManagement.Common.Names;
+using FenveTor.InnoCielo.Meridian.Server;
+using static FenveTor.AssetManagement.Common.Names.Propeties;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.Settings.Common;
 

@@ -11,7 +11,7 @@ namespace FenveTor.AssetManagement.Models
         /// Loads the environment settings from the repository's legacy properties. The loader is
         /// disposed before returning, so the returned set must not depend on it staying open.
         /// </summary>
-        public static FenveTor.AssetManagement.Settings.Environment.EnvironmentSet GetEnvironmentSettings(FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.AssetManagement.Settings.Environment.EnvironmentSet GetEnvironmentSettings(FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -31,7 +31,7 @@ namespace FenveTor.AssetManagement.Models
             return settings == null || settings.tagSet == null || (FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.tagSet.documentType == (FenveTor.AssetManagement.Settings.Common.MeridianObjectId)null || string.IsNullOrEmpty(((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.tagSet.documentType).ToString()) ? null : ((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.tagSet.documentType).ToString();
         }
 
-        public static string GetTagDocumentTypeName(FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static string GetTagDocumentTypeName(FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -49,7 +49,7 @@ namespace FenveTor.AssetManagement.Models
         /// settings give no name, the comparison runs against null and no type with a non-null name
         /// matches, so the result is null.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCDocumentType GetTagDocumentType(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet settings, FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCDocumentType GetTagDocumentType(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet settings, FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -57,9 +57,9 @@ namespace FenveTor.AssetManagement.Models
             }
 
             string name = FenveTor.AssetManagement.Models.Utilities.GetTagDocumentTypeName(settings);
-            FenveTor.IxvoRa.Meridian.Server.BCDocumentType bcDocumentType = null;
+            FenveTor.InnoCielo.Meridian.Server.BCDocumentType bcDocumentType = null;
 
-            foreach (FenveTor.IxvoRa.Meridian.Server.BCDocumentType item in environment.DocumentTypes)
+            foreach (FenveTor.InnoCielo.Meridian.Server.BCDocumentType item in environment.DocumentTypes)
             {
                 if (string.Compare(item.Name, name, System.StringComparison.OrdinalIgnoreCase) == 0)
                 {
@@ -75,7 +75,7 @@ namespace FenveTor.AssetManagement.Models
         /// Same lookup as the overload taking settings, but it reloads the settings from the
         /// repository each time it is called.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCDocumentType GetTagDocumentType(FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCDocumentType GetTagDocumentType(FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -83,9 +83,9 @@ namespace FenveTor.AssetManagement.Models
             }
 
             string name = FenveTor.AssetManagement.Models.Utilities.GetTagDocumentTypeName(environment);
-            FenveTor.IxvoRa.Meridian.Server.BCDocumentType bcDocumentType = null;
+            FenveTor.InnoCielo.Meridian.Server.BCDocumentType bcDocumentType = null;
 
-            foreach (FenveTor.IxvoRa.Meridian.Server.BCDocumentType item in environment.DocumentTypes)
+            foreach (FenveTor.InnoCielo.Meridian.Server.BCDocumentType item in environment.DocumentTypes)
             {
                 if (string.Compare(item.Name, name, System.StringComparison.OrdinalIgnoreCase) == 0)
                 {
@@ -104,7 +104,7 @@ namespace FenveTor.AssetManagement.Models
             return settings == null || settings.documentSet == null || (FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.documentSet.refPlaceholderDocumentType == (FenveTor.AssetManagement.Settings.Common.MeridianObjectId)null || string.IsNullOrEmpty(((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.documentSet.refPlaceholderDocumentType).ToString()) ? null : ((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.documentSet.refPlaceholderDocumentType).ToString();
         }
 
-        public static string GetRefPlaceholderDocumentTypeName(FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static string GetRefPlaceholderDocumentTypeName(FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -121,7 +121,7 @@ namespace FenveTor.AssetManagement.Models
         /// Case-insensitive first match on the placeholder type name; returns null when none
         /// matches or no name is configured.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCDocumentType GetRefPlaceholderDocumentType(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet settings, FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCDocumentType GetRefPlaceholderDocumentType(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet settings, FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -129,9 +129,9 @@ namespace FenveTor.AssetManagement.Models
             }
 
             string name = FenveTor.AssetManagement.Models.Utilities.GetRefPlaceholderDocumentTypeName(settings);
-            FenveTor.IxvoRa.Meridian.Server.BCDocumentType bcDocumentType = null;
+            FenveTor.InnoCielo.Meridian.Server.BCDocumentType bcDocumentType = null;
 
-            foreach (FenveTor.IxvoRa.Meridian.Server.BCDocumentType item in environment.DocumentTypes)
+            foreach (FenveTor.InnoCielo.Meridian.Server.BCDocumentType item in environment.DocumentTypes)
             {
                 if (string.Compare(item.Name, name, System.StringComparison.OrdinalIgnoreCase) == 0)
                 {
@@ -143,7 +143,7 @@ namespace FenveTor.AssetManagement.Models
             return bcDocumentType;
         }
 
-        public static FenveTor.IxvoRa.Meridian.Server.BCDocumentType GetRefPlaceholderDocumentType(FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCDocumentType GetRefPlaceholderDocumentType(FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -151,9 +151,9 @@ namespace FenveTor.AssetManagement.Models
             }
 
             string name = FenveTor.AssetManagement.Models.Utilities.GetRefPlaceholderDocumentTypeName(environment);
-            FenveTor.IxvoRa.Meridian.Server.BCDocumentType bcDocumentType = null;
+            FenveTor.InnoCielo.Meridian.Server.BCDocumentType bcDocumentType = null;
 
-            foreach (FenveTor.IxvoRa.Meridian.Server.BCDocumentType item in environment.DocumentTypes)
+            foreach (FenveTor.InnoCielo.Meridian.Server.BCDocumentType item in environment.DocumentTypes)
             {
                 if (string.Compare(item.Name, name, System.StringComparison.OrdinalIgnoreCase) == 0)
                 {
@@ -169,7 +169,7 @@ namespace FenveTor.AssetManagement.Models
         /// Returns null rather than throwing when no reference type is configured or the configured
         /// name is not among the environment's reference types.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCDocRefType GetTagReferenceType(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet settings, FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCDocRefType GetTagReferenceType(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet settings, FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (settings == null)
             {
@@ -181,13 +181,13 @@ namespace FenveTor.AssetManagement.Models
                 throw new System.ArgumentNullException("environment");
             }
 
-            FenveTor.IxvoRa.Meridian.Server.BCDocRefType bcDocRefType = null;
+            FenveTor.InnoCielo.Meridian.Server.BCDocRefType bcDocRefType = null;
 
             if (settings.referenceSet != null && !FenveTor.AssetManagement.Settings.Common.MeridianObjectId.IsNullOrEmpty(settings.referenceSet.referenceType))
             {
                 // The collection is disposed when this block ends, but the element taken from it
                 // is returned to the caller, who then owns it.
-                using (FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCDocRefType> docRefTypes = environment.DocRefTypes)
+                using (FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCDocRefType> docRefTypes = environment.DocRefTypes)
                 {
                     int num = docRefTypes.IndexOf((string)(FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.referenceSet.referenceType);
 
@@ -206,7 +206,7 @@ namespace FenveTor.AssetManagement.Models
         /// means "use the default filters". A stored view name that is not found throws instead of
         /// falling back.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCPropertyFilter> GetNavigationViewPropertyFilters(FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId storedNavigationViewDisplayName, FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId defaultNavigationViewDisplayName, FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCPropertyFilter> GetNavigationViewPropertyFilters(FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId storedNavigationViewDisplayName, FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId defaultNavigationViewDisplayName, FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -220,7 +220,7 @@ namespace FenveTor.AssetManagement.Models
                     FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId displayName = storedNavigationViewDisplayName;
                     if (!((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)displayName).Equals(defaultNavigationViewDisplayName))
                     {
-                        using (FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCNavigationView> collection = environment.NavigationViews)
+                        using (FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCNavigationView> collection = environment.NavigationViews)
                         {
                             int num = collection.IndexOf((string)displayName);
 
@@ -229,7 +229,7 @@ namespace FenveTor.AssetManagement.Models
                                 throw new FenveTor.AssetManagement.Common.AssetManagementException(string.Format(FenveTor.AssetManagement.Models.AssetManagement_Models.Assets_ErrorMsg_NavigationViewIsNotFound, displayName));
                             }
 
-                            using (FenveTor.IxvoRa.Meridian.Server.BCNavigationView bcNavigationView = collection[num])
+                            using (FenveTor.InnoCielo.Meridian.Server.BCNavigationView bcNavigationView = collection[num])
                             {
                                 // The view object is disposed when returning, so the filter
                                 // collection must stay usable after its view is disposed.
@@ -253,7 +253,7 @@ namespace FenveTor.AssetManagement.Models
         /// Unlike the filter lookup, a missing or default view falls back to the default view's
         /// stored property collection, so a result is always returned or an exception is thrown.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCPropertyDef> GetNavigationViewPropertyDefs(FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId storedNavigationViewDisplayName, FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId defaultNavigationViewDisplayName, FenveTor.AssetManagement.Settings.Common.MeridianStoredPropertyCollectionId defaultViewStoredPropertyCollectionName, FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCPropertyDef> GetNavigationViewPropertyDefs(FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId storedNavigationViewDisplayName, FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId defaultNavigationViewDisplayName, FenveTor.AssetManagement.Settings.Common.MeridianStoredPropertyCollectionId defaultViewStoredPropertyCollectionName, FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -267,7 +267,7 @@ namespace FenveTor.AssetManagement.Models
                     FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId displayName = storedNavigationViewDisplayName;
                     if (!((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)displayName).Equals(defaultNavigationViewDisplayName))
                     {
-                        using (FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCNavigationView> collection = environment.NavigationViews)
+                        using (FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCNavigationView> collection = environment.NavigationViews)
                         {
                             int num = collection.IndexOf((string)displayName);
 
@@ -276,9 +276,9 @@ namespace FenveTor.AssetManagement.Models
                                 throw new FenveTor.AssetManagement.Common.AssetManagementException(string.Format(FenveTor.AssetManagement.Models.AssetManagement_Models.Assets_ErrorMsg_NavigationViewIsNotFound, displayName));
                             }
 
-                            using (FenveTor.IxvoRa.Meridian.Server.BCNavigationView bcNavigationView = collection[num])
+                            using (FenveTor.InnoCielo.Meridian.Server.BCNavigationView bcNavigationView = collection[num])
                             {
-                                using (FenveTor.IxvoRa.Meridian.Server.BCStoredPropertyDefCollection propertyDefCollection = bcNavigationView.ColumnPropertyDefCollection)
+                                using (FenveTor.InnoCielo.Meridian.Server.BCStoredPropertyDefCollection propertyDefCollection = bcNavigationView.ColumnPropertyDefCollection)
                                 {
                                     return propertyDefCollection.PropertyDefs;
                                 }
@@ -289,7 +289,7 @@ namespace FenveTor.AssetManagement.Models
 
                 // Reached when no view is stored or the stored view equals the default; a missing
                 // default collection is a configuration error and throws.
-                using (FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCStoredPropertyDefCollection> collection = environment.StoredPropertyDefCollections)
+                using (FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCStoredPropertyDefCollection> collection = environment.StoredPropertyDefCollections)
                 {
                     int num = collection.IndexOf((string)defaultViewStoredPropertyCollectionName);
 
@@ -298,7 +298,7 @@ namespace FenveTor.AssetManagement.Models
                         throw new FenveTor.AssetManagement.Common.AssetManagementException(FenveTor.AssetManagement.Models.AssetManagement_Models.Assets_ErrorMsg_StoredPropertyCollectionForDefaultNavigationViewIsNotFound);
                     }
 
-                    using (FenveTor.IxvoRa.Meridian.Server.BCStoredPropertyDefCollection storedPropertyDefCollection = collection[num])
+                    using (FenveTor.InnoCielo.Meridian.Server.BCStoredPropertyDefCollection storedPropertyDefCollection = collection[num])
                     {
                         return storedPropertyDefCollection.PropertyDefs;
                     }
@@ -310,7 +310,7 @@ namespace FenveTor.AssetManagement.Models
             }
         }
 
-        public static FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCPropertyFilter> GetNavigationViewPropertyFilters(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet environmentSettings, bool tagNavigationView, FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCPropertyFilter> GetNavigationViewPropertyFilters(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet environmentSettings, bool tagNavigationView, FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             // Chooses the tag or document view settings; a missing tag or document set is passed
             // on as a null view, which gives the default behaviour. environmentSettings itself
@@ -318,12 +318,12 @@ namespace FenveTor.AssetManagement.Models
             return !tagNavigationView ? FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyFilters(environmentSettings.documentSet == null ? (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)null : environmentSettings.documentSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.DocViewName, environment) : FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyFilters(environmentSettings.tagSet == null ? (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)null : environmentSettings.tagSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.TagViewName, environment);
         }
 
-        public static FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCPropertyDef> GetNavigationViewPropertyDefs(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet environmentSettings, bool tagNavigationView, FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCPropertyDef> GetNavigationViewPropertyDefs(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet environmentSettings, bool tagNavigationView, FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             return !tagNavigationView ? FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyDefs(environmentSettings.documentSet == null ? (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)null : environmentSettings.documentSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.DocViewName, (FenveTor.AssetManagement.Settings.Common.MeridianStoredPropertyCollectionId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultDocumentView, environment) : FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyDefs(environmentSettings.tagSet == null ? (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)null : environmentSettings.tagSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.TagViewName, (FenveTor.AssetManagement.Settings.Common.MeridianStoredPropertyCollectionId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultTagView, environment);
         }
 
-        public static System.Collections.Generic.HashSet<string> GetDistinctPropertyValues(FenveTor.IxvoRa.Meridian.Server.BCPropertyDef property)
+        public static System.Collections.Generic.HashSet<string> GetDistinctPropertyValues(FenveTor.InnoCielo.Meridian.Server.BCPropertyDef property)
         {
             if (property == null)
             {
@@ -345,7 +345,7 @@ namespace FenveTor.AssetManagement.Models
             return hashSet;
         }
 
-        public static bool IsUserPrivilegedToManageDocumentLinks(string documentId, FenveTor.IxvoRa.Meridian.Server.BCRepository repository)
+        public static bool IsUserPrivilegedToManageDocumentLinks(string documentId, FenveTor.InnoCielo.Meridian.Server.BCRepository repository)
         {
             // An empty id is rejected as out of range, not as null, so callers see the same
             // exception type for null and empty.
@@ -362,7 +362,7 @@ namespace FenveTor.AssetManagement.Models
             return repository.HasPrivilege(repository.User, documentId, FenveTor.AssetManagement.Common.Names.Privileges.ControlTagReferences.name);
         }
 
-        public static bool IsUserPrivilegedToManageDocumentLinks(FenveTor.IxvoRa.Meridian.Server.BCDocument document)
+        public static bool IsUserPrivilegedToManageDocumentLinks(FenveTor.InnoCielo.Meridian.Server.BCDocument document)
         {
             if (document == null)
             {
@@ -372,7 +372,7 @@ namespace FenveTor.AssetManagement.Models
             return FenveTor.AssetManagement.Models.Utilities.IsUserPrivilegedToManageDocumentLinks(document.ID, document.Repository);
         }
 
-        public static bool IsUserPrivilegedToCreateObjects(string folderId, FenveTor.IxvoRa.Meridian.Server.BCRepository repository)
+        public static bool IsUserPrivilegedToCreateObjects(string folderId, FenveTor.InnoCielo.Meridian.Server.BCRepository repository)
         {
             if (string.IsNullOrEmpty(folderId))
             {
@@ -387,7 +387,7 @@ namespace FenveTor.AssetManagement.Models
             return repository.HasPrivilege(repository.User, folderId, FenveTor.AssetManagement.Common.Names.Privileges.CreateTag.name);
         }
 
-        public static bool IsUserPrivilegedToViewAssetManagementPages(string enclosureId, FenveTor.IxvoRa.Meridian.Server.BCRepository repository)
+        public static bool IsUserPrivilegedToViewAssetManagementPages(string enclosureId, FenveTor.InnoCielo.Meridian.Server.BCRepository repository)
         {
             if (string.IsNullOrEmpty(enclosureId))
             {
@@ -402,7 +402,7 @@ namespace FenveTor.AssetManagement.Models
             return repository.HasPrivilege(repository.User, enclosureId, FenveTor.AssetManagement.Common.Names.Privileges.ViewPages.name);
         }
 
-        public static bool IsTag2TagReferencingSupported(FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static bool IsTag2TagReferencingSupported(FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -422,7 +422,7 @@ namespace FenveTor.AssetManagement.Models
         /// property "B.C"; a name without a dot is looked up in the "Custom" set. Returns null when
         /// the set or property does not exist.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCPropertyDef GetPropertyDefByName(FenveTor.AssetManagement.Settings.Common.MeridianPropertyId name, FenveTor.IxvoRa.Meridian.Server.BCEnvironment environment)
+        public static FenveTor.InnoCielo.Meridian.Server.BCPropertyDef GetPropertyDefByName(FenveTor.AssetManagement.Settings.Common.MeridianPropertyId name, FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
             if (environment == null)
             {
@@ -440,13 +440,13 @@ namespace FenveTor.AssetManagement.Models
                     string propertySetName = pieces.Length == 2 ? pieces[0] : "Custom";
                     string propertyDefName = pieces.Length == 2 ? pieces[1] : pieces[0];
 
-                    using (FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCPropertySet> propertySets = environment.PropertySets)
+                    using (FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCPropertySet> propertySets = environment.PropertySets)
                     {
                         if (propertySets.IndexOf(propertySetName) >= 0)
                         {
-                            using (FenveTor.IxvoRa.Meridian.Server.BCPropertySet propertySet = propertySets[propertySetName])
+                            using (FenveTor.InnoCielo.Meridian.Server.BCPropertySet propertySet = propertySets[propertySetName])
                             {
-                                using (FenveTor.IxvoRa.Meridian.Server.BCCollection<FenveTor.IxvoRa.Meridian.Server.BCPropertyDef> propertyDefs = propertySet.PropertyDefs)
+                                using (FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCPropertyDef> propertyDefs = propertySet.PropertyDefs)
                                 {
                                     if (propertyDefs.IndexOf(propertyDefName) >= 0)
                                     {
@@ -468,33 +468,33 @@ namespace FenveTor.AssetManagement.Models
         /// Submits a working copy either by ending its draft version or by advancing its workflow.
         /// The document is not checked for null, so a null doc fails on the first property access.
         /// </summary>
-        public static void SubmitWorkingCopy(FenveTor.IxvoRa.Meridian.Server.BCDocument doc, string comment)
+        public static void SubmitWorkingCopy(FenveTor.InnoCielo.Meridian.Server.BCDocument doc, string comment)
         {
             // With work isolation on, the working copy is a draft version, and ending the draft
             // with the comment is the whole submission; the workflow is not touched on this path.
             if (doc.Repository.WorkIsolationMode)
             {
-                doc.Versionable.EndDraftVersion(FenveTor.IxvoRa.Meridian.Server.EndDraftVersionFlags.dvefNoFlag, comment);
+                doc.Versionable.EndDraftVersion(FenveTor.InnoCielo.Meridian.Server.EndDraftVersionFlags.dvefNoFlag, comment);
             }
             else
             {
                 // Determine the workflow's supported state transition.
-                FenveTor.IxvoRa.Meridian.Server.BCDocumentWorkflow wf = doc.Workflow;
+                FenveTor.InnoCielo.Meridian.Server.BCDocumentWorkflow wf = doc.Workflow;
 
                 // A workflow paused in error cannot move through the normal state changes, so it
                 // is rerouted and pushed through a transition instead of going through the
                 // approval steps below.
-                if ((wf.Status & FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfPausedInError) != 0)
+                if ((wf.Status & FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfPausedInError) != 0)
                 {
                     // 1/2 Restat the workflow by re-routing it and optionally executing a transition that places the workflow in a state which isn't error-prone.
-                    FenveTor.IxvoRa.Meridian.Server.BCDocumentWorkflow restartWf = doc.Workflow;
+                    FenveTor.InnoCielo.Meridian.Server.BCDocumentWorkflow restartWf = doc.Workflow;
 
                     // Only the first transition whose target state is of the successful kind is
                     // used; if the workflow definition has no such transition, the method returns
                     // and the workflow stays paused in error.
-                    foreach (FenveTor.IxvoRa.Meridian.Server.BCWorkflowTransition t in restartWf.WorkflowDef.WorkflowTransitions)
+                    foreach (FenveTor.InnoCielo.Meridian.Server.BCWorkflowTransition t in restartWf.WorkflowDef.WorkflowTransitions)
                     {
-                        if (t.TargetState.Type == FenveTor.IxvoRa.Meridian.Server.WorkflowStateKind.wskSuccessful)
+                        if (t.TargetState.Type == FenveTor.InnoCielo.Meridian.Server.WorkflowStateKind.wskSuccessful)
                         {
                             // 2/2 Restart.
                             restartWf.RerouteToState(t.SourceState);
@@ -510,26 +510,26 @@ namespace FenveTor.AssetManagement.Models
                     // change, so one call can move a document through several states, for example
                     // to approve, then released, then finished, as far as the workflow allows in a
                     // row.
-                    if ((wf.PossibleNextStates & FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfToApprove) == FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfToApprove)
+                    if ((wf.PossibleNextStates & FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfToApprove) == FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfToApprove)
                     {
-                        wf.ChangeState(FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfToApprove, comment, string.Empty);
+                        wf.ChangeState(FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfToApprove, comment, string.Empty);
                     }
 
                     // This check comes after the approval step, so whether it applies depends on
                     // the state the previous change left behind.
-                    if ((wf.PossibleNextStates & FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfNotApproved) == FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfNotApproved)
+                    if ((wf.PossibleNextStates & FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfNotApproved) == FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfNotApproved)
                     {
-                        wf.ChangeState(FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfNotApproved, comment, string.Empty);
+                        wf.ChangeState(FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfNotApproved, comment, string.Empty);
                     }
 
-                    if ((wf.PossibleNextStates & FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfReleased) == FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfReleased)
+                    if ((wf.PossibleNextStates & FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfReleased) == FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfReleased)
                     {
-                        wf.ChangeState(FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfReleased, comment, string.Empty);
+                        wf.ChangeState(FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfReleased, comment, string.Empty);
                     }
 
-                    if ((wf.PossibleNextStates & FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfFinished) == FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfFinished)
+                    if ((wf.PossibleNextStates & FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfFinished) == FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfFinished)
                     {
-                        wf.ChangeState(FenveTor.IxvoRa.Meridian.Server.DocumentWorkflowFlags.dwfFinished, comment, string.Empty);
+                        wf.ChangeState(FenveTor.InnoCielo.Meridian.Server.DocumentWorkflowFlags.dwfFinished, comment, string.Empty);
                     }
                 }
             }
@@ -539,7 +539,7 @@ namespace FenveTor.AssetManagement.Models
         /// Runs the type-filtered query while restricting it to documents linked to the base
         /// document; the base document itself is left out by the not-equal name filter.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCReadOnlyCollection<FenveTor.IxvoRa.Meridian.Server.BCDocument> GetReferencedDocuments(FenveTor.IxvoRa.Meridian.Server.BCRepository repository, string baseDocumentName, FenveTor.IxvoRa.Meridian.Server.BCDocRefType docRefType, System.Collections.Generic.IEnumerable<FenveTor.IxvoRa.Meridian.Server.BCDocumentType> includedDocumentTypes, bool incomingReferences, FenveTor.IxvoRa.Meridian.Server.BCCollectionBase<FenveTor.IxvoRa.Meridian.Server.BCPropertyDef> propertyDefs)
+        public static FenveTor.InnoCielo.Meridian.Server.BCReadOnlyCollection<FenveTor.InnoCielo.Meridian.Server.BCDocument> GetReferencedDocuments(FenveTor.InnoCielo.Meridian.Server.BCRepository repository, string baseDocumentName, FenveTor.InnoCielo.Meridian.Server.BCDocRefType docRefType, System.Collections.Generic.IEnumerable<FenveTor.InnoCielo.Meridian.Server.BCDocumentType> includedDocumentTypes, bool incomingReferences, FenveTor.InnoCielo.Meridian.Server.BCCollectionBase<FenveTor.InnoCielo.Meridian.Server.BCPropertyDef> propertyDefs)
         {
             if (repository == null)
             {
@@ -561,16 +561,16 @@ namespace FenveTor.AssetManagement.Models
                 throw new System.ArgumentNullException("propertyDefs");
             }
 
-            using (FenveTor.IxvoRa.Meridian.Server.BCSearchQuery referencedDocumentsQuery = FenveTor.AssetManagement.Models.Utilities.CreateReferencedDocumentsQuery(repository, baseDocumentName, docRefType, incomingReferences))
+            using (FenveTor.InnoCielo.Meridian.Server.BCSearchQuery referencedDocumentsQuery = FenveTor.AssetManagement.Models.Utilities.CreateReferencedDocumentsQuery(repository, baseDocumentName, docRefType, incomingReferences))
             {
-                using (FenveTor.IxvoRa.Meridian.Server.BCSearchQuery complementQuery = FenveTor.AssetManagement.Models.Utilities.CreateReferencedDocumentsExcludingQuery(repository, baseDocumentName, includedDocumentTypes))
+                using (FenveTor.InnoCielo.Meridian.Server.BCSearchQuery complementQuery = FenveTor.AssetManagement.Models.Utilities.CreateReferencedDocumentsExcludingQuery(repository, baseDocumentName, includedDocumentTypes))
                 {
-                    return repository.ExecuteQuery(complementQuery, propertyDefs, FenveTor.IxvoRa.Meridian.Server.SortKind.skDefault, referencedDocumentsQuery);
+                    return repository.ExecuteQuery(complementQuery, propertyDefs, FenveTor.InnoCielo.Meridian.Server.SortKind.skDefault, referencedDocumentsQuery);
                 }
             }
         }
 
-        private static FenveTor.IxvoRa.Meridian.Server.BCSearchQuery CreateReferencedDocumentsQuery(FenveTor.IxvoRa.Meridian.Server.BCRepository repository, string documentName, FenveTor.IxvoRa.Meridian.Server.BCDocRefType docRefType, bool incomingReferences)
+        private static FenveTor.InnoCielo.Meridian.Server.BCSearchQuery CreateReferencedDocumentsQuery(FenveTor.InnoCielo.Meridian.Server.BCRepository repository, string documentName, FenveTor.InnoCielo.Meridian.Server.BCDocRefType docRefType, bool incomingReferences)
         {
             if (repository == null)
             {
@@ -589,23 +589,23 @@ namespace FenveTor.AssetManagement.Models
                 throw new System.ArgumentNullException("docRefType");
             }
 
-            FenveTor.IxvoRa.Meridian.Server.BCSearchQuery searchQuery = repository.NewSearchQuery();
-            FenveTor.IxvoRa.Meridian.Server.BCPropertyFilter filter = searchQuery.NewPropertyFilter();
+            FenveTor.InnoCielo.Meridian.Server.BCSearchQuery searchQuery = repository.NewSearchQuery();
+            FenveTor.InnoCielo.Meridian.Server.BCPropertyFilter filter = searchQuery.NewPropertyFilter();
 
             // Matching is by document name, not by id, so several documents sharing the name are
             // all used as bases.
             filter.Property = repository.Environment.PropertySets["CommonPropertySet"].GetPropertyDefWithName(FenveTor.AssetManagement.Common.Names.Propeties.Name.name);
-            filter.Operator = FenveTor.IxvoRa.Meridian.Server.OperatorKind.opEqual;
+            filter.Operator = FenveTor.InnoCielo.Meridian.Server.OperatorKind.opEqual;
             filter.Value = documentName;
-            searchQuery.IncludeReferenced = FenveTor.IxvoRa.Meridian.Server.RefInclusionKind.rickReferencedOnly;
+            searchQuery.IncludeReferenced = FenveTor.InnoCielo.Meridian.Server.RefInclusionKind.rickReferencedOnly;
             searchQuery.DocRefType = docRefType;
             // Incoming references select documents that point to the base document; outgoing ones
             // select those it points to.
-            searchQuery.DocRefDirection = incomingReferences ? FenveTor.IxvoRa.Meridian.Server.RefDirectionKind.rdkIn : FenveTor.IxvoRa.Meridian.Server.RefDirectionKind.rdkOut;
+            searchQuery.DocRefDirection = incomingReferences ? FenveTor.InnoCielo.Meridian.Server.RefDirectionKind.rdkIn : FenveTor.InnoCielo.Meridian.Server.RefDirectionKind.rdkOut;
             return searchQuery;
         }
 
-        private static FenveTor.IxvoRa.Meridian.Server.BCSearchQuery CreateReferencedDocumentsExcludingQuery(FenveTor.IxvoRa.Meridian.Server.BCRepository repository, string documentName, System.Collections.Generic.IEnumerable<FenveTor.IxvoRa.Meridian.Server.BCDocumentType> includedDocumentTypes)
+        private static FenveTor.InnoCielo.Meridian.Server.BCSearchQuery CreateReferencedDocumentsExcludingQuery(FenveTor.InnoCielo.Meridian.Server.BCRepository repository, string documentName, System.Collections.Generic.IEnumerable<FenveTor.InnoCielo.Meridian.Server.BCDocumentType> includedDocumentTypes)
         {
             if (repository == null)
             {
@@ -617,17 +617,17 @@ namespace FenveTor.AssetManagement.Models
                 throw new System.ArgumentOutOfRangeException("documentName");
             }
 
-            FenveTor.IxvoRa.Meridian.Server.BCSearchQuery searchQuery = repository.NewSearchQuery();
-            FenveTor.IxvoRa.Meridian.Server.BCPropertyFilter filter = searchQuery.NewPropertyFilter();
+            FenveTor.InnoCielo.Meridian.Server.BCSearchQuery searchQuery = repository.NewSearchQuery();
+            FenveTor.InnoCielo.Meridian.Server.BCPropertyFilter filter = searchQuery.NewPropertyFilter();
 
             filter.Property = repository.Environment.PropertySets["CommonPropertySet"].GetPropertyDefWithName(FenveTor.AssetManagement.Common.Names.Propeties.Name.name);
-            filter.Operator = FenveTor.IxvoRa.Meridian.Server.OperatorKind.opNotEqual;
+            filter.Operator = FenveTor.InnoCielo.Meridian.Server.OperatorKind.opNotEqual;
             filter.Value = documentName;
 
             // An empty sequence adds no type filter, so every document type is allowed.
             if (includedDocumentTypes != null)
             {
-                foreach (FenveTor.IxvoRa.Meridian.Server.BCDocumentType includedDocumentType in includedDocumentTypes)
+                foreach (FenveTor.InnoCielo.Meridian.Server.BCDocumentType includedDocumentType in includedDocumentTypes)
                 {
                     searchQuery.DocumentTypeFilters.Add(includedDocumentType);
                 }
@@ -640,26 +640,26 @@ namespace FenveTor.AssetManagement.Models
         /// Finds the first placeholder document in the folder, or in the object's parent folder for
         /// a document. When several exist, which one is first depends on the query's default order.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCDocument GetRefPlaceholder(FenveTor.IxvoRa.Meridian.Server.BCFSObject fsObject)
+        public static FenveTor.InnoCielo.Meridian.Server.BCDocument GetRefPlaceholder(FenveTor.InnoCielo.Meridian.Server.BCFSObject fsObject)
         {
-            FenveTor.IxvoRa.Meridian.Server.BCRepository repository = fsObject.Repository;
-            using (FenveTor.IxvoRa.Meridian.Server.BCDocumentType docType = FenveTor.AssetManagement.Models.Utilities.GetRefPlaceholderDocumentType(repository.Environment))
+            FenveTor.InnoCielo.Meridian.Server.BCRepository repository = fsObject.Repository;
+            using (FenveTor.InnoCielo.Meridian.Server.BCDocumentType docType = FenveTor.AssetManagement.Models.Utilities.GetRefPlaceholderDocumentType(repository.Environment))
             {
                 if (docType == null)
                 {
                     return null;
                 }
 
-                FenveTor.IxvoRa.Meridian.Server.BCFolder folder = (fsObject is FenveTor.IxvoRa.Meridian.Server.BCFolder) ? (FenveTor.IxvoRa.Meridian.Server.BCFolder)fsObject : fsObject.ParentFolder;
+                FenveTor.InnoCielo.Meridian.Server.BCFolder folder = (fsObject is FenveTor.InnoCielo.Meridian.Server.BCFolder) ? (FenveTor.InnoCielo.Meridian.Server.BCFolder)fsObject : fsObject.ParentFolder;
 
                 try
                 {
-                    using (FenveTor.IxvoRa.Meridian.Server.BCSearchQuery searchQuery = repository.NewSearchQuery())
+                    using (FenveTor.InnoCielo.Meridian.Server.BCSearchQuery searchQuery = repository.NewSearchQuery())
                     {
-                        searchQuery.LimitSearchArea(FenveTor.IxvoRa.Meridian.Server.SearchAreaKind.saFSArea, folder.Path);
+                        searchQuery.LimitSearchArea(FenveTor.InnoCielo.Meridian.Server.SearchAreaKind.saFSArea, folder.Path);
                         searchQuery.DocumentTypeFilters.Add(docType);
 
-                        using (FenveTor.IxvoRa.Meridian.Server.BCReadOnlyCollection<FenveTor.IxvoRa.Meridian.Server.BCDocument> refPlaceholders = repository.ExecuteQuery(searchQuery))
+                        using (FenveTor.InnoCielo.Meridian.Server.BCReadOnlyCollection<FenveTor.InnoCielo.Meridian.Server.BCDocument> refPlaceholders = repository.ExecuteQuery(searchQuery))
                         {
                             return refPlaceholders.Count > 0 ? refPlaceholders[0] : null;
                         }
@@ -683,7 +683,7 @@ namespace FenveTor.AssetManagement.Models
         /// <param name="fsObject">The file system object from which the refplaceholder is calculated (it's typically a folder but might also be a document located within a folder).</param>
         /// <param name="getRefPlaceholderIdScriptName">The name of the script that detects an automatically loaded ref placeholder.</param>
         /// <returns>In case of success Id of the ref placeholder, null otherwise.</returns>
-        public static string GetRefPlaceholderIdByScript(FenveTor.IxvoRa.Meridian.Server.BCFSObject fsObject, string getRefPlaceholderIdScriptName)
+        public static string GetRefPlaceholderIdByScript(FenveTor.InnoCielo.Meridian.Server.BCFSObject fsObject, string getRefPlaceholderIdScriptName)
         {
             if (fsObject == null)
             {
@@ -695,8 +695,8 @@ namespace FenveTor.AssetManagement.Models
                 throw new System.ArgumentException("getRefPlaceholderIdScriptName");
             }
 
-            FenveTor.IxvoRa.Meridian.Server.BCRepository repository = fsObject.Repository;
-            FenveTor.IxvoRa.Meridian.Server.BCDocumentType refPlaceholderDocType = FenveTor.AssetManagement.Models.Utilities.GetRefPlaceholderDocumentType(repository.Environment);
+            FenveTor.InnoCielo.Meridian.Server.BCRepository repository = fsObject.Repository;
+            FenveTor.InnoCielo.Meridian.Server.BCDocumentType refPlaceholderDocType = FenveTor.AssetManagement.Models.Utilities.GetRefPlaceholderDocumentType(repository.Environment);
 
             if (refPlaceholderDocType == null)
             {
@@ -705,13 +705,13 @@ namespace FenveTor.AssetManagement.Models
 
             using (refPlaceholderDocType)
             {
-                FenveTor.IxvoRa.Meridian.Server.BCFolder folder = (fsObject is FenveTor.IxvoRa.Meridian.Server.BCFolder) ? (FenveTor.IxvoRa.Meridian.Server.BCFolder)fsObject : fsObject.ParentFolder;
+                FenveTor.InnoCielo.Meridian.Server.BCFolder folder = (fsObject is FenveTor.InnoCielo.Meridian.Server.BCFolder) ? (FenveTor.InnoCielo.Meridian.Server.BCFolder)fsObject : fsObject.ParentFolder;
 
                 try
                 {
-                    using (FenveTor.IxvoRa.Meridian.Client.BCServiceProvider serviceProvider = new FenveTor.IxvoRa.Meridian.Client.BCServiceProvider(fsObject.Repository))
+                    using (FenveTor.InnoCielo.Meridian.Client.BCServiceProvider serviceProvider = new FenveTor.InnoCielo.Meridian.Client.BCServiceProvider(fsObject.Repository))
                     {
-                        using (FenveTor.IxvoRa.Meridian.Scripting.BCSMetadata script = new FenveTor.IxvoRa.Meridian.Scripting.BCSMetadata(serviceProvider, folder))
+                        using (FenveTor.InnoCielo.Meridian.Scripting.BCSMetadata script = new FenveTor.InnoCielo.Meridian.Scripting.BCSMetadata(serviceProvider, folder))
                         {
                             try
                             {
@@ -744,7 +744,7 @@ namespace FenveTor.AssetManagement.Models
         /// <param name="fsObject">The file system object from which the refplaceholder is calculated (it's typically a folder but might also be a document located within a folder).</param>
         /// <param name="getRefPlaceholderIdScriptName">The name of the script that detects an automatically loaded ref placeholder.</param>
         /// <returns>In case of success the ref placeholder document, null otherwise.</returns>
-        public static FenveTor.IxvoRa.Meridian.Server.BCDocument GetRefPlaceholderByScript(FenveTor.IxvoRa.Meridian.Server.BCFSObject fsObject, string getRefPlaceholderIdScriptName)
+        public static FenveTor.InnoCielo.Meridian.Server.BCDocument GetRefPlaceholderByScript(FenveTor.InnoCielo.Meridian.Server.BCFSObject fsObject, string getRefPlaceholderIdScriptName)
         {
             if (fsObject == null)
             {
@@ -763,12 +763,12 @@ namespace FenveTor.AssetManagement.Models
                 return null;
             }
 
-            FenveTor.IxvoRa.Meridian.Server.BCFSObject refPlaceholderObject = fsObject.Repository.GetFSObject(refPlaceholderId);
-            FenveTor.IxvoRa.Meridian.Server.BCDocument refPlaceholderDocument = (refPlaceholderObject is FenveTor.IxvoRa.Meridian.Server.BCDocument) ? (FenveTor.IxvoRa.Meridian.Server.BCDocument)refPlaceholderObject : null;
+            FenveTor.InnoCielo.Meridian.Server.BCFSObject refPlaceholderObject = fsObject.Repository.GetFSObject(refPlaceholderId);
+            FenveTor.InnoCielo.Meridian.Server.BCDocument refPlaceholderDocument = (refPlaceholderObject is FenveTor.InnoCielo.Meridian.Server.BCDocument) ? (FenveTor.InnoCielo.Meridian.Server.BCDocument)refPlaceholderObject : null;
 
             // An id that resolves to something other than a document, such as a folder, is
             // released and treated as no placeholder.
-            if (!(refPlaceholderObject is FenveTor.IxvoRa.Meridian.Server.BCDocument) && refPlaceholderObject != null)
+            if (!(refPlaceholderObject is FenveTor.InnoCielo.Meridian.Server.BCDocument) && refPlaceholderObject != null)
             {
                 refPlaceholderObject.Dispose();
                 refPlaceholderObject = null;
@@ -781,24 +781,24 @@ namespace FenveTor.AssetManagement.Models
         /// Like the file system object overload, but always searches the document's parent folder,
         /// which is disposed here.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCDocument GetRefPlaceholder(FenveTor.IxvoRa.Meridian.Server.BCDocument document)
+        public static FenveTor.InnoCielo.Meridian.Server.BCDocument GetRefPlaceholder(FenveTor.InnoCielo.Meridian.Server.BCDocument document)
         {
-            FenveTor.IxvoRa.Meridian.Server.BCRepository repository = document.Repository;
-            using (FenveTor.IxvoRa.Meridian.Server.BCDocumentType docType = FenveTor.AssetManagement.Models.Utilities.GetRefPlaceholderDocumentType(repository.Environment))
+            FenveTor.InnoCielo.Meridian.Server.BCRepository repository = document.Repository;
+            using (FenveTor.InnoCielo.Meridian.Server.BCDocumentType docType = FenveTor.AssetManagement.Models.Utilities.GetRefPlaceholderDocumentType(repository.Environment))
             {
                 if (docType == null)
                 {
                     return null;
                 }
 
-                using (FenveTor.IxvoRa.Meridian.Server.BCFolder folder = document.ParentFolder)
+                using (FenveTor.InnoCielo.Meridian.Server.BCFolder folder = document.ParentFolder)
                 {
-                    using (FenveTor.IxvoRa.Meridian.Server.BCSearchQuery searchQuery = repository.NewSearchQuery())
+                    using (FenveTor.InnoCielo.Meridian.Server.BCSearchQuery searchQuery = repository.NewSearchQuery())
                     {
-                        searchQuery.LimitSearchArea(FenveTor.IxvoRa.Meridian.Server.SearchAreaKind.saFSArea, folder.Path);
+                        searchQuery.LimitSearchArea(FenveTor.InnoCielo.Meridian.Server.SearchAreaKind.saFSArea, folder.Path);
                         searchQuery.DocumentTypeFilters.Add(docType);
 
-                        using (FenveTor.IxvoRa.Meridian.Server.BCReadOnlyCollection<FenveTor.IxvoRa.Meridian.Server.BCDocument> refPlaceholders = repository.ExecuteQuery(searchQuery))
+                        using (FenveTor.InnoCielo.Meridian.Server.BCReadOnlyCollection<FenveTor.InnoCielo.Meridian.Server.BCDocument> refPlaceholders = repository.ExecuteQuery(searchQuery))
                         {
                             return refPlaceholders.Count > 0 ? refPlaceholders[0] : null;
                         }
@@ -812,18 +812,18 @@ namespace FenveTor.AssetManagement.Models
         /// submit. On any failure before submission the new document is deleted and the error is
         /// rethrown as an AssetManagementException; newDocFlags receives what the wizard returns.
         /// </summary>
-        public static FenveTor.IxvoRa.Meridian.Server.BCDocument CreateNewTagDocument(FenveTor.IxvoRa.Meridian.Server.BCFolder folder, FenveTor.IxvoRa.Meridian.Server.BCDocumentType tagDocumentType, FenveTor.IxvoRa.Meridian.Client.BCServiceProvider services, ref FenveTor.IxvoRa.Meridian.Client.NewDocFlags newDocFlags, string documentName, string tagId, string idPropertyName, string tagType, string objectIndicationPropertyName, System.Windows.Forms.IWin32Window hostWindow)
+        public static FenveTor.InnoCielo.Meridian.Server.BCDocument CreateNewTagDocument(FenveTor.InnoCielo.Meridian.Server.BCFolder folder, FenveTor.InnoCielo.Meridian.Server.BCDocumentType tagDocumentType, FenveTor.InnoCielo.Meridian.Client.BCServiceProvider services, ref FenveTor.InnoCielo.Meridian.Client.NewDocFlags newDocFlags, string documentName, string tagId, string idPropertyName, string tagType, string objectIndicationPropertyName, System.Windows.Forms.IWin32Window hostWindow)
         {
             if (folder == null)
             {
                 throw new System.ArgumentNullException("folder");
             }
 
-            FenveTor.IxvoRa.Meridian.Server.BCDocument newTagDocument = folder.NewDocument(tagDocumentType);
+            FenveTor.InnoCielo.Meridian.Server.BCDocument newTagDocument = folder.NewDocument(tagDocumentType);
 
             try
             {
-                FenveTor.IxvoRa.Meridian.Server.BCRepository repository = newTagDocument.Repository;
+                FenveTor.InnoCielo.Meridian.Server.BCRepository repository = newTagDocument.Repository;
                 // Initialize the new document sufficiently so as to trigger the new document wizard.
                 if (!string.IsNullOrEmpty(tagId))
                 {
@@ -838,13 +838,13 @@ namespace FenveTor.AssetManagement.Models
                 }
 
                 // Trigger the new document wizard.
-                using (FenveTor.IxvoRa.Meridian.Client.BCObjectExtender extender = new FenveTor.IxvoRa.Meridian.Client.BCObjectExtender(newTagDocument, services, hostWindow))
+                using (FenveTor.InnoCielo.Meridian.Client.BCObjectExtender extender = new FenveTor.InnoCielo.Meridian.Client.BCObjectExtender(newTagDocument, services, hostWindow))
                 {
                     try
                     {
                         newDocFlags = extender.RunNewWizard(documentName, folder, newDocFlags);
                     }
-                    catch (FenveTor.IxvoRa.Meridian.MeridianException)
+                    catch (FenveTor.InnoCielo.Meridian.MeridianException)
                     {
                         throw;
                     }
@@ -857,7 +857,7 @@ namespace FenveTor.AssetManagement.Models
                     // be a working copy rather than an error.
                     FenveTor.AssetManagement.Models.Utilities.SubmitWorkingCopy(newTagDocument, string.Empty);
                 }
-                catch (FenveTor.IxvoRa.Meridian.MeridianException)
+                catch (FenveTor.InnoCielo.Meridian.MeridianException)
                 {
                     // The new document is NOT considered a failure, it's just NOT published.
                     // In case of a faultless return of CreateNewTagDocument the UI will switch to browsing mode and show the new document selected and activated. Depending on the workflow settings the new document will not be published on execution of the new document wizard.
@@ -872,7 +872,7 @@ namespace FenveTor.AssetManagement.Models
                     // must not hide the original exception.
                     folder.DeleteFSObjectWithID(newTagDocument.ID);
                 }
-                catch (FenveTor.IxvoRa.Meridian.MeridianException)
+                catch (FenveTor.InnoCielo.Meridian.MeridianException)
                 {
                     // Ignore delete failure
                 }

@@ -119,7 +119,7 @@ namespace FenveTor.InnoCielo.Meridian
   }
 
   /// <summary>A folder or a document. Path is built from the parent chain.</summary>
-  public class VaultObject
+  public partial class VaultObject
   {
     [XmlAttribute] public string Id;
     [XmlAttribute] public string Name;
@@ -143,7 +143,7 @@ namespace FenveTor.InnoCielo.Meridian
     }
   }
 
-  public class VaultReference
+  public partial class VaultReference
   {
     [XmlAttribute] public string Id;
     [XmlAttribute] public string Type;

@@ -691,7 +691,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 			if (this.initialized) return;
 
 			// Loading fills setLoadingMessages with any messages the editor reports.
-			this.setEditor.Load(ref this.setLoadingMessages);
+			this.setEditor.Load(out this.setLoadingMessages);
 			setList = ((ISetEditor<List<ApplicationLinkSet>>)this.setEditor).Set;
 			if (setList == null)
 			{

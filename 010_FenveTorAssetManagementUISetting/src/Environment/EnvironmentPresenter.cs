@@ -132,7 +132,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Environment
             if (!initialized)
             {
                 RefreshCollections();
-                setEditor.Load(ref setLoadingMessages);
+                setEditor.Load(out setLoadingMessages);
                 initialized = true;
             }
         }

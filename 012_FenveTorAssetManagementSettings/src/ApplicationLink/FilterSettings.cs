@@ -1,6 +1,5 @@
 using System;
 
-using FenveTor.InnoCielo.Meridian.Configuration;
 using FenveTor.InnoCielo.Meridian;
 using System.Xml.XPath;
 using FenveTor.AssetManagement.Settings.Common;

@@ -1,7 +1,6 @@
 using System;
 using System.IO;
 
-using FenveTor.InnoCielo.Meridian.Configuration;
 using FenveTor.InnoCielo.Meridian;
 using System.Xml.XPath;
 using FenveTor.AssetManagement.Settings.Common;

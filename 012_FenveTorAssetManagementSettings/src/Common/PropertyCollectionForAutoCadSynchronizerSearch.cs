@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using FenveTor.InnoCielo.Meridian;
-using FenveTor.InnoCielo.Meridian.Configuration;
 using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.AssetManagement.Settings.Environment;
 
@@ -139,7 +138,7 @@ namespace FenveTor.AssetManagement.Settings.Common
 
                 using(var storedPropertyDefinitionCollections = environment.StoredPropertyDefCollections)
                 {
-                    int i = storedPropertyDefinitionCollections.IndexOf( CollectionId );
+                    int i = storedPropertyDefinitionCollections.IndexOf( (string)CollectionId );
                     if(i < 0)
                     {
                         stateIsValid = false;

@@ -2,11 +2,10 @@ using System;
 using System.Collections.Generic;
 using System.Xml;
 
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 
-using FenveTor.AssetManagement.Common.Logging;
 using FenveTor.AssetManagement.Settings.Common;
-using FenveTor.AssetManagement.Settings.Common.Names;
+using static FenveTor.AssetManagement.Settings.Common.Names;
 
 namespace FenveTor.AssetManagement.Settings.ApplicationLink.Implementation
 {

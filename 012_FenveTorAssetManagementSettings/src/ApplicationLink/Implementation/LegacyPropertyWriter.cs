@@ -3,11 +3,10 @@ using System.Collections.Generic;
 using System.Text;
 using System.Xml;
 
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 
-using FenveTor.AssetManagement.Common.Logging;
 using FenveTor.AssetManagement.Settings.Common;
-using FenveTor.AssetManagement.Settings.Common.Names;
+using static FenveTor.AssetManagement.Settings.Common.Names;
 
 namespace FenveTor.AssetManagement.Settings.ApplicationLink.Implementation
 {

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Settings.Common;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 using log4net;
 
 namespace FenveTor.AssetManagement.Settings.ApplicationLink.Implementation

@@ -3,7 +3,7 @@ using System.Linq;
 using System.Collections.Generic;
 using System.Xml;
 using log4net;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.AssetManagement.Settings.Common;
 using LegacyNames = FenveTor.AssetManagement.Settings.Common.Names.Legacy;
 

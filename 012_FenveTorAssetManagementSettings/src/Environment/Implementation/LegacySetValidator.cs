@@ -1,6 +1,6 @@
 using System;
 using System.Collections.Generic;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.AssetManagement.Settings.Common;
 
 namespace FenveTor.AssetManagement.Settings.Environment.Implementation

@@ -1,0 +1,12 @@
+// Stand-in for the host API (not the real product): comparison of a search query's property filter.
+namespace FenveTor.InnoCielo.Meridian.Server
+{
+  public enum OperatorKind
+  {
+    Equal,
+    OpEqual = Equal,
+    opEqual = Equal,
+    OperatorEquals = Equal,
+    opNotEqual,
+  }
+}

@@ -1,0 +1,8 @@
+// Stand-in for the host API (not the real product): how a property definition takes effect.
+namespace FenveTor.InnoCielo.Meridian.Server
+{
+  public enum PropertyEffectivityKind
+  {
+    Constant,
+  }
+}

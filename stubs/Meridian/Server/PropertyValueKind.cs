@@ -1,0 +1,19 @@
+// Stand-in for the host API (not the real product): the kinds of property values.
+namespace FenveTor.InnoCielo.Meridian.Server
+{
+  [System.Flags]
+  public enum PropertyValueKind
+  {
+    String = 0,
+    bmPropValInteger = 1,
+    bmPropValLong = 2,
+    bmPropValLongLong = 3,
+    bmPropValFloat = 4,
+    bmPropValDouble = 5,
+    bmPropValCurrency = 6,
+    bmPropValDate = 7,
+    DateTime = bmPropValDate,
+    bmPropValBool = 8,
+    List = 0x100,
+  }
+}
