@@ -1,8 +1,6 @@
 // Stand-in for the host API (not the real product): a document's workflow. The stand-in's one
 // workflow takes a new document (state 0) to released, and a released one to retired; it has no
 // workflow definitions with transitions of their own.
-using System.Collections.Generic;
-
 namespace FenveTor.InnoCielo.Meridian.Server
 {
   public partial class BCDocumentWorkflow
@@ -39,22 +37,5 @@ namespace FenveTor.InnoCielo.Meridian.Server
     {
       document.Data.WorkflowState = (int)transition.TargetState.State;
     }
-  }
-
-  public partial class BCWorkflowDef
-  {
-    public List<BCWorkflowTransition> WorkflowTransitions { get; } = new List<BCWorkflowTransition>();
-  }
-
-  public partial class BCWorkflowTransition
-  {
-    public BCWorkflowState SourceState { get; set; }
-    public BCWorkflowState TargetState { get; set; }
-  }
-
-  public partial class BCWorkflowState
-  {
-    public WorkflowStateKind Type { get; set; }
-    internal DocumentWorkflowFlags State { get; set; }
   }
 }

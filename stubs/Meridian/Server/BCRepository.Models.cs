@@ -70,6 +70,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
       return Vault.Folders.Concat(Vault.Documents).Any(o => string.Equals(new BCFolder(this, o).Path, path, StringComparison.OrdinalIgnoreCase));
     }
 
+    /// <summary>Whether the user holds the privilege; the stand-in's privileges are vault-wide.</summary>
     public bool HasPrivilege(string user, string objectId, string privilege)
     {
       var account = Vault.Users.FirstOrDefault(u => string.Equals(u.Name, user, StringComparison.OrdinalIgnoreCase));

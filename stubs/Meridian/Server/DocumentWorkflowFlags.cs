@@ -11,9 +11,4 @@ namespace FenveTor.InnoCielo.Meridian.Server
     dwfPausedInError = 16,
     dwfRetired = 32,
   }
-
-  public static class Status
-  {
-    public const DocumentWorkflowFlags Obsolete = DocumentWorkflowFlags.dwfRetired;
-  }
 }

@@ -6,10 +6,4 @@ namespace FenveTor.InnoCielo.Meridian.Server
     skDefault,
     sbByNameAsc,
   }
-
-  public static class PropConstants
-  {
-    /// <summary>No sort order: the vault's own order.</summary>
-    public const SortKind NoIndexNoSortCondition = SortKind.skDefault;
-  }
 }
