@@ -314,7 +314,7 @@ namespace Inventor
         {
             // Dispose runs the finalizer logic directly, then suppresses it so the cleanup does
             // not run a second time from the finalizer thread.
-            Finalize();
+            // Finalize cannot be called directly in C#; this class declares no finalizer, so there is nothing to run.
             System.GC.SuppressFinalize(this);
         }
 

@@ -1166,7 +1166,7 @@ namespace Inventor
 		/// </summary>
 		public void Dispose()
 		{
-			Finalize();
+			// Finalize cannot be called directly in C#; this class declares no finalizer, so there is nothing to run.
 			System.GC.SuppressFinalize(this);
 
 		}
