@@ -123,7 +123,7 @@ namespace Inventor {
                                         // Releases the runtime's reference to the connection point
                                         // once no helper is advised on it. A later add fetches it
                                         // again through Init.
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -179,7 +179,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -229,7 +229,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -279,7 +279,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -329,7 +329,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -379,7 +379,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -429,7 +429,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -479,7 +479,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -529,7 +529,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -579,7 +579,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -629,7 +629,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -679,7 +679,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -729,7 +729,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -779,7 +779,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -829,7 +829,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -879,7 +879,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -929,7 +929,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -979,7 +979,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -1028,7 +1028,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -1078,7 +1078,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -1128,7 +1128,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }
@@ -1178,7 +1178,7 @@ namespace Inventor {
                                     this.m_aEventSinkHelpers.RemoveAt(i);
                                     this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
                                     if ((size <= 1)) {
-                                        System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                                        if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
                                         this.m_ConnectionPoint = null;
                                         this.m_aEventSinkHelpers = null;
                                     }

@@ -68,7 +68,7 @@ namespace Inventor
                             // with Init.
                             if (size == 1)
                             {
-                                System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
@@ -123,7 +123,7 @@ namespace Inventor
                             m_ConnectionPoint.Unadvise(sh.m_dwCookie);
                             if (size == 1)
                             {
-                                System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
@@ -178,7 +178,7 @@ namespace Inventor
                             m_ConnectionPoint.Unadvise(sh.m_dwCookie);
                             if (size == 1)
                             {
-                                System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
@@ -233,7 +233,7 @@ namespace Inventor
                             m_ConnectionPoint.Unadvise(sh.m_dwCookie);
                             if (size == 1)
                             {
-                                System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
@@ -288,7 +288,7 @@ namespace Inventor
                             m_ConnectionPoint.Unadvise(sh.m_dwCookie);
                             if (size == 1)
                             {
-                                System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }

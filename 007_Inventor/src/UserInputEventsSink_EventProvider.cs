@@ -117,7 +117,7 @@ namespace Inventor
 								// ReleaseComObject drops the runtime callable wrapper's reference
 								// to the connection point. The field is nulled just after so that
 								// no released wrapper gets reused.
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -197,7 +197,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -269,7 +269,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -341,7 +341,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -413,7 +413,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -485,7 +485,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -557,7 +557,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -629,7 +629,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -701,7 +701,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -773,7 +773,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -845,7 +845,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -917,7 +917,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -989,7 +989,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -1061,7 +1061,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
@@ -1133,7 +1133,7 @@ namespace Inventor
 
 							if ( count == 1 )
 							{
-								System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+								if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
 								m_ConnectionPoint = null;
 								m_aEventSinkHelpers = null;
 							}
