@@ -32,6 +32,10 @@ namespace FenveTor.InnoCielo.Meridian.Server
 
     public BCAuditTrailer AuditTrail => new BCAuditTrailer(this);
 
+    BCEnvironment environment;
+
+    public BCEnvironment Environment => environment ?? (environment = new BCEnvironment(this));
+
     public BCDocument GetDocument(string id)
     {
       var obj = Vault.Documents.Find(d => d.Id == id);

@@ -1,0 +1,7 @@
+// Stand-in for the host's COM interop (not the real product): the vault as a section's host.
+namespace FenveTor.InnoCielo.Interop.AMEdm
+{
+  public interface IAMDocumentRepository
+  {
+  }
+}
