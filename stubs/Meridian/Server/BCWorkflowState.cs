@@ -3,6 +3,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
 {
   public partial class BCWorkflowState
   {
+    public string Name { get; set; }
     public WorkflowStateKind Type { get; set; }
     internal DocumentWorkflowFlags State { get; set; }
   }

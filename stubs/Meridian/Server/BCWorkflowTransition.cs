@@ -3,6 +3,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
 {
   public partial class BCWorkflowTransition
   {
+    public string Name { get; set; }
     public BCWorkflowState SourceState { get; set; }
     public BCWorkflowState TargetState { get; set; }
   }
