@@ -9,9 +9,9 @@ using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.UICommon;
 using FenveTor.AssetManagement.UI.Settings.ApplicationLink;
 using FenveTor.AssetManagement.UI.Settings.Environment;
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Extensions;
 
 namespace FenveTor.AssetManagement.UI.Settings
 {

@@ -97,7 +97,7 @@ namespace FenveTor.InnoCielo.Meridian
     [XmlElement("Privilege")] public List<string> Privileges = new List<string>();
   }
 
-  public class VaultType
+  public partial class VaultType
   {
     [XmlAttribute] public string Id;
     [XmlAttribute] public string Name;

@@ -4,8 +4,8 @@ using FenveTor.AssetManagement.Settings.ApplicationLink.Implementation;
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.UI.Settings.Common;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian.Extensions;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Server;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -850,7 +850,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 						if (id.StartsWith("_")
 							|| id.StartsWith("*")
 							|| id.StartsWith("%")) continue;
-						PropertyDefs.Add(new MeridianObjectIdDisplayableItem<MeridianPropertyId>(prop.FullName, prop.DisplayName));
+						PropertyDefs.Add(new MeridianObjectIdDisplayableItem<MeridianPropertyId>((MeridianPropertyId)prop.FullName, prop.DisplayName));
 					}
 				}
 			}
@@ -874,7 +874,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 						if (id.StartsWith("_")
 							|| id.StartsWith("*")
 							|| id.StartsWith("%")) continue;
-						DocumentTypes.Add(new MeridianObjectIdDisplayableItem<MeridianDocumentTypeId>(id, docType.DisplayName));
+						DocumentTypes.Add(new MeridianObjectIdDisplayableItem<MeridianDocumentTypeId>((MeridianDocumentTypeId)id, docType.DisplayName));
 					}
 				}
 			}
@@ -895,7 +895,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 
 						// For reference types the display name is used as the id and the internal
 						// name as the description.
-						ReferenceTypes.Add(new MeridianObjectIdDisplayableItem<MeridianReferenceTypeDisplayId>(docRefType.DisplayName, docRefType.Name));
+						ReferenceTypes.Add(new MeridianObjectIdDisplayableItem<MeridianReferenceTypeDisplayId>((MeridianReferenceTypeDisplayId)docRefType.DisplayName, docRefType.Name));
 					}
 				}
 			}

@@ -393,14 +393,14 @@ namespace FenveTor.AssetManagement.UI.Settings.Common
         /// <exception cref="System.ArgumentNullException"></exception>
         public MeridianObjectIdDisplayableItem(IdT id, string description)
         {
-            // String.IsNullOrEmpty takes the id through its conversion to string. A null id, or
+            // MeridianObjectId.IsNullOrEmpty takes the id through its conversion to string. A null id, or
             // one whose string form is empty, throws.
-            if (String.IsNullOrEmpty(id))
+            if (MeridianObjectId.IsNullOrEmpty(id))
             {
                 throw new ArgumentNullException("id", "MeridianObjectID is required.");
             }
             this.Id = id;
-            this.State = id == null || String.IsNullOrEmpty(id) ? DisplayableItemState.Empty : DisplayableItemState.Normal;
+            this.State = id == null || MeridianObjectId.IsNullOrEmpty(id) ? DisplayableItemState.Empty : DisplayableItemState.Normal;
             // A null description is stored as an empty string. Text below still uses the
             // description as given.
             this.Description = String.IsNullOrEmpty(description) ? String.Empty : description;

@@ -1,4 +1,4 @@
-using FenveTor.IxvoRa.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Extensions;
 
 namespace FenveTor.AssetManagement.UI.Settings.Common
 {

@@ -4,26 +4,24 @@ using System.Windows.Forms;
 
 using FenveTor.AssetManagement.Settings.Common;
 
-using FenveTor.AssetManagement.Settings.Common.Paths;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.Settings.Environment.Implementation;
 
 using FenveTor.AssetManagement.UI.Settings.Common;
-using FenveTor.IxvoRa.Meridian.Extensions;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Server;
 
-using FenveTor.AssetManagement.UI.Settings.UIExtensions.Assign;
 using FenveTor.AssetManagement.UI.WhereUsed;
 using FenveTor.AssetManagement.UI.Tags;
 using FenveTor.AssetManagement.UI.Tags4Tag;
 
 namespace FenveTor.AssetManagement.UI.Settings.Environment
 {
-    class EnvironmentPresenter : IEnvironmentPresenter
+    class EnvironmentPresenter : IEnvironmentPresenter, IEnvironmentFormPresenter
     {
         #region Construction/destruction
 
-        private FenveTor.IxvoRa.Meridian.Extensions.IBCExtensionHost host;
+        private FenveTor.InnoCielo.Meridian.Extensions.IBCExtensionHost host;
 
         private IEnvironmentSetEditor setEditor;
 
@@ -593,7 +591,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Environment
             }
             else
             {
-                defaultNavigationViewItem = new MeridianObjectIdDisplayableItem<MeridianNavigationViewDisplayId>(defaultNavigationViewId, defaultNavigationViewId);
+                defaultNavigationViewItem = new MeridianObjectIdDisplayableItem<MeridianNavigationViewDisplayId>(defaultNavigationViewId, (String)defaultNavigationViewId);
             }
             NavigationViews.Insert(0, defaultNavigationViewItem);
         }

@@ -366,11 +366,11 @@ namespace FenveTor.AssetManagement.UI.Settings.Environment
             this.Controls.Add(this.groupBox5);
             this.Name = "GeneralSettingsForm";
             this.ReadOnlyChanged += new System.EventHandler(this.SettingsForm_ReadOnlyChanged);
-            this.DataValidating += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.PageDataValidateEventArgs>(this.GeneralSettingsForm_DataValidating);
+            this.DataValidating += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.PageDataValidateEventArgs>(this.GeneralSettingsForm_DataValidating);
             this.DataValidated += new System.EventHandler(this.GeneralSettingsForm_DataValidated);
-            this.DataInitialize += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.InitializeEventArgs>(this.GeneralSettingsForm_DataInitialize);
+            this.DataInitialize += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.InitializeEventArgs>(this.GeneralSettingsForm_DataInitialize);
             this.DataRelease += new System.EventHandler(this.GeneralSettingsForm_DataRelease);
-            this.Shown += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.PageShowEventArgs>(this.GeneralSettingsForm_Shown);
+            this.Shown += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.PageShowEventArgs>(this.GeneralSettingsForm_Shown);
             this.groupBox1.ResumeLayout(false);
             this.groupBox1.PerformLayout();
             this.groupBox2.ResumeLayout(false);

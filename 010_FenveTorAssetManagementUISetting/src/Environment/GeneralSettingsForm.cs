@@ -4,9 +4,9 @@ using System.Windows.Forms;
 
 using log4net;
 
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Server;
 
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.UI.Settings.Common;

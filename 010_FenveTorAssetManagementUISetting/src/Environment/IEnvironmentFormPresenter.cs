@@ -1,7 +1,7 @@
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.UI.Settings.Common;
-using FenveTor.IxvoRa.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Extensions;
 using System;
 using System.Windows.Forms;
 

@@ -92,11 +92,11 @@ namespace FenveTor.AssetManagement.UI.Settings.Environment
             this.Controls.Add(this.labViewDocuments);
             this.Name = "UserInterfaceForm";
             this.ReadOnlyChanged += new System.EventHandler(this.UserInterfaceForm_ReadOnlyChanged);
-            this.DataValidating += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.PageDataValidateEventArgs>(this.UserInterfaceForm_DataValidating);
+            this.DataValidating += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.PageDataValidateEventArgs>(this.UserInterfaceForm_DataValidating);
             this.DataValidated += new System.EventHandler(this.UserInterfaceForm_DataValidated);
-            this.DataInitialize += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.InitializeEventArgs>(this.UserInterfaceForm_DataInitialize);
+            this.DataInitialize += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.InitializeEventArgs>(this.UserInterfaceForm_DataInitialize);
             this.DataRelease += new System.EventHandler(this.UserInterfaceForm_DataRelease);
-            this.Shown += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.PageShowEventArgs>(this.UserInterfaceForm_Shown);
+            this.Shown += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.PageShowEventArgs>(this.UserInterfaceForm_Shown);
             this.ResumeLayout(false);
 
         }

@@ -7,7 +7,7 @@ using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.UI.Settings.Common;
-using FenveTor.IxvoRa.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Design;
 
 namespace FenveTor.AssetManagement.UI.Settings.Environment
 {

@@ -4,11 +4,12 @@ using FenveTor.AssetManagement.UI.Settings;
 using FenveTor.AssetManagement.UI.Tags;
 using FenveTor.AssetManagement.UI.Tags4Tag;
 using FenveTor.AssetManagement.UI.WhereUsed;
-using AMOm = FenveTor.IxvoRa.Interop.AMOm;
-using Meridian = FenveTor.IxvoRa.Meridian;
+using Meridian = FenveTor.InnoCielo.Meridian;
 
 namespace FenveTor.AssetManagement.UI
 {
+    using AMOm = FenveTor.InnoCielo.Interop.AMOm;
+
     /// <summary>
     /// COM entry point that handles the five sub-components as one unit. It registers, unregisters
     /// and reports them together, always in array order.
