@@ -191,7 +191,7 @@ Public Class AllalioEventsComposer
   Private Sub AllalioEventsComposer_BeforeIncludeToBriefcase(ByVal sender As Object, ByVal e As FenveTor.InnoCielo.Meridian.Design.CancelIncludeToBriefcaseEventArgs) Handles MyBase.BeforeIncludeToBriefcase
     Dim ALLALIOBriefcaseTag As String
     ALLALIOBriefcaseTag = ExtensionHost.ScriptObjects.Vault.Arguments("ALLALIOBriefcaseTag")
-    If Strings.Left(ALLALIOBriefcaseTag, 4).Equals("$ALLALIO") Then
+    If Strings.Left(ALLALIOBriefcaseTag, 8).Equals("$ALLALIO") Then
 
       With ExtensionHost.ScriptObjects.Vault
 
@@ -211,14 +211,14 @@ Public Class AllalioEventsComposer
           ' LOCK packages take their settings from the ALLALIOBriefcaseProp vault argument (indices 1
           ' to 3). EXPORT packages take them from briefcase properties. bTransferToDoPerson is set
           ' only for EXPORT.
-          If Strings.Left(ALLALIOBriefcaseTag, 4).Equals("$ALLALIO") AndAlso ALLALIOBriefcaseTag.Contains("LOCK") Then
+          If Strings.Left(ALLALIOBriefcaseTag, 8).Equals("$ALLALIO") AndAlso ALLALIOBriefcaseTag.Contains("LOCK") Then
             args = .Arguments("ALLALIOBriefcaseProp")
             If IsArray(args) Then
               TargetShare = args(1)
               bEnlistment = args(2)
               bTransferOwnership = args(3)
             End If
-          ElseIf Strings.Left(ALLALIOBriefcaseTag, 4).Equals("$ALLALIO") AndAlso ALLALIOBriefcaseTag.Contains("EXPORT") Then
+          ElseIf Strings.Left(ALLALIOBriefcaseTag, 8).Equals("$ALLALIO") AndAlso ALLALIOBriefcaseTag.Contains("EXPORT") Then
             TargetShare = e.Briefcase.Properties("ALLALIOTargetShare")
             bEnlistment = e.Briefcase.Properties("ALLALIOEnlistment")
             bTransferOwnership = e.Briefcase.Properties("ALLALIOTransferOwnership")
@@ -1267,17 +1267,17 @@ Public Class AllalioEventsComposer
   End Sub
 
   Private Function IsLockedInALLALIO() As Boolean
-    Return (Strings.Left(Me.ExtensionHost.ScriptObjects.Document.Properties("AMDocumentPropertySet._DOCLOCKID"), 4) = "$ALLALIO") Or _
-           (Strings.Left(Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOTempLock"), 4) = "$ALLALIO")
-    'compare on first four characters
+    Return (Strings.Left(Me.ExtensionHost.ScriptObjects.Document.Properties("AMDocumentPropertySet._DOCLOCKID"), 8) = "$ALLALIO") Or _
+           (Strings.Left(Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOTempLock"), 8) = "$ALLALIO")
+    'compare on first eight characters
   End Function
 
   Private Function IsLockedInALLALIO(ByVal ShareName As String) As Boolean
     Dim teststring As String = "$ALLALIO" & "\" & ShareName
-    ' Compares the first Len(ShareName)+5 characters, the length of "$ALLALIO\" plus the name,
-    ' ignoring case. For share "B1" the first 7 characters must be "$ALLALIO\B1".
-    Return (Strings.Left(Me.ExtensionHost.ScriptObjects.Document.Properties("AMDocumentPropertySet._DOCLOCKID"), Len(ShareName) + 5).Equals(teststring, StringComparison.InvariantCultureIgnoreCase)) Or _
-           (Strings.Left(Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOTempLock"), Len(ShareName) + 5).Equals(teststring, StringComparison.InvariantCultureIgnoreCase))
+    ' Compares the first Len(ShareName)+9 characters, the length of "$ALLALIO\" plus the name,
+    ' ignoring case. For share "B1" the first 11 characters must be "$ALLALIO\B1".
+    Return (Strings.Left(Me.ExtensionHost.ScriptObjects.Document.Properties("AMDocumentPropertySet._DOCLOCKID"), Len(ShareName) + 9).Equals(teststring, StringComparison.InvariantCultureIgnoreCase)) Or _
+           (Strings.Left(Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOTempLock"), Len(ShareName) + 9).Equals(teststring, StringComparison.InvariantCultureIgnoreCase))
   End Function
 
   Private Function LockedIn(ByVal ShareName As String) As LockedState
@@ -1287,10 +1287,10 @@ Public Class AllalioEventsComposer
     ' Custom.ALLALIOTempLock is read here only for the "$ALLALIO" prefix test. When only that property
     ' carries the prefix, no branch returns, so the function yields the enum default,
     ' SOURCE_OWNER.
-    If Strings.Left(stemplock, 4) <> "$ALLALIO" And _
-       Strings.Left(sdocauthor, 4) <> "$ALLALIO" Then
+    If Strings.Left(stemplock, 8) <> "$ALLALIO" And _
+       Strings.Left(sdocauthor, 8) <> "$ALLALIO" Then
       Return LockedState.SOURCE_OWNER
-    ElseIf Strings.Left(stemplock, 4) = "$ALLALIO" Then
+    ElseIf Strings.Left(stemplock, 8) = "$ALLALIO" Then
       ' The lock text looks like "$ALLALIO\SiteB:Transfer Pending", the format written by ForwardOwner
       ' and DoCrossSiteWorkflow. With ShareName "SiteB" this gives PENDING_TO_TARGET; with "SiteC"
       ' it gives PENDING_TO_OTHER. Both tests are case-insensitive substring searches.
@@ -1384,14 +1384,14 @@ Public Class AllalioEventsComposer
     Dim lockid As String
     doc = Me.ExtensionHost.ScriptObjects.Document
     lockid = doc.Properties("AMDocumentPropertySet._DOCLOCKID")
-    If (Strings.Left(lockid, 4) = "$ALLALIO") Then
+    If (Strings.Left(lockid, 8) = "$ALLALIO") Then
       ' Only "$ALLALIO\" is removed, so a pending lock yields "SiteB:Transfer Pending" rather than the
       ' bare share name. DOCLOCKID wins over Custom.ALLALIOTempLock. The result is "" when neither
       ' starts with "$ALLALIO".
       Return Replace(doc.Properties("AMDocumentPropertySet._DOCLOCKID"), "$ALLALIO\", "")
     End If
     lockid = doc.Properties("Custom.ALLALIOTempLock")
-    If (Strings.Left(lockid, 4) = "$ALLALIO") Then
+    If (Strings.Left(lockid, 8) = "$ALLALIO") Then
       Return Replace(doc.Properties("Custom.ALLALIOTempLock"), "$ALLALIO\", "")
     End If
     Return ""

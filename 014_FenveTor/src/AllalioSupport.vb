@@ -40,7 +40,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
 
                 retval(2) = doc.Workflow.StatusText
                 Dim locker As String = doc.LockID
-                If Not Left(locker, 5).Equals("$ALLALIO\") Then
+                If Not Left(locker, 9).Equals("$ALLALIO\") Then
                     If (Not String.IsNullOrEmpty(doc.Workflow.TodoPerson)) Then
                         retval(2) = doc.Workflow.StatusText & " by " & doc.Repository.GetFullUserName(doc.Workflow.TodoPerson, True)
                         '12.04.2013: getting email address of "ToDo" person (user)
@@ -82,7 +82,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
                     End Using
                 End Using
 
-                retval(4) = IIf(Left(locker, 5) = "$ALLALIO\", True, False)
+                retval(4) = IIf(Left(locker, 9) = "$ALLALIO\", True, False)
                 retval(5) = targetCollab2
                 '19.11.2014
                 If _2dDate > Date.FromOADate(0) Then
@@ -584,7 +584,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
     Public Function RequestOwner(ByVal DocumentID As String, ByVal RemoteShare As String, ByVal Email As String, ByVal MessageText As String, ByVal NoRefs As Boolean) As String
         Try
             Using Doc As BCDocument = Repository.GetFSObject(DocumentID)
-                If Left(Doc.LockID, 4) = "$ALLALIO" Then
+                If Left(Doc.LockID, 8) = "$ALLALIO" Then
                     Return String.Format("Document is locked in '{0}'", Replace(Doc.LockID, "$ALLALIO\", ""))
                 End If
 

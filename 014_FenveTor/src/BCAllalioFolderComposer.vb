@@ -313,7 +313,7 @@ Public Class BCAllalioFolderComposer
                         If Not String.IsNullOrEmpty(NewVaults) Then
                             Dim folderobject As BCFolder = CType(ExtensionHost.CurrentObject, BCFolder)
 
-                            Dim foldertypes As String() = GetFolderTypesForPath(ExtensionHost.Repository, folderobject.Path)
+                            Dim foldertypes As String = GetFolderTypesForPath(ExtensionHost.Repository, folderobject.Path)
 
                             'Pass the new shares to the vault procedure
                             ExtensionHost.ScriptObjects.Vault.Arguments("ALLALIONewProjectShares") = NewVaults

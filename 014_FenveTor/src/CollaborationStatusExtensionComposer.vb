@@ -349,7 +349,7 @@ Public Class CollaborationStatusExtensionComposer
     Private Sub CollaborationStatusExtensionComposer_AfterChangeDocumentType(ByVal sender As Object, ByVal e As FenveTor.InnoCielo.Meridian.Design.DocumentTypeChangeEventArgs) Handles MyBase.AfterChangeDocumentType
         Dim oldtype As String = e.Document.DocumentType.Name
         Dim newtype As String = e.DocumentType.Name
-        ChangeDocumentType(newtype, oldtype)
+        ChangeDocumentType(oldtype, newtype)
     End Sub
 
     Private Sub InitiateRemoteDelete()

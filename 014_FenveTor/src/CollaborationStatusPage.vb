@@ -449,7 +449,7 @@ Public Class CollaborationStatusPage
                 End If
                 RefreshCurrentDocument()
             Else
-                If CBool(GetDocumentProperty("ALLALIOOwnershipLocked")) Then
+                If CBool(GetDocumentProperty("Custom.ALLALIOOwnershipLocked")) Then
                     ForcedSetPropertyValue("Custom", "ALLALIOOwnershipLocked", False)
                 Else
                     MsgBox(My.Resources.ALLALIOCollaborationStatusResources.OWNERSHIP_NOT_LOCKED)
@@ -1121,22 +1121,22 @@ Public Class CollaborationStatusPage
     Private Function CalculateTimeOfRemoteCall() As Double
         Dim D0 As Double
         Dim i As Long
-        D0 = Timer
+        D0 = DateAndTime.Timer
         For i = 1 To 100
             GetRemoteDimstonString()
         Next
         ' Timer counts seconds, so this is the average in milliseconds per call. Example: 5 s over
         ' 100 calls gives 50.
-        Return (Timer - D0) / 100 * 1000
+        Return (DateAndTime.Timer - D0) / 100 * 1000
     End Function
     Private Function CalculateTimeOfLocalCall() As Double
         Dim D0 As Double
         Dim i As Long
-        D0 = Timer
+        D0 = DateAndTime.Timer
         For i = 1 To 1000
             GetLocalDimstonString()
         Next
-        Return (Timer - D0) / 1000 * 1000
+        Return (DateAndTime.Timer - D0) / 1000 * 1000
 
     End Function
 
