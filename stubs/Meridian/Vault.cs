@@ -90,7 +90,7 @@ namespace FenveTor.InnoCielo.Meridian
     }
   }
 
-  public class VaultUser
+  public partial class VaultUser
   {
     [XmlAttribute] public string Name;
     [XmlAttribute] public string FullName;
@@ -104,14 +104,14 @@ namespace FenveTor.InnoCielo.Meridian
     [XmlAttribute] public string DisplayName;
   }
 
-  public class VaultPropertySet
+  public partial class VaultPropertySet
   {
     [XmlAttribute] public string Name;
     [XmlAttribute] public string DisplayName;
     [XmlElement("PropertyDef")] public List<VaultPropertyDef> PropertyDefs = new List<VaultPropertyDef>();
   }
 
-  public class VaultPropertyDef
+  public partial class VaultPropertyDef
   {
     [XmlAttribute] public string Name;
     [XmlAttribute] public string DisplayName;
@@ -119,7 +119,7 @@ namespace FenveTor.InnoCielo.Meridian
   }
 
   /// <summary>A folder or a document. Path is built from the parent chain.</summary>
-  public class VaultObject
+  public partial class VaultObject
   {
     [XmlAttribute] public string Id;
     [XmlAttribute] public string Name;

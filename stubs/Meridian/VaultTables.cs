@@ -19,12 +19,28 @@ namespace FenveTor.InnoCielo.Meridian
     /// <summary>The vault arguments of the running session (Vault.Arguments in scripts); not saved.</summary>
     [XmlIgnore] public readonly Dictionary<string, object> Arguments = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
 
+    /// <summary>True when the vault works in isolated work areas.</summary>
+    [XmlAttribute] public bool WorkIsolationMode;
+
     /// <summary>The table; a table the vault lacks raises ArgumentException, as the host does.</summary>
     public VaultTable Table(string name)
     {
       return Tables.FirstOrDefault(t => string.Equals(t.Name, name, StringComparison.OrdinalIgnoreCase))
         ?? throw new ArgumentException("Table not found: " + name, nameof(name));
     }
+  }
+
+  public partial class VaultUser
+  {
+    [XmlAttribute] public string Email;
+  }
+
+  public partial class VaultObject
+  {
+    /// <summary>A folder that is a project (its definition's name).</summary>
+    [XmlAttribute] public string ProjectDefinition;
+
+    [XmlIgnore] public bool IsProject => !string.IsNullOrEmpty(ProjectDefinition);
   }
 
   public class VaultScriptFunction

@@ -142,7 +142,7 @@ Namespace KronoProxy
     Public Class TCustomPropertySetCustomProperty
         <XmlAttribute()> Public Property code As String
         <XmlAttribute()> Public Property type As String
-        <XmlText()> Public Property Value As String
+        <XmlText()> Public Property Value As String()
     End Class
 
     <System.SerializableAttribute(), System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://www.kronodoc.fi/ws")> _

@@ -76,7 +76,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
       this.document = document;
     }
 
-    public int VersionNr => document.Data.Version;
+    public int VersionNr { get => document.Data.Version; set => document.Data.Version = value; }
   }
 
   public partial class BCDocumentType : BCObject
@@ -114,7 +114,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     internal string SetName { get; private set; }
     public string Name => Data.Name;
     public string FullName => SetName + "." + Data.Name;
-    public string DisplayName => Data.DisplayName ?? Data.Name;
+    public string DisplayName { get => Data.DisplayName ?? Data.Name; set => Data.DisplayName = value; }
   }
 
   /// <summary>A list of API objects; disposing it disposes nothing else.</summary>

@@ -1,0 +1,93 @@
+// Stand-in for the host API (not the real product): folders and projects — subfolders, folder type, project
+// definition and the role assignments of the folder.
+using System;
+using System.Linq;
+
+namespace FenveTor.InnoCielo.Meridian.Server
+{
+  public partial class BCFolder
+  {
+    public BCFolder NewFolder(string name)
+    {
+      if (Repository.Vault.Folders.Any(f => f.Parent == ID && string.Equals(f.Name, name, StringComparison.OrdinalIgnoreCase)))
+      {
+        throw new MeridianException("The folder already exists: " + name);
+      }
+      var data = new VaultObject { Id = Repository.Vault.NewId("F"), Name = name, Parent = ID, Type = "AMFolder" };
+      Repository.Vault.Folders.Add(data);
+      return new BCFolder(Repository, data);
+    }
+
+    /// <summary>The folder's type; Nothing for a plain folder.</summary>
+    public BCFolderType FolderType => string.IsNullOrEmpty(Data.Type) || Data.Type == "AMFolder" ? null : new BCFolderType(Data.Type);
+
+    public string FolderTypeName => FolderType?.Name;
+
+    public BCEnclosure Enclosure => new BCEnclosure(Repository, Data);
+  }
+
+  public partial class BCProject
+  {
+    public BCFolderType ProjectDefinition => new BCFolderType(Data.ProjectDefinition);
+  }
+
+  public partial class BCFolderType
+  {
+    public BCFolderType(string name)
+    {
+      Name = name;
+    }
+
+    public string Name { get; private set; }
+  }
+
+  /// <summary>The roles users hold on a folder (kept as properties "Role.&lt;role&gt;" = users separated by ';').</summary>
+  public partial class BCEnclosure
+  {
+    readonly BCRepository repository;
+    readonly VaultObject data;
+
+    internal BCEnclosure(BCRepository repository, VaultObject data)
+    {
+      this.repository = repository;
+      this.data = data;
+    }
+
+    public BCCollection<BCUserRoleAssignment> Assignments =>
+      new BCCollection<BCUserRoleAssignment>(data.Properties.Where(p => p.Name.StartsWith("Role."))
+        .SelectMany(p => (p.Value ?? "").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries).Select(u => new BCUserRoleAssignment(p.Name.Substring(5), u))),
+        a => a.Name);
+  }
+
+  public partial class BCUserRoleAssignment
+  {
+    public BCUserRoleAssignment(string role, string user)
+    {
+      UserRole = new BCUserRole(role);
+      Name = user;
+    }
+
+    public BCUserRole UserRole { get; private set; }
+    public string Name { get; private set; }
+  }
+
+  public partial class BCUserRole
+  {
+    public BCUserRole(string name)
+    {
+      Name = name;
+    }
+
+    public string Name { get; private set; }
+  }
+
+  public partial class BCPropertyDef
+  {
+    /// <summary>The kind of value the property holds.</summary>
+    public PropertyValueKind Type
+    {
+      get { return Enum.TryParse(Data.Type, out PropertyValueKind kind) ? kind : PropertyValueKind.Text; }
+      set { Data.Type = value.ToString(); }
+    }
+  }
+}

@@ -1,0 +1,229 @@
+// Stand-in for the host API (not the real product): what multi-site work asks of a repository — objects by ID,
+// path or global ID, property values, transactions over the stand-in vault, users and the server clock.
+using System;
+using System.IO;
+using System.Linq;
+using System.Runtime.InteropServices;
+using System.Xml.Serialization;
+
+namespace FenveTor.InnoCielo.Meridian.Server
+{
+  public partial class BCRepository
+  {
+    string snapshot;
+
+    /// <summary>The moment of the past the vault is viewed at; Nothing for the present.</summary>
+    public DateTime? Moment { get; set; }
+
+    public DateTime ServerTime => DateTime.UtcNow;
+
+    public string DataStoreName => Vault.Name;
+
+    /// <summary>The work package the repository is opened in; the stand-in opens the master, which is Nothing.</summary>
+    public BCWorkPackage CurrentWorkPackage => null;
+
+    public bool RequireChangeThroughSubWP => false;
+
+    /// <summary>When True the host notices documents changed outside it; the stand-in keeps the flag.</summary>
+    public bool DetectChangedDocuments { get; set; } = true;
+
+    public BCEnvironment Environment => new BCEnvironment(this);
+
+    public BCAMServer AMServer => new BCAMServer(this);
+
+    /// <summary>A repository over the same vault in a transaction of its own.</summary>
+    public BCRepository Clone()
+    {
+      return new BCRepository(Vault) { snapshot = Snapshot(Vault), Moment = Moment };
+    }
+
+    public BCRepository NewTransaction() => Clone();
+
+    /// <summary>Keeps the changes: the vault file is written.</summary>
+    public void Commit()
+    {
+      snapshot = null;
+      if (Vault.FilePath != null)
+      {
+        Vault.Save();
+      }
+    }
+
+    /// <summary>Drops the changes made since the transaction began.</summary>
+    public void Rollback()
+    {
+      if (snapshot != null)
+      {
+        var old = (Vault)new XmlSerializer(typeof(Vault)).Deserialize(new StringReader(snapshot));
+        foreach (var field in typeof(Vault).GetFields().Where(f => !f.IsInitOnly && !f.IsStatic && f.Name != nameof(Vault.FilePath)))
+        {
+          field.SetValue(Vault, field.GetValue(old));
+        }
+        snapshot = null;
+      }
+    }
+
+    static string Snapshot(Vault vault)
+    {
+      var writer = new StringWriter();
+      new XmlSerializer(typeof(Vault)).Serialize(writer, vault);
+      return writer.ToString();
+    }
+
+    /// <summary>Opens the repository again, in the work package given (the stand-in has only the master).</summary>
+    public void ReOpen(bool readOnly, bool keepTransaction, string workPackageId) { }
+
+    /// <summary>The document or folder by ID or by path (\Folder\Name).</summary>
+    public BCFSObject GetFSObject(string idOrPath)
+    {
+      var data = idOrPath != null && idOrPath.StartsWith("\\") ? FindByPath(idOrPath) : Vault.FindObject(idOrPath);
+      if (data == null)
+      {
+        throw new MeridianException("Object not found: " + idOrPath, new COMException("Object not found.", -2147213106));
+      }
+      if (Vault.Documents.Contains(data))
+      {
+        return new BCDocument(this, data);
+      }
+      return data.IsProject ? new BCProject(this, data) : new BCFolder(this, data);
+    }
+
+    VaultObject FindByPath(string path)
+    {
+      return Vault.Documents.Concat(Vault.Folders).FirstOrDefault(o => string.Equals(new BCFolder(this, o).Path, path.TrimEnd('\\'), StringComparison.OrdinalIgnoreCase));
+    }
+
+    public bool FSObjectExists(string path) => FindByPath(path) != null;
+
+    public string PathToID(string path) => (FindByPath(path) ?? throw new MeridianException("Path not found: " + path)).Id;
+
+    public string GetDocumentIDWithGlobalID(string globalId)
+    {
+      var doc = Vault.Documents.FirstOrDefault(d => d.GetProperty("AMDocumentPropertySet._GlobalID") == globalId);
+      return doc?.Id ?? throw new MeridianException("Document not found: " + globalId, new COMException("Document not found.", -2147213106));
+    }
+
+    /// <summary>The work package the document is in; the master's ID is empty.</summary>
+    public string GetWorkPackageIDFromDocumentID(string documentId) => "";
+
+    public BCWorkPackage GetAnyWorkPackage(string id)
+    {
+      if (!string.IsNullOrEmpty(id))
+      {
+        throw new MeridianException("Work package not found: " + id);
+      }
+      return new BCWorkPackage(this, "", Vault.Name);
+    }
+
+    public void SavePropertyValue(BCFSObject obj, string name, object value)
+    {
+      PropertyValues.Set(Vault, obj.Data, name, value);
+    }
+
+    public object LoadPropertyValue(BCFSObject obj, string name)
+    {
+      return PropertyValues.Get(Vault, obj.Data, name);
+    }
+
+    public string GetFullUserName(string name, bool withAccount)
+    {
+      var user = Vault.Users.FirstOrDefault(u => string.Equals(u.Name, name, StringComparison.OrdinalIgnoreCase));
+      return user == null ? name : withAccount ? string.Format("{0} ({1})", user.FullName, user.Name) : user.FullName;
+    }
+
+    /// <summary>The work list (inbox) of a user, with the address it notifies.</summary>
+    public BCWorkList WorkLists(string name)
+    {
+      return new BCWorkList(Vault.Users.FirstOrDefault(u => string.Equals(u.Name, name, StringComparison.OrdinalIgnoreCase)));
+    }
+
+    public BCSearchQuery NewSearchQuery() => new BCSearchQuery();
+
+    /// <summary>The documents under the query's area whose properties match its filters (MATCHES: contains).</summary>
+    public BCSearchResults ExecuteQuery(BCSearchQuery query)
+    {
+      var found = Vault.Documents.Where(d => query.AreaPath == null || new BCDocument(this, d).Path.StartsWith(query.AreaPath.TrimEnd('\\') + "\\", StringComparison.OrdinalIgnoreCase))
+        .Where(d => query.Filters.All(f =>
+        {
+          var value = Convert.ToString(PropertyValues.Get(Vault, d, f.Property.FullName)) ?? "";
+          return f.Operator == OperatorKind.FOI_MATCHES ? value.IndexOf(Convert.ToString(f.Value), StringComparison.OrdinalIgnoreCase) >= 0
+            : string.Equals(value, Convert.ToString(f.Value), StringComparison.OrdinalIgnoreCase);
+        }));
+      return new BCSearchResults(found.Select(d => new BCDocument(this, d)));
+    }
+  }
+
+  public partial class BCSearchResults : BCCollectionBase<BCDocument>
+  {
+    public BCSearchResults(System.Collections.Generic.IEnumerable<BCDocument> items) : base(items) { }
+  }
+
+  public partial class BCWorkList
+  {
+    readonly VaultUser user;
+
+    internal BCWorkList(VaultUser user)
+    {
+      this.user = user;
+    }
+
+    public string EmailAddress => user?.Email ?? "";
+  }
+
+  /// <summary>The vault server: its user database and audit setting.</summary>
+  public partial class BCAMServer
+  {
+    readonly BCRepository repository;
+
+    internal BCAMServer(BCRepository repository)
+    {
+      this.repository = repository;
+    }
+
+    public BCUserDB UserDB => new BCUserDB(repository.Vault);
+
+    /// <summary>True when the data store writes the audit trail (vault property EnableAudit).</summary>
+    public bool EnableAudit(string dataStoreName) => string.Equals(repository.Vault.GetProperty("EnableAudit"), "True", StringComparison.OrdinalIgnoreCase);
+  }
+
+  public partial class BCUserDB : IDisposable
+  {
+    readonly Vault vault;
+
+    internal BCUserDB(Vault vault)
+    {
+      this.vault = vault;
+    }
+
+    public BCUsers Users => new BCUsers(vault);
+
+    public void Dispose() { }
+  }
+
+  public partial class BCUsers
+  {
+    readonly Vault vault;
+
+    internal BCUsers(Vault vault)
+    {
+      this.vault = vault;
+    }
+
+    public int IndexOf(string name) => vault.Users.FindIndex(u => string.Equals(u.Name, name, StringComparison.OrdinalIgnoreCase));
+
+    public BCUser this[string name] => new BCUser(vault.Users[IndexOf(name)]);
+  }
+
+  public partial class BCUser
+  {
+    readonly VaultUser data;
+
+    internal BCUser(VaultUser data)
+    {
+      this.data = data;
+    }
+
+    public string Name => data.Name;
+    public string Email => data.Email ?? "";
+  }
+}
