@@ -42,7 +42,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     }
 
     /// <summary>The workflow status (state) of the document.</summary>
-    public WorkflowStateKind Status => State == DocumentWorkflowFlags.Completed ? WorkflowStateKind.Released : WorkflowStateKind.Co;
+    public DocumentWorkflowFlags Status => State;
 
     public string StatusText => State == DocumentWorkflowFlags.Completed ? "Released" : State.ToString();
 
