@@ -123,7 +123,7 @@ namespace KronodocService
           Workspace(workspace);
           var start = FindFolder(workspace, arg("folderid")) ?? throw new ArgumentException("Folder not found: " + arg("folderid"));
           int depth;
-          response = new XElement(Kd + "Response", new XElement(Kd + "FolderTree", Node(start, int.TryParse(arg("depth"), out depth) ? depth : int.MaxValue)));
+          response = new XElement(Kd + "Response", new XElement(Kd + "FolderTree", Node(start, int.TryParse(arg("depth"), out depth) && depth >= 0 ? depth : int.MaxValue)));
           break;
         case "CheckFolderPath":
           Workspace(workspace);

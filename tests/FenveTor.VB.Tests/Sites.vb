@@ -36,6 +36,12 @@ Module Sites
             custom.PropertyDefs.Add(New VaultPropertyDef With {.Name = p.Split(":"c)(0), .Type = p.Split(":"c)(1)})
         Next
         v.PropertySets.Add(custom)
+        Dim folderSet As New VaultPropertySet With {.Name = "ALLALIOFolderPropertySet"}
+        For Each p In {"ALLALIOCollaboratingShares:String", "AllowReleaseAsMasterRevision:Boolean", "SynchronizeRoleAssignments:Boolean",
+                       "EnlistProjectSharesForProjectCopies:Boolean", "WebProject:String", "WebProjectSharename:String", "WebProjectSyncDate:DateTime"}
+            folderSet.PropertyDefs.Add(New VaultPropertyDef With {.Name = p.Split(":"c)(0), .Type = p.Split(":"c)(1)})
+        Next
+        v.PropertySets.Add(folderSet)
 
         Dim shareTable As New VaultTable("ALLALIOShares", "ShareName", "RootURL", "VaultName", "TransferAddress", "TransferComponent",
                                           "UserName", "UserPassword", "IsHub:Boolean", "Type:Integer", "GroupName")
@@ -46,6 +52,7 @@ Module Sites
             shareTable.Set(row, 2, share)
             shareTable.Set(row, 5, "admin")
             shareTable.Set(row, 6, "_secret")
+            shareTable.Set(row, 7, False)
             shareTable.Set(row, 8, 1)
         Next
         v.Tables.Add(shareTable)

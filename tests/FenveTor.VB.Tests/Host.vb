@@ -1,0 +1,28 @@
+Imports FenveTor.InnoCielo.Meridian
+Imports FenveTor.InnoCielo.Meridian.Extensions
+Imports FenveTor.InnoCielo.Meridian.Scripting
+Imports FenveTor.InnoCielo.Meridian.Server
+
+''' <summary>
+''' The host side the extensions run in: a site's repository opened with the object the user has selected.
+''' </summary>
+Module Host
+
+    Function Open(ByVal site As String, ByVal objectId As String) As ExtensionHost
+        Dim repository = BCRepository.Open(IO.Path.Combine(Sites.Folder, site & ".xml"))
+        Dim current = repository.GetFSObject(objectId)
+        Dim scripts As New BCSMetadata(New Client.BCServiceProvider(repository)) With {.CurrentObject = current}
+        Return New ExtensionHost With {.Repository = repository, .CurrentObject = current, .ScriptObjects = scripts,
+                                       .Services = New Client.BCServiceProvider(repository)}
+    End Function
+
+    ''' <summary>A free TCP port on this machine.</summary>
+    Function FreePort() As Integer
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Return port
+    End Function
+
+End Module
