@@ -143,7 +143,7 @@ namespace FenveTor.InnoCielo.Meridian
     }
   }
 
-  public class VaultReference
+  public partial class VaultReference
   {
     [XmlAttribute] public string Id;
     [XmlAttribute] public string Type;

@@ -19,9 +19,6 @@ namespace FenveTor.InnoCielo.Meridian
     /// <summary>The vault arguments of the running session (Vault.Arguments in scripts); not saved.</summary>
     [XmlIgnore] public readonly Dictionary<string, object> Arguments = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
 
-    /// <summary>True when the vault works in isolated work areas.</summary>
-    [XmlAttribute] public bool WorkIsolationMode;
-
     /// <summary>The table; a table the vault lacks raises ArgumentException, as the host does.</summary>
     public VaultTable Table(string name)
     {

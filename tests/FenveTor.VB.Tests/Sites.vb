@@ -81,7 +81,7 @@ Module Sites
         Next
 
         v.Folders.Add(New VaultObject With {.Id = "F1", .Name = "Plant"})
-        Dim doc As New VaultObject With {.Id = "D1", .Name = "P-101.dwg", .Parent = "F1", .Type = "Drawing", .Version = 3}
+        Dim doc As New VaultObject With {.Id = "D1", .Name = "P-101.dwg", .Parent = "F1", .Type = "Drawing", .Version = 3, .WorkflowState = 4}
         doc.SetProperty("AMDocumentPropertySet._GlobalID", DocGlobalID)
         doc.SetProperty("AMFSObjectPropertySet._CREATEDBY", "admin")
         doc.SetProperty("Custom.ALLALIOCollaboratingShares", collaborating)

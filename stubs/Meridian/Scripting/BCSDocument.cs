@@ -34,7 +34,7 @@ namespace FenveTor.InnoCielo.Meridian.Scripting
     public DateTime Modified => Document.Modified;
     public bool IsUnderRevision => Document.Workflow.IsUnderRevision;
     public bool IsInCurrentWA => Document.Versionable.InCurrentWorkPackage;
-    public int WorkFlowState => (int)Document.Workflow.State;
+    public int WorkFlowState => (int)Document.Workflow.Status;
     public BCSUser WorkFlowTodoPerson => new BCSUser(Repository, Document.Workflow.TodoPerson);
     public BCSUser WorkFlowManager => new BCSUser(Repository, Document.Workflow.Manager);
 

@@ -31,8 +31,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
       }
     }
 
-    public BCDocumentWorkflow Workflow => new BCDocumentWorkflow(this);
-
     public BCExtendable Extendable => new BCExtendable(Data);
 
     /// <summary>The values of a property set, to change and write back with SaveProperties.</summary>
@@ -51,26 +49,20 @@ namespace FenveTor.InnoCielo.Meridian.Server
       }
     }
 
-    /// <summary>The references of the type that go out from this document.</summary>
-    public BCCollectionBase<VaultReference> OutgoingDocRefs(BCDocRefType type)
-    {
-      return new BCCollectionBase<VaultReference>(Repository.Vault.References.Where(r => r.Source == ID && r.Type == type.Name));
-    }
+    /// <summary>The references of the type that go out from this version of the document.</summary>
+    public BCCollection<BCDocRef> OutgoingDocRefs(BCDocRefType type) => OutgoingDocRefs(type, false);
 
     public BCReadOnlyCollection<BCDocument> GetReferencedDocuments(BCDocRefType type, bool incoming, bool recursive)
     {
-      var ids = Repository.Vault.References.Where(r => r.Type == type.Name && (incoming ? r.Destination == ID : r.Source == ID))
+      var ids = Repository.Vault.References.Where(r => r.Type == type.ID && (incoming ? r.Destination == ID : r.Source == ID))
         .Select(r => incoming ? r.Source : r.Destination);
-      return new BCReadOnlyCollection<BCDocument>(ids.Select(Repository.GetDocument).Where(d => d != null), d => d.ID);
+      return new BCReadOnlyCollection<BCDocument>(ids.Select(Repository.GetDocument).Where(d => d != null).ToList(), d => new object[] { d.ID });
     }
   }
 
   public partial class BCVersionable
   {
     public int VersionCount => document.Data.Version;
-
-    /// <summary>The stand-in has only the master work package, which is always current.</summary>
-    public bool InCurrentWorkPackage => true;
 
     public BCWorkPackage CurrentWorkPackage => null;
 
@@ -120,7 +112,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
   /// <summary>The values of one property set, by property name.</summary>
   public partial class BCPropertyCollection : BCCollection<BCPropertyValue>
   {
-    public BCPropertyCollection(IEnumerable<BCPropertyValue> values, string setName) : base(values, v => v.Name)
+    public BCPropertyCollection(IEnumerable<BCPropertyValue> values, string setName) : base(values.ToList(), v => v.Name)
     {
       SetName = setName;
     }

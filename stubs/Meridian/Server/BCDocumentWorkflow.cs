@@ -1,29 +1,8 @@
-// Stand-in for the host API (not the real product): a document's workflow — its state, to-do person,
-// manager, comment and log, kept as the document's workflow properties.
-using System;
-using System.Globalization;
-
+// Stand-in for the host API (not the real product): a document's workflow. The stand-in's one
+// workflow takes a new document (state 0) to released, and a released one to retired; it has no
+// workflow definitions with transitions of their own.
 namespace FenveTor.InnoCielo.Meridian.Server
 {
-  public enum DocumentWorkflowFlags
-  {
-    DOCWF_RELEASED = 0,
-    Completed = 0,
-    DOCWF_RESTRICTED = 1,
-    UnderChange = 2,
-    Declined = 3,
-    Rejected = 4,
-    CriticalToDo = 5,
-    CriticalUpdate = 6,
-    ConfidentialCriticalToDo = 7,
-  }
-
-  public enum WorkflowStateKind
-  {
-    Released = 0,
-    Co = 1,
-  }
-
   public partial class BCDocumentWorkflow
   {
     readonly BCDocument document;
@@ -33,58 +12,30 @@ namespace FenveTor.InnoCielo.Meridian.Server
       this.document = document;
     }
 
-    VaultObject Data => document.Data;
+    public DocumentWorkflowFlags Status => (DocumentWorkflowFlags)document.Data.WorkflowState;
 
-    public DocumentWorkflowFlags State
+    public DocumentWorkflowFlags PossibleNextStates =>
+      Status == 0 ? DocumentWorkflowFlags.dwfReleased : Status == DocumentWorkflowFlags.dwfReleased ? DocumentWorkflowFlags.dwfRetired : 0;
+
+    public void ChangeState(DocumentWorkflowFlags state, string comment, string person)
     {
-      get { return (DocumentWorkflowFlags)int.Parse(Data.GetProperty("AMDocumentWorkFlowPropertySet._STATE") ?? "0", CultureInfo.InvariantCulture); }
-      set { Data.SetProperty("AMDocumentWorkFlowPropertySet._STATE", ((int)value).ToString(CultureInfo.InvariantCulture)); }
+      if ((PossibleNextStates & state) != state)
+      {
+        throw new MeridianException("The workflow cannot go to " + state + ".");
+      }
+      document.Data.WorkflowState = (int)state;
     }
 
-    /// <summary>The workflow status (state) of the document.</summary>
-    public DocumentWorkflowFlags Status => State;
+    public BCWorkflowDef WorkflowDef => new BCWorkflowDef();
 
-    public string StatusText => State == DocumentWorkflowFlags.Completed ? "Released" : State.ToString();
-
-    public bool IsUnderRevision => State != DocumentWorkflowFlags.Completed;
-
-    public string TodoPerson
+    public void RerouteToState(BCWorkflowState state)
     {
-      get { return Data.GetProperty("AMDocumentWorkFlowPropertySet._TODOPERSON") ?? ""; }
-      set { Data.SetProperty("AMDocumentWorkFlowPropertySet._TODOPERSON", value); }
+      document.Data.WorkflowState = (int)state.State;
     }
 
-    public string Manager
+    public void ExecuteTransition(BCWorkflowTransition transition)
     {
-      get { return Data.GetProperty("AMDocumentWorkFlowPropertySet._MANAGER") ?? ""; }
-      set { Data.SetProperty("AMDocumentWorkFlowPropertySet._MANAGER", value); }
-    }
-
-    public string Comment
-    {
-      get { return Data.GetProperty("AMDocumentWorkFlowPropertySet._COMMENT") ?? ""; }
-      set { Data.SetProperty("AMDocumentWorkFlowPropertySet._COMMENT", value); }
-    }
-
-    public string Log => Data.GetProperty("AMDocumentWorkFlowPropertySet._LOG") ?? "";
-
-    public void ClearLog() => Data.SetProperty("AMDocumentWorkFlowPropertySet._LOG", null);
-
-    public void AddToLog(string text) => Data.SetProperty("AMDocumentWorkFlowPropertySet._LOG", Log + text + "\r\n");
-
-    public void AddToLogWithTimeStamp(string text) => AddToLog(DateTime.Now.ToString("G", CultureInfo.InvariantCulture) + " " + text);
-
-    public void ChangeTodoPerson(string person, string comment)
-    {
-      TodoPerson = person;
-      Comment = comment;
-    }
-
-    /// <summary>Starts a new revision: the document goes under change and its version number goes up.</summary>
-    public void CreateNewRevision()
-    {
-      State = DocumentWorkflowFlags.UnderChange;
-      Data.Version++;
+      document.Data.WorkflowState = (int)transition.TargetState.State;
     }
   }
 }

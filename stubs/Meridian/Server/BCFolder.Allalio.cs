@@ -26,8 +26,11 @@ namespace FenveTor.InnoCielo.Meridian.Server
     public BCEnclosure Enclosure => new BCEnclosure(Repository, Data);
   }
 
-  public partial class BCProject
+  /// <summary>A folder that is a project, made from a project definition.</summary>
+  public partial class BCProject : BCFolder
   {
+    public BCProject(BCRepository repository, VaultObject data) : base(repository, data) { }
+
     public BCFolderType ProjectDefinition => new BCFolderType(Data.ProjectDefinition);
   }
 
@@ -79,15 +82,5 @@ namespace FenveTor.InnoCielo.Meridian.Server
     }
 
     public string Name { get; private set; }
-  }
-
-  public partial class BCPropertyDef
-  {
-    /// <summary>The kind of value the property holds.</summary>
-    public PropertyValueKind Type
-    {
-      get { return Enum.TryParse(Data.Type, out PropertyValueKind kind) ? kind : PropertyValueKind.Text; }
-      set { Data.Type = value.ToString(); }
-    }
   }
 }

@@ -1,6 +1,7 @@
 // Stand-in for the host API (not the real product): what multi-site work asks of a repository — objects by ID,
 // path or global ID, property values, transactions over the stand-in vault, users and the server clock.
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Runtime.InteropServices;
@@ -12,10 +13,8 @@ namespace FenveTor.InnoCielo.Meridian.Server
   {
     string snapshot;
 
-    /// <summary>The moment of the past the vault is viewed at; Nothing for the present.</summary>
-    public DateTime? Moment { get; set; }
-
-    public DateTime ServerTime => DateTime.UtcNow;
+    /// <summary>A transaction of its own over the same vault (Commit keeps, Rollback drops its changes).</summary>
+    public BCRepository NewTransaction() => Clone();
 
     public string DataStoreName => Vault.Name;
 
@@ -27,27 +26,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     /// <summary>When True the host notices documents changed outside it; the stand-in keeps the flag.</summary>
     public bool DetectChangedDocuments { get; set; } = true;
 
-    public BCEnvironment Environment => new BCEnvironment(this);
-
     public BCAMServer AMServer => new BCAMServer(this);
-
-    /// <summary>A repository over the same vault in a transaction of its own.</summary>
-    public BCRepository Clone()
-    {
-      return new BCRepository(Vault) { snapshot = Snapshot(Vault), Moment = Moment };
-    }
-
-    public BCRepository NewTransaction() => Clone();
-
-    /// <summary>Keeps the changes: the vault file is written.</summary>
-    public void Commit()
-    {
-      snapshot = null;
-      if (Vault.FilePath != null)
-      {
-        Vault.Save();
-      }
-    }
 
     /// <summary>Drops the changes made since the transaction began.</summary>
     public void Rollback()
@@ -73,27 +52,10 @@ namespace FenveTor.InnoCielo.Meridian.Server
     /// <summary>Opens the repository again, in the work package given (the stand-in has only the master).</summary>
     public void ReOpen(bool readOnly, bool keepTransaction, string workPackageId) { }
 
-    /// <summary>The document or folder by ID or by path (\Folder\Name).</summary>
-    public BCFSObject GetFSObject(string idOrPath)
-    {
-      var data = idOrPath != null && idOrPath.StartsWith("\\") ? FindByPath(idOrPath) : Vault.FindObject(idOrPath);
-      if (data == null)
-      {
-        throw new MeridianException("Object not found: " + idOrPath, new COMException("Object not found.", -2147213106));
-      }
-      if (Vault.Documents.Contains(data))
-      {
-        return new BCDocument(this, data);
-      }
-      return data.IsProject ? new BCProject(this, data) : new BCFolder(this, data);
-    }
-
     VaultObject FindByPath(string path)
     {
       return Vault.Documents.Concat(Vault.Folders).FirstOrDefault(o => string.Equals(new BCFolder(this, o).Path, path.TrimEnd('\\'), StringComparison.OrdinalIgnoreCase));
     }
-
-    public bool FSObjectExists(string path) => FindByPath(path) != null;
 
     public string PathToID(string path) => (FindByPath(path) ?? throw new MeridianException("Path not found: " + path)).Id;
 
@@ -115,16 +77,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
       return new BCWorkPackage(this, "", Vault.Name);
     }
 
-    public void SavePropertyValue(BCFSObject obj, string name, object value)
-    {
-      PropertyValues.Set(Vault, obj.Data, name, value);
-    }
-
-    public object LoadPropertyValue(BCFSObject obj, string name)
-    {
-      return PropertyValues.Get(Vault, obj.Data, name);
-    }
-
     public string GetFullUserName(string name, bool withAccount)
     {
       var user = Vault.Users.FirstOrDefault(u => string.Equals(u.Name, name, StringComparison.OrdinalIgnoreCase));
@@ -136,26 +88,12 @@ namespace FenveTor.InnoCielo.Meridian.Server
     {
       return new BCWorkList(Vault.Users.FirstOrDefault(u => string.Equals(u.Name, name, StringComparison.OrdinalIgnoreCase)));
     }
-
-    public BCSearchQuery NewSearchQuery() => new BCSearchQuery();
-
-    /// <summary>The documents under the query's area whose properties match its filters (MATCHES: contains).</summary>
-    public BCSearchResults ExecuteQuery(BCSearchQuery query)
-    {
-      var found = Vault.Documents.Where(d => query.AreaPath == null || new BCDocument(this, d).Path.StartsWith(query.AreaPath.TrimEnd('\\') + "\\", StringComparison.OrdinalIgnoreCase))
-        .Where(d => query.Filters.All(f =>
-        {
-          var value = Convert.ToString(PropertyValues.Get(Vault, d, f.Property.FullName)) ?? "";
-          return f.Operator == OperatorKind.FOI_MATCHES ? value.IndexOf(Convert.ToString(f.Value), StringComparison.OrdinalIgnoreCase) >= 0
-            : string.Equals(value, Convert.ToString(f.Value), StringComparison.OrdinalIgnoreCase);
-        }));
-      return new BCSearchResults(found.Select(d => new BCDocument(this, d)));
-    }
   }
 
-  public partial class BCSearchResults : BCCollectionBase<BCDocument>
+  /// <summary>The documents a search found.</summary>
+  public partial class BCSearchResults : BCReadOnlyCollection<BCDocument>
   {
-    public BCSearchResults(System.Collections.Generic.IEnumerable<BCDocument> items) : base(items) { }
+    public BCSearchResults(IEnumerable<BCDocument> items, Func<BCDocument, object[]> row) : base(items, row) { }
   }
 
   public partial class BCWorkList

@@ -1,6 +1,6 @@
 // Stand-in for the host API (not the real product): property values of vault objects, kept as text under
 // their full names (Set.Property) and handed out typed by the property's definition. A property that no
-// set defines raises ArgumentException, as the host does.
+// set defines raises ArgumentException to scripts, as the host does.
 using System;
 using System.Globalization;
 using System.Linq;
@@ -21,17 +21,16 @@ namespace FenveTor.InnoCielo.Meridian.Server
       new[] { "AMDocumentWorkFlowPropertySet._MANAGER", "String" },
       new[] { "AMDocumentWorkFlowPropertySet._COMMENT", "String" },
       new[] { "AMDocumentWorkFlowPropertySet._LOG", "Text" },
-      new[] { "AMDocumentWorkFlowPropertySet._STATE", "Integer" },
-      new[] { "AMVersionablePropertySet._VERSIONNUMBER", "Integer" },
+      new[] { "AMVersionablePropertySet._VERSIONNUMBER", "bmPropValInteger" },
     };
 
     /// <summary>The value kind of a property by its full name; ArgumentException when no set defines it.</summary>
-    public static string Kind(Vault vault, string fullName)
+    public static PropertyValueKind Kind(Vault vault, string fullName)
     {
       var builtIn = BuiltIn.FirstOrDefault(b => string.Equals(b[0], fullName, StringComparison.OrdinalIgnoreCase));
       if (builtIn != null)
       {
-        return builtIn[1];
+        return (PropertyValueKind)Enum.Parse(typeof(PropertyValueKind), builtIn[1]);
       }
       var dot = fullName.IndexOf('.');
       var set = dot < 0 ? null : vault.PropertySets.FirstOrDefault(s => string.Equals(s.Name, fullName.Substring(0, dot), StringComparison.OrdinalIgnoreCase));
@@ -40,7 +39,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
       {
         throw new ArgumentException("Property not defined: " + fullName);
       }
-      return def.Type;
+      return BCPropertyDef.KindOf(def);
     }
 
     public static object Get(Vault vault, VaultObject obj, string fullName)
@@ -66,34 +65,45 @@ namespace FenveTor.InnoCielo.Meridian.Server
       }
     }
 
-    public static object Parse(string kind, string text)
+    /// <summary>Stored text as the value of the definition's kind; Nothing for no text.</summary>
+    public static object Typed(VaultPropertyDef def, string text)
     {
-      switch (kind)
+      return text == null ? null : def == null ? text : Parse(BCPropertyDef.KindOf(def), text);
+    }
+
+    public static object Parse(PropertyValueKind kind, string text)
+    {
+      switch (kind & ~PropertyValueKind.List)
       {
-        case "Boolean": return bool.Parse(text);
-        case "DateTime":
-        case "Timestamp": return DateTime.Parse(text, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind);
-        case "Number": return double.Parse(text, CultureInfo.InvariantCulture);
-        case "Integer": return int.Parse(text, CultureInfo.InvariantCulture);
+        case PropertyValueKind.bmPropValBool: return bool.TryParse(text, out var b) ? b : (object)text;
+        case PropertyValueKind.bmPropValDate: return DateTime.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind, out var d) ? d : (object)text;
+        case PropertyValueKind.bmPropValDouble:
+        case PropertyValueKind.bmPropValFloat: return double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, out var n) ? n : (object)text;
+        case PropertyValueKind.bmPropValInteger:
+        case PropertyValueKind.bmPropValLong: return int.TryParse(text, NumberStyles.Integer, CultureInfo.InvariantCulture, out var i) ? i : (object)text;
         default: return text;
       }
     }
 
-    public static string ToText(string kind, object value)
+    public static string ToText(PropertyValueKind kind, object value)
     {
       if (value == null || value is DBNull)
       {
         return null;
       }
-      switch (kind)
+      switch (kind & ~PropertyValueKind.List)
       {
-        case "Boolean": return (value is string s ? (bool.TryParse(s, out var b) ? b : Convert.ToDouble(s, CultureInfo.InvariantCulture) != 0) : Convert.ToBoolean(value)).ToString();
-        case "DateTime":
-        case "Timestamp":
+        case PropertyValueKind.bmPropValBool:
+          return (value is string s ? (bool.TryParse(s, out var b) ? b : Convert.ToDouble(s, CultureInfo.InvariantCulture) != 0) : Convert.ToBoolean(value)).ToString();
+        case PropertyValueKind.bmPropValDate:
           var date = value is DateTime d ? d : value is string ds ? DateTime.Parse(ds, CultureInfo.InvariantCulture) : DateTime.FromOADate(Convert.ToDouble(value, CultureInfo.InvariantCulture));
           return date.ToString("o", CultureInfo.InvariantCulture);
-        case "Number": return Convert.ToDouble(value is DateTime dd ? dd.ToOADate() : value, CultureInfo.InvariantCulture).ToString("R", CultureInfo.InvariantCulture);
-        case "Integer": return Convert.ToInt32(value, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture);
+        case PropertyValueKind.bmPropValDouble:
+        case PropertyValueKind.bmPropValFloat:
+          return Convert.ToDouble(value is DateTime dd ? dd.ToOADate() : value, CultureInfo.InvariantCulture).ToString("R", CultureInfo.InvariantCulture);
+        case PropertyValueKind.bmPropValInteger:
+        case PropertyValueKind.bmPropValLong:
+          return Convert.ToInt32(value, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture);
         default: return Convert.ToString(value, CultureInfo.InvariantCulture);
       }
     }

@@ -1,0 +1,22 @@
+// Stand-in for the host API (not the real product): document workflow states; Status.Obsolete is the retired state.
+namespace FenveTor.InnoCielo.Meridian.Server
+{
+  [System.Flags]
+  public enum DocumentWorkflowFlags
+  {
+    dwfToApprove = 1,
+    dwfNotApproved = 2,
+    dwfReleased = 4,
+    dwfFinished = 8,
+    dwfPausedInError = 16,
+    dwfRetired = 32,
+    DOCWF_RELEASED = dwfReleased,
+    Completed = dwfReleased,
+    DOCWF_RESTRICTED = 64,
+    Declined = dwfNotApproved,
+    Rejected = 128,
+    CriticalToDo = 256,
+    CriticalUpdate = 512,
+    ConfidentialCriticalToDo = 1024,
+  }
+}

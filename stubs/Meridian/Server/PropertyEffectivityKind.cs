@@ -1,0 +1,12 @@
+// Stand-in for the host API (not the real product): how a property definition takes effect.
+namespace FenveTor.InnoCielo.Meridian.Server
+{
+  public enum PropertyEffectivityKind
+  {
+    Constant,
+    SingleValued = Constant,
+    Used = 1,
+    pdfInclusive = 2,
+    RuntimeOnce = 3,
+  }
+}
