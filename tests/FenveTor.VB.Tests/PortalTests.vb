@@ -72,6 +72,73 @@ Public Class PortalTests
         Assert.Equal(1, row("Active"))
     End Sub
 
+    ''' <summary>The folder as linked to workspace 12, folder 101 (Process), with the project row copied from the portal.</summary>
+    Private Sub Link()
+        For Each name In {site, portal}
+            Dim v = Vault.Load(IO.Path.Combine(Sites.Folder, name & ".xml"))
+            Dim t = v.Table("WebProjects")
+            Dim row = t.AddRow()
+            For Each cell In {"Project=Plant-12-101", "ProjectPath=\Plant", "WorkspaceID=12", "FolderID=101", "Info=Plant 12 : P12", "Active=1", "ShareName=" & site}
+                t.Set(row, t.ColumnIndex(cell.Split("="c)(0)), cell.Split("="c)(1))
+            Next
+            If name = site Then
+                Dim f = v.Folders.Single(Function(x) x.Id = "F1")
+                f.SetProperty("ALLALIOFolderPropertySet.WebProject", "Plant-12-101")
+                f.SetProperty("ALLALIOFolderPropertySet.WebProjectSharename", portal)
+                f.SetProperty("ALLALIOFolderPropertySet.ALLALIOCollaboratingShares", portal & ";" & site & ";")
+            End If
+            v.Save()
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SyncCreatesTheWorkspaceFoldersUnderTheProject()
+        Link()
+        Dim h = Host.Open(site, "F1")
+        Using d As New Dialogs
+            Dim p = Panel(h)
+            Assert.Equal("Synchronization enabled", Dialogs.Find(Of Label)(p, "lbSyncStatus").Text)
+            Dialogs.Find(Of Button)(p, "btnSyncFolderStructureFromWorkspace").PerformClick()
+            Assert.Empty(d.Messages)
+        End Using
+        Dim v = Vault.Load(IO.Path.Combine(Sites.Folder, site & ".xml"))
+        Assert.Contains(v.Folders, Function(f) f.Name = "Pumps" AndAlso f.Parent = "F1")
+        Assert.NotNull(Folder().GetProperty("ALLALIOFolderPropertySet.WebProjectSyncDate"))
+    End Sub
+
+    <Fact>
+    Public Sub DisableSyncSwitchesTheStartFolderOffAtThePortal()
+        Link()
+        Using d As New Dialogs With {.MessageAnswer = "Yes"}
+            Dialogs.Find(Of Button)(Panel(Host.Open(site, "F1")), "btnDisableEnableSync").PerformClick()
+        End Using
+        Assert.Equal(0, Sites.Rows(portal, "WebProjects").Single()("Active"))
+    End Sub
+
+    <Fact>
+    Public Sub CleanUnlinksTheFolderAndRemovesTheStartFolder()
+        Link()
+        Using d As New Dialogs With {.MessageAnswer = "Yes"}
+            Dialogs.Find(Of Button)(Panel(Host.Open(site, "F1")), "btnClean").PerformClick()
+            Assert.Single(d.Messages)
+        End Using
+        Assert.Empty(Sites.Rows(portal, "WebProjects"))
+        Assert.Equal("", If(Folder().GetProperty("ALLALIOFolderPropertySet.WebProject"), ""))
+    End Sub
+
+    <Fact>
+    Public Sub CleanIsRefusedWhileDocumentsAreSharedWithThePortal()
+        Link()
+        Dim v = Vault.Load(IO.Path.Combine(Sites.Folder, site & ".xml"))
+        v.Documents(0).SetProperty("Custom.ALLALIOCollaboratingShares", portal & ";" & site & ";")
+        v.Save()
+        Using d As New Dialogs With {.MessageAnswer = "Yes"}
+            Dialogs.Find(Of Button)(Panel(Host.Open(site, "F1")), "btnClean").PerformClick()
+            Assert.Contains("included in the project portal", d.Messages.Single())
+        End Using
+        Assert.Single(Sites.Rows(portal, "WebProjects"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         kronodoc.Dispose()
         remote.Dispose()
