@@ -1,4 +1,5 @@
 Imports FenveTor.InnoCielo.Meridian
+Imports FenveTor.InnoCielo.Meridian.Design
 Imports FenveTor.InnoCielo.Meridian.Extensions
 Imports FenveTor.InnoCielo.Meridian.Scripting
 Imports FenveTor.InnoCielo.Meridian.Server
@@ -10,10 +11,14 @@ Module Host
 
     Function Open(ByVal site As String, ByVal objectId As String) As ExtensionHost
         Dim repository = BCRepository.Open(IO.Path.Combine(Sites.Folder, site & ".xml"))
-        Dim current = repository.GetFSObject(objectId)
-        Dim scripts As New BCSMetadata(New Client.BCServiceProvider(repository)) With {.CurrentObject = current}
-        Return New ExtensionHost With {.Repository = repository, .CurrentObject = current, .ScriptObjects = scripts,
-                                       .Services = New Client.BCServiceProvider(repository)}
+        Return New ExtensionHost(repository) With {.CurrentObject = repository.GetFSObject(objectId),
+                                                   .BatchOperation = New BCSBatchOperation, .ImportDetails = New BCImportDetails}
+    End Function
+
+    ''' <summary>The composer of the extension (as the host creates it), running in the host.</summary>
+    Function Composer(ByVal sink As BCExtensionSink, ByVal h As ExtensionHost) As BCExtension
+        sink.Extension.ExtensionHost = h
+        Return sink.Extension
     End Function
 
     ''' <summary>A free TCP port on this machine.</summary>

@@ -7,12 +7,10 @@ namespace FenveTor.InnoCielo.Meridian.Scripting
 {
   public partial class BCSMetadata
   {
-    public BCSMetadata(Client.BCServiceProvider services) : this(services, null) { }
+    public BCRepository Repository => Services.Repository;
 
-    public BCRepository Repository { get; private set; }
-
-    /// <summary>The object the scripts work on (document or folder).</summary>
-    public BCFSObject CurrentObject { get; set; }
+    /// <summary>The object the scripts work on (the host's document or folder).</summary>
+    public object CurrentObject => Host?.CurrentObject;
 
     public BCSDocument Document => CurrentObject is BCDocument d ? new BCSDocument(Repository, d.ID) : null;
 

@@ -18,13 +18,6 @@ namespace FenveTor.InnoCielo.Meridian.Scripting
     WorkArea = 128,
   }
 
-  public enum SBriefcaseImportMode
-  {
-    Auto = 0,
-    Force = 1,
-    DontCheckIn = 2,
-  }
-
   public enum SDocumentWorkflowFlags
   {
     None = 0,

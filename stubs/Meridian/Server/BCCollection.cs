@@ -1,40 +1,52 @@
-// Stand-in for the host API (not the real product): a collection looked up by name, whose Add and
-// Remove change the vault.
+// Stand-in for the host API (not the real product): a list of vault objects looked up by ID or name,
+// whose Add and Remove change the vault.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 
 namespace FenveTor.InnoCielo.Meridian.Server
 {
   public partial class BCCollection<T> : BCCollectionBase<T>
   {
-    readonly Func<T, string> key;
+    readonly Func<T, string, bool> hasKey;
     readonly Action<T> added;
     readonly Action<T> removed;
 
-    public BCCollection(IEnumerable<T> items, Func<T, string> key, Action<T> added = null, Action<T> removed = null) : base(items)
+    public BCCollection(IEnumerable<T> items, Func<T, string> key, Action<T> added = null, Action<T> removed = null)
+      : this(items, (item, name) => string.Equals(key(item), name, StringComparison.OrdinalIgnoreCase), removed)
     {
-      this.key = key;
       this.added = added;
+    }
+
+    public BCCollection(IEnumerable<T> items, Func<T, string, bool> hasKey, Action<T> removed = null) : base(items)
+    {
+      this.hasKey = hasKey;
       this.removed = removed;
     }
 
-    /// <summary>The position of the item with this name (case ignored), or -1.</summary>
+    /// <summary>The position of the item with this ID or name (case ignored), or -1.</summary>
     public int IndexOf(string name)
     {
-      return Items.FindIndex(item => string.Equals(key(item), name, StringComparison.OrdinalIgnoreCase));
+      return Items.FindIndex(item => hasKey(item, name));
     }
 
     public T this[string name]
     {
       get
       {
-        var index = IndexOf(name);
-        if (index < 0)
+        T item;
+        if (!TryGetValue(name, out item))
         {
           throw new KeyNotFoundException("'" + name + "' is not in the collection.");
         }
-        return Items[index];
+        return item;
       }
+    }
+
+    public bool TryGetValue(string name, out T item)
+    {
+      item = Items.FirstOrDefault(i => hasKey(i, name));
+      return item != null;
     }
 
     public void Add(T item)
@@ -47,6 +59,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
       Items.Add(item);
     }
 
+    /// <summary>Removes the item with that ID or name from the vault.</summary>
     public void Remove(string name)
     {
       var item = this[name];

@@ -19,7 +19,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     }
 
     /// <summary>The folder's type; Nothing for a plain folder.</summary>
-    public BCFolderType FolderType => string.IsNullOrEmpty(Data.Type) || Data.Type == "AMFolder" ? null : new BCFolderType(Data.Type);
+    public BCFolderType FolderType => string.IsNullOrEmpty(Data.Type) || Data.Type == "AMFolder" ? null : new BCFolderType(Repository, Repository.Vault.FolderTypes.FirstOrDefault(t => t.Id == Data.Type || t.Name == Data.Type) ?? new VaultType { Name = Data.Type });
 
     public string FolderTypeName => FolderType?.Name;
 
@@ -31,18 +31,9 @@ namespace FenveTor.InnoCielo.Meridian.Server
   {
     public BCProject(BCRepository repository, VaultObject data) : base(repository, data) { }
 
-    public BCFolderType ProjectDefinition => new BCFolderType(Data.ProjectDefinition);
+    public BCFolderType ProjectDefinition => new BCFolderType(Repository, new VaultType { Name = Data.ProjectDefinition });
   }
 
-  public partial class BCFolderType
-  {
-    public BCFolderType(string name)
-    {
-      Name = name;
-    }
-
-    public string Name { get; private set; }
-  }
 
   /// <summary>The roles users hold on a folder (kept as properties "Role.&lt;role&gt;" = users separated by ';').</summary>
   public partial class BCEnclosure
