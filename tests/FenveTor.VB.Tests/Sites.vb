@@ -45,7 +45,7 @@ Module Sites
 
         Dim shareTable As New VaultTable("ALLALIOShares", "ShareName", "RootURL", "VaultName", "TransferAddress", "TransferComponent",
                                           "UserName", "UserPassword", "IsHub:Boolean", "Type:Integer", "GroupName")
-        For Each share In shares
+        For Each share In shares.Concat({name})
             Dim row = shareTable.AddRow()
             shareTable.Set(row, 0, share)
             shareTable.Set(row, 1, "http://127.0.0.1/" & share)
