@@ -8,11 +8,18 @@ namespace FenveTor.InnoCielo.Meridian.Server
 {
   public partial class BCDocument
   {
-    /// <summary>The document's lock (a user, a workspace or "$ALLALIO\share"); empty when unlocked.</summary>
+    /// <summary>The document's lock (a user, a workspace or "$ALLALIO\share"); empty when unlocked. The server keeps a new lock at once.</summary>
     public string LockID
     {
       get { return Data.GetProperty("AMDocumentPropertySet._DOCLOCKID") ?? ""; }
-      set { Data.SetProperty("AMDocumentPropertySet._DOCLOCKID", string.IsNullOrEmpty(value) ? null : value); }
+      set
+      {
+        Data.SetProperty("AMDocumentPropertySet._DOCLOCKID", string.IsNullOrEmpty(value) ? null : value);
+        if (Repository.Vault.FilePath != null)
+        {
+          Repository.Vault.Save();
+        }
+      }
     }
 
     public string GlobalID => PropertyValues.GlobalID(Repository.Vault, Data);
