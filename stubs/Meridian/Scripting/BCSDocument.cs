@@ -49,8 +49,16 @@ namespace FenveTor.InnoCielo.Meridian.Scripting
     public void ReassignToDoPersons(object persons, string comment = null) => Document.Workflow.ChangeTodoPerson(BCSQuery.Names(persons).FirstOrDefault(), comment);
     public void ReassignManagers(object managers, string comment = null) => Document.Workflow.Manager = BCSQuery.Names(managers).FirstOrDefault();
 
-    /// <summary>Releases the document's lock in the local workspace.</summary>
-    public void UnlockLWS() => Document.LockID = null;
+    /// <summary>Releases the document's lock in the user's local workspace (a lock held under the user's
+    /// name); other locks stay.</summary>
+    public void UnlockLWS()
+    {
+      var document = Document;
+      if (string.Equals(document.LockID, Repository.Vault.User, StringComparison.OrdinalIgnoreCase))
+      {
+        document.LockID = null;
+      }
+    }
 
     /// <summary>Drops the property values set in this session that are not applied yet; values here are applied at once.</summary>
     public void ResetPropertyValues() { }
