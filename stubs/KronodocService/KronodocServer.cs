@@ -28,7 +28,8 @@ namespace KronodocService
     public KronodocServer(string prefix, string dataFile)
     {
       this.dataFile = dataFile;
-      Data = File.Exists(dataFile) ? XElement.Load(dataFile) : Sample();
+      Data = !string.IsNullOrEmpty(dataFile) && File.Exists(dataFile) ? XElement.Load(dataFile) : Sample();
+      Save();
       listener.Prefixes.Add(prefix.EndsWith("/") ? prefix : prefix + "/");
       listener.Start();
       new Thread(Serve) { IsBackground = true }.Start();
