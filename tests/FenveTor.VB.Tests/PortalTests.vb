@@ -72,6 +72,28 @@ Public Class PortalTests
         Assert.Equal(1, row("Active"))
     End Sub
 
+    <Fact>
+    Public Sub OpexSelectionLinksTheProjectSubfolderMadeAtTheWorkspace()
+        Dim h = Host.Open(site, "F1")
+        Using d As New Dialogs
+            d.Answer(Of frmSelectKronodocWorkspaceFolder)(
+                Sub(f)
+                    Dim tree = Dialogs.Find(Of TreeView)(f, "tvFolders")
+                    Dialogs.Raise(tree, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(tree.Nodes(0), MouseButtons.Left, 1, 0, 0))
+                    Dialogs.Find(Of Button)(f, "btnShowFolderStructure").PerformClick()
+                    tree.SelectedNode = tree.Nodes(0)
+                    Dialogs.Raise(tree, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(tree.Nodes(0), MouseButtons.Left, 1, 0, 0))
+                    Dialogs.Find(Of RadioButton)(f, "rbOpex").Checked = True
+                    Dialogs.Find(Of Button)(f, "btnOK").PerformClick()
+                End Sub)
+            Dialogs.Find(Of Button)(Panel(h), "btnSelectWorkspaceFolder").PerformClick()
+            Assert.Empty(d.Messages)
+        End Using
+        Dim made = kronodoc.Data.Elements("Folder").Single(Function(x) CStr(x.Attribute("name")) = "Plant")
+        Assert.Equal("100", CStr(made.Attribute("parent")))
+        Assert.Equal("Plant-12-" & CStr(made.Attribute("id")), Folder().GetProperty("ALLALIOFolderPropertySet.WebProject"))
+    End Sub
+
     ''' <summary>The folder as linked to workspace 12, folder 101 (Process), with the project row copied from the portal.</summary>
     Private Sub Link()
         For Each name In {site, portal}
