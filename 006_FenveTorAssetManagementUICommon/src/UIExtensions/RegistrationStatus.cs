@@ -12,13 +12,28 @@ namespace FenveTor.AssetManagement.UICommon.UIExtensions
         NotRegistered,
 
         /// <summary>
+        /// The name AMMRegister uses for NotRegistered.
+        /// </summary>
+        Unregistered = NotRegistered,
+
+        /// <summary>
         /// UIExtension is partially registred to DocType.
         /// </summary>
         PartiallyRegistred,
 
         /// <summary>
+        /// The name AMMRegister uses for PartiallyRegistred.
+        /// </summary>
+        Dangling = PartiallyRegistred,
+
+        /// <summary>
         /// UIExtension is resgistred to DocType.
         /// </summary>
-        Registered
+        Registered,
+
+        /// <summary>
+        /// The name the registrars return for Registered.
+        /// </summary>
+        PluginRegistered = Registered
     }
 }
