@@ -1,21 +1,27 @@
-// Stand-in for the host API (not the real product): the script objects of the host client. The
-// extension host hands out the instance that knows it (Host) and so its current object.
+// Stand-in for the host scripting API (not the real product): evaluating the vault's server
+// scripts. The stand-in vault has no scripts, so every expression names one that does not exist.
 using System;
-using FenveTor.InnoCielo.Meridian.Client;
-using FenveTor.InnoCielo.Meridian.Extensions;
 
 namespace FenveTor.InnoCielo.Meridian.Scripting
 {
   public partial class BCSMetadata : IDisposable
   {
-    public BCSMetadata(BCServiceProvider services)
+    public BCSMetadata(Client.BCServiceProvider services, Server.BCFSObject fsObject)
     {
       Services = services;
     }
 
-    internal BCServiceProvider Services { get; private set; }
+    public BCSMetadata(Client.BCServiceProvider services) : this(services, null) { }
 
-    internal IBCExtensionHost Host { get; set; }
+    internal Client.BCServiceProvider Services { get; private set; }
+
+    /// <summary>The extension host that hands out this instance (and so its current object).</summary>
+    internal Extensions.IBCExtensionHost Host { get; set; }
+
+    public object EvaluateScriptExpression(string expression)
+    {
+      throw new MeridianException("The vault has no script '" + expression + "'.");
+    }
 
     public void Dispose() { }
   }

@@ -1,46 +1,60 @@
-// Stand-in for the host API (not the real product): a list of vault objects that can be looked up by
-// ID or name and removed from the vault.
+// Stand-in for the host API (not the real product): a collection looked up by name, whose Add and
+// Remove change the vault.
 using System;
 using System.Collections.Generic;
-using System.Linq;
 
 namespace FenveTor.InnoCielo.Meridian.Server
 {
   public partial class BCCollection<T> : BCCollectionBase<T>
   {
-    readonly Func<T, string, bool> hasKey;
-    readonly Action<T> remove;
+    readonly Func<T, string> key;
+    readonly Action<T> added;
+    readonly Action<T> removed;
 
-    public BCCollection(IEnumerable<T> items, Func<T, string, bool> hasKey, Action<T> remove = null) : base(items)
+    public BCCollection(IEnumerable<T> items, Func<T, string> key, Action<T> added = null, Action<T> removed = null) : base(items)
     {
-      this.hasKey = hasKey;
-      this.remove = remove;
+      this.key = key;
+      this.added = added;
+      this.removed = removed;
     }
 
-    public T this[string key]
+    /// <summary>The position of the item with this name (case ignored), or -1.</summary>
+    public int IndexOf(string name)
+    {
+      return Items.FindIndex(item => string.Equals(key(item), name, StringComparison.OrdinalIgnoreCase));
+    }
+
+    public T this[string name]
     {
       get
       {
-        T item;
-        if (!TryGetValue(key, out item))
+        var index = IndexOf(name);
+        if (index < 0)
         {
-          throw new KeyNotFoundException(key);
+          throw new MeridianException("'" + name + "' is not in the collection.");
         }
-        return item;
+        return Items[index];
       }
     }
 
-    public bool TryGetValue(string key, out T item)
+    public void Add(T item)
     {
-      item = Items.FirstOrDefault(i => hasKey(i, key));
-      return item != null;
+      if (added == null)
+      {
+        throw new MeridianException("The collection is read-only.");
+      }
+      added(item);
+      Items.Add(item);
     }
 
-    /// <summary>Removes the item with that ID or name from the vault.</summary>
-    public void Remove(string key)
+    public void Remove(string name)
     {
-      var item = this[key];
-      remove(item);
+      var item = this[name];
+      if (removed == null)
+      {
+        throw new MeridianException("The collection is read-only.");
+      }
+      removed(item);
       Items.Remove(item);
     }
   }

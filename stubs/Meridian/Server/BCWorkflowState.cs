@@ -5,5 +5,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
   {
     public string Name { get; set; }
     public WorkflowStateKind Type { get; set; }
+    internal DocumentWorkflowFlags State { get; set; }
   }
 }

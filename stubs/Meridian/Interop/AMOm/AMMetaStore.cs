@@ -26,7 +26,7 @@ namespace FenveTor.InnoCielo.Interop.AMOm
 
     public AMComRef StandardBehavior(string name)
     {
-      var data = new VaultUIExtension { Id = vault.NewId("UX"), Name = name };
+      var data = new VaultUIExtension { Id = name, Name = name };
       vault.UIExtensions.Add(data);
       return new AMComRef(data);
     }
