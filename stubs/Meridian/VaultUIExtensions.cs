@@ -12,7 +12,6 @@ namespace FenveTor.InnoCielo.Meridian
 
   public class VaultUIExtension
   {
-    /// <summary>The stand-in keys an extension by its name: the ID is the name.</summary>
     [XmlAttribute] public string Id;
     [XmlAttribute] public string Name;
     [XmlAttribute] public string Clsid;

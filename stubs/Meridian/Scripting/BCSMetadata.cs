@@ -1,22 +1,25 @@
-// Stand-in for the host scripting API (not the real product): evaluating the vault's server
-// scripts. The stand-in vault has no scripts, so every expression names one that does not exist.
+// Stand-in for the host scripting API (not the real product): the script objects of the host client
+// and the evaluation of the vault's server scripts. The extension host hands out the instance that
+// knows it (Host) and so its current object. The stand-in vault has no server scripts, so every
+// expression names one that does not exist.
 using System;
+using FenveTor.InnoCielo.Meridian.Client;
+using FenveTor.InnoCielo.Meridian.Extensions;
 
 namespace FenveTor.InnoCielo.Meridian.Scripting
 {
   public partial class BCSMetadata : IDisposable
   {
-    public BCSMetadata(Client.BCServiceProvider services, Server.BCFSObject fsObject)
+    public BCSMetadata(BCServiceProvider services)
     {
       Services = services;
     }
 
-    public BCSMetadata(Client.BCServiceProvider services) : this(services, null) { }
+    public BCSMetadata(BCServiceProvider services, Server.BCFSObject fsObject) : this(services) { }
 
-    internal Client.BCServiceProvider Services { get; private set; }
+    internal BCServiceProvider Services { get; private set; }
 
-    /// <summary>The extension host that hands out this instance (and so its current object).</summary>
-    internal Extensions.IBCExtensionHost Host { get; set; }
+    internal IBCExtensionHost Host { get; set; }
 
     public object EvaluateScriptExpression(string expression)
     {

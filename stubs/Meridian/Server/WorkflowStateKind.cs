@@ -3,7 +3,9 @@ namespace FenveTor.InnoCielo.Meridian.Server
 {
   public enum WorkflowStateKind
   {
-    wskNormal,
-    wskSuccessful,
+    wskNormal = 0,
+    Normal = wskNormal,
+    wskSuccessful = 1,
+    Co = 2,
   }
 }
