@@ -18,7 +18,7 @@ namespace FenveTor.AssetManagement.UICommon
     /// Lists the current document's incoming and outgoing references in one table. Each row is
     /// tagged with its direction, and the set pointing the wrong way is flagged.
     /// </summary>
-    public abstract class AbstractReferencedDocumentListPresenter : IAsyncDocumentSetPresenter
+    public abstract class AbstractReferencedDocumentListPresenter : IAsyncDocumentSetPresenter, IDisposable
     {
         #region [ Internals ]
         #region [ Constants ]

@@ -1,8 +1,8 @@
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Server;
-using FenveTor.IxvoRa.Interop.AMOm;
-using FenveTor.IxvoRa.Interop.AMEdm;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Server;
+using FenveTor.InnoCielo.Interop.AMOm;
+using FenveTor.InnoCielo.Interop.AMEdm;
 using System;
 using System.Collections.Generic;
 using System.Reflection;

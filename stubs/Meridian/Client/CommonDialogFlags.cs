@@ -5,9 +5,11 @@ namespace FenveTor.InnoCielo.Meridian.Client
   public enum CommonDialogFlags
   {
     bmCDF_ReadOnly = 1,
+    ReadOnly = bmCDF_ReadOnly,
     bmCDF_MustBeApprovedByAccessControls = 2,
     bmCDF_MustBeApprovedByEditControl = 4,
     NoCategory = 8,
     NoRevision = 16,
+    ModeSheetParent = 32,
   }
 }

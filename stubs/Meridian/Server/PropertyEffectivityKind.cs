@@ -4,5 +4,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
   public enum PropertyEffectivityKind
   {
     Constant,
+    ObjectProperty,
   }
 }

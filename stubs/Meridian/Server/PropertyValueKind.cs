@@ -5,6 +5,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
   public enum PropertyValueKind
   {
     String = 0,
+    Text = String,
     bmPropValInteger = 1,
     bmPropValLong = 2,
     bmPropValLongLong = 3,
