@@ -118,7 +118,7 @@ Public Class EventTests
                                                v.Folders(0).SetProperty("ALLALIOFolderPropertySet.EnlistProjectSharesForProjectCopies", "True")
                                            End Sub)
         Dim h = Host.Open("S7q", "D1")
-        h.Client.ImportType = SImportFlags.Document
+        h.ImportType = SImportFlags.Document
         Dim composer = Host.Composer(New AllalioEvents, h)
         composer.RaiseDataInitialize(New InitializeEventArgs With {.Host = h})
         composer.RaiseEvent("AfterWizard", New CurrentObjectEventArgs With {.CurrentObject = h.CurrentObject})

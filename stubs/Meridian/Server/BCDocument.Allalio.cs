@@ -29,15 +29,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
       get { return (DateTime?)PropertyValues.Get(Repository.Vault, Data, "AMFSObjectPropertySet._MODIFIED") ?? DateTime.MinValue; }
     }
 
-    public BCDocumentType DocumentType
-    {
-      get
-      {
-        var type = Repository.Vault.DocumentTypes.FirstOrDefault(t => t.Name == Data.Type || t.Id == Data.Type) ?? new VaultType { Name = Data.Type };
-        return new BCDocumentType(Repository, type);
-      }
-    }
-
     public BCExtendable Extendable => new BCExtendable(Data);
 
     /// <summary>The values of a property set, to change and write back with SaveProperties.</summary>

@@ -49,15 +49,15 @@ namespace FenveTor.InnoCielo.Meridian.Server
 
     public BCCollection<BCUserRoleAssignment> Assignments =>
       new BCCollection<BCUserRoleAssignment>(data.Properties.Where(p => p.Name.StartsWith("Role."))
-        .SelectMany(p => (p.Value ?? "").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries).Select(u => new BCUserRoleAssignment(p.Name.Substring(5), u))),
+        .SelectMany(p => (p.Value ?? "").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries).Select(u => new BCUserRoleAssignment(repository, p.Name.Substring(5), u))),
         a => a.Name);
   }
 
   public partial class BCUserRoleAssignment
   {
-    public BCUserRoleAssignment(string role, string user)
+    public BCUserRoleAssignment(BCRepository repository, string role, string user)
     {
-      UserRole = new BCUserRole(role);
+      UserRole = new BCUserRole(repository, repository.Vault.Roles.FirstOrDefault(r => r.Name == role) ?? new VaultRole { Name = role });
       Name = user;
     }
 
@@ -65,13 +65,4 @@ namespace FenveTor.InnoCielo.Meridian.Server
     public string Name { get; private set; }
   }
 
-  public partial class BCUserRole
-  {
-    public BCUserRole(string name)
-    {
-      Name = name;
-    }
-
-    public string Name { get; private set; }
-  }
 }

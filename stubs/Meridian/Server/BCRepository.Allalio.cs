@@ -26,7 +26,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     /// <summary>When True the host notices documents changed outside it; the stand-in keeps the flag.</summary>
     public bool DetectChangedDocuments { get; set; } = true;
 
-    public BCAMServer AMServer => new BCAMServer(this);
+    BCServer server;
 
     /// <summary>Drops the changes made since the transaction began.</summary>
     public void Rollback()
@@ -109,19 +109,14 @@ namespace FenveTor.InnoCielo.Meridian.Server
   }
 
   /// <summary>The vault server: its user database and audit setting.</summary>
-  public partial class BCAMServer
+  public partial class BCServer
   {
-    readonly BCRepository repository;
+    internal BCRepository Repository { get; set; }
 
-    internal BCAMServer(BCRepository repository)
-    {
-      this.repository = repository;
-    }
-
-    public BCUserDB UserDB => new BCUserDB(repository.Vault);
+    public BCUserDB UserDB => new BCUserDB(Repository.Vault);
 
     /// <summary>True when the data store writes the audit trail (vault property EnableAudit).</summary>
-    public bool EnableAudit(string dataStoreName) => string.Equals(repository.Vault.GetProperty("EnableAudit"), "True", StringComparison.OrdinalIgnoreCase);
+    public bool EnableAudit(string dataStoreName) => string.Equals(Repository.Vault.GetProperty("EnableAudit"), "True", StringComparison.OrdinalIgnoreCase);
   }
 
   public partial class BCUserDB : IDisposable

@@ -4,8 +4,9 @@ namespace FenveTor.InnoCielo.Meridian.Server
   public enum PropertyEffectivityKind
   {
     Constant,
+    ObjectProperty,
     SingleValued = Constant,
-    Used = 1,
+    Used = ObjectProperty,
     pdfInclusive = 2,
     RuntimeOnce = 3,
   }

@@ -5,6 +5,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
   public enum PropertyValueKind
   {
     String = 0,
+    Text = String,
     bmPropValInteger = 1,
     bmPropValLong = 2,
     bmPropValLongLong = 3,
@@ -16,7 +17,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
     bmPropValBool = 8,
     Boolean = bmPropValBool,
     Number = bmPropValDouble,
-    Text = String,
     Timestamp = DateTime,
     ListString = List | String,
     List = 0x100,
