@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 Imports FenveTor.InnoCielo.Meridian.Extensions
 
-<ComVisible(False)>
+<ComVisible(True)>
 <ClassInterface(ClassInterfaceType.None)>
 <Guid("0e5d30d3-04f3-4d20-bc63-bc032b0fc31f")>
 Public Class ProjectPortalExtension

@@ -44,8 +44,16 @@ namespace MeridianClient
       }
       var type = AppDomain.CurrentDomain.GetAssemblies()
         .SelectMany(a => { try { return a.GetTypes(); } catch (ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
-        .FirstOrDefault(t => (t.FullName == className || t.Name == className) && typeof(BCExtensionSink).IsAssignableFrom(t) && Marshal.IsTypeVisibleFromCom(t));
+        .FirstOrDefault(t => (t.FullName == className || t.Name == className) && typeof(BCExtensionSink).IsAssignableFrom(t) && IsVisibleFromCom(t));
       return type ?? throw new ArgumentException("No COM-visible extension class " + className);
+    }
+
+    /// <summary>Marshal.IsTypeVisibleFromCom, which Mono lacks: a public class whose ComVisible (its own, else
+    /// its assembly's) is not false.</summary>
+    static bool IsVisibleFromCom(Type t)
+    {
+      var visible = t.GetCustomAttribute<ComVisibleAttribute>(false) ?? t.Assembly.GetCustomAttribute<ComVisibleAttribute>();
+      return t.IsPublic && (visible == null || visible.Value);
     }
 
     AMSection Section => new AMSectionClass(Repository.Vault);

@@ -76,7 +76,9 @@ namespace MeridianClient
       commandsMenu.DropDownItems.Clear();
       foreach (var command in session.Composer.Commands)
       {
-        session.Composer.RaiseCommandLoad(command);
+        // A command the extension cannot load for the current object stays hidden, as the host keeps it.
+        try { session.Composer.RaiseCommandLoad(command); }
+        catch (Exception) { command.Visible = false; }
         var item = new ToolStripMenuItem((command as BCExtensionCommand)?.Caption ?? command.Tag?.ToString())
         {
           Visible = command.Visible,
