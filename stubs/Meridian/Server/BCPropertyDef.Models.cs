@@ -12,7 +12,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
       return Enum.TryParse(data.Type, out PropertyValueKind kind) ? kind : PropertyValueKind.String;
     }
 
-    public PropertyValueKind Type => KindOf(Data);
+    public PropertyValueKind Type { get => KindOf(Data); set => Data.Type = value.ToString(); }
 
     public BCPropertySet PropertySet =>
       new BCPropertySet(Repository, Repository.PropertySets.First(s => string.Equals(s.Name, SetName, StringComparison.OrdinalIgnoreCase)));

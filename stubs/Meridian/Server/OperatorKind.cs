@@ -8,5 +8,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
     opEqual = Equal,
     OperatorEquals = Equal,
     opNotEqual,
+    FOI_MATCHES,
   }
 }

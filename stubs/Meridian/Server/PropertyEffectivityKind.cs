@@ -4,5 +4,10 @@ namespace FenveTor.InnoCielo.Meridian.Server
   public enum PropertyEffectivityKind
   {
     Constant,
+    ObjectProperty,
+    SingleValued = Constant,
+    Used = ObjectProperty,
+    pdfInclusive = 2,
+    RuntimeOnce = 3,
   }
 }

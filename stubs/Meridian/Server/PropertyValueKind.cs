@@ -5,6 +5,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
   public enum PropertyValueKind
   {
     String = 0,
+    Text = String,
     bmPropValInteger = 1,
     bmPropValLong = 2,
     bmPropValLongLong = 3,
@@ -14,6 +15,10 @@ namespace FenveTor.InnoCielo.Meridian.Server
     bmPropValDate = 7,
     DateTime = bmPropValDate,
     bmPropValBool = 8,
+    Boolean = bmPropValBool,
+    Number = bmPropValDouble,
+    Timestamp = DateTime,
+    ListString = List | String,
     List = 0x100,
   }
 }
