@@ -21,14 +21,14 @@ namespace MeridianClient
     {
       Repository = BCRepository.Open(vaultFile);
       Extension = Activator.CreateInstance(FindExtensionType(extensionClassName));
-      Composer = ((BCExtensionSink)Extension).Extension;
+      Composer = (Extension as BCExtensionSink)?.Extension;
       Host = new ExtensionHost(Repository, owner);
-      Composer.ExtensionHost = Host;
+      if (Composer != null) Composer.ExtensionHost = Host;
     }
 
     public BCRepository Repository { get; private set; }
     public ExtensionHost Host { get; private set; }
-    /// <summary>The COM-visible extension object (the sink).</summary>
+    /// <summary>The COM-visible extension object (the sink, or a registrar of other extensions such as AMMRegister).</summary>
     public object Extension { get; private set; }
     public BCExtension Composer { get; private set; }
     /// <summary>The pages shown for the current object (those whose visibility check passes).</summary>
@@ -44,7 +44,7 @@ namespace MeridianClient
       }
       var type = AppDomain.CurrentDomain.GetAssemblies()
         .SelectMany(a => { try { return a.GetTypes(); } catch (ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
-        .FirstOrDefault(t => (t.FullName == className || t.Name == className) && typeof(BCExtensionSink).IsAssignableFrom(t) && IsVisibleFromCom(t));
+        .FirstOrDefault(t => (t.FullName == className || t.Name == className) && (typeof(BCExtensionSink).IsAssignableFrom(t) || typeof(IAMRegisterBehavior2).IsAssignableFrom(t)) && IsVisibleFromCom(t));
       return type ?? throw new ArgumentException("No COM-visible extension class " + className);
     }
 
@@ -93,6 +93,10 @@ namespace MeridianClient
     public void Open(object currentObject)
     {
       Close();
+      if (Composer == null)
+      {
+        return; // a registrar of other extensions has no pages
+      }
       Host.CurrentObject = currentObject;
       Composer.RaiseDataInitialize(new InitializeEventArgs { Host = Host });
       foreach (var page in Composer.Pages)

@@ -74,7 +74,7 @@ namespace MeridianClient
     void LoadCommands()
     {
       commandsMenu.DropDownItems.Clear();
-      foreach (var command in session.Composer.Commands)
+      foreach (var command in session.Composer?.Commands ?? new System.Collections.Generic.List<BCExtensionCommandItem>())
       {
         // A command the extension cannot load for the current object stays hidden, as the host keeps it.
         try { session.Composer.RaiseCommandLoad(command); }

@@ -87,7 +87,6 @@ namespace FenveTor.Tests
     }
   }
 
-  [Collection("Settings pages")]
   public class AMMRegisterTests
   {
     static readonly string[] Five = { "GeneralSettingsUIExtension", "TagsUIExtension", "TagsSmartSearchUIExtension", "Tags4TagUIExtension", "WhereUsedUIExtension" };
@@ -122,7 +121,6 @@ namespace FenveTor.Tests
     }
   }
 
-  [Collection("Settings pages")]
   public class SettingsPageTests
   {
     static ExtensionSession Open(string file)

@@ -21,7 +21,7 @@ namespace FenveTor.InnoCielo.Meridian.Scripting
         vault.NamedProperties.RemoveAll(p => p.Name == name);
         if (value != null)
         {
-          vault.NamedProperties.Add(new VaultProperty { Name = name, Value = value.ToString() });
+          vault.NamedProperties.Add(new VaultProperty { Name = name, Value = value is byte[] ? System.Text.Encoding.Unicode.GetString((byte[])value) : value.ToString() });
         }
       }
     }

@@ -12,8 +12,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
 
   public partial class BCRepository
   {
-    public BCReadOnlyCollection<BCWorkList> WorkLists =>
-      new BCReadOnlyCollection<BCWorkList>(Vault.Users.Select(u => new BCWorkList(this, u)), w => new object[] { w.User });
+    public BCWorkLists WorkLists => new BCWorkLists(Vault.Users.Select(u => new BCWorkList(u)));
   }
 
   public partial class BCDocRefType

@@ -82,12 +82,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
       var user = Vault.Users.FirstOrDefault(u => string.Equals(u.Name, name, StringComparison.OrdinalIgnoreCase));
       return user == null ? name : withAccount ? string.Format("{0} ({1})", user.FullName, user.Name) : user.FullName;
     }
-
-    /// <summary>The work list (inbox) of a user, with the address it notifies.</summary>
-    public BCWorkList WorkLists(string name)
-    {
-      return new BCWorkList(Vault.Users.FirstOrDefault(u => string.Equals(u.Name, name, StringComparison.OrdinalIgnoreCase)));
-    }
   }
 
   /// <summary>The documents a search found.</summary>
