@@ -23,20 +23,29 @@ namespace FenveTor.Tests
     public static List<string> Answer(Action action, params Func<Form, DialogResult>[] answers)
     {
       var seen = new List<string>();
-      var handled = new HashSet<Form>();
+      Form answered = null;
       using (var timer = new Timer { Interval = 20 })
       {
         timer.Tick += (s, e) =>
         {
-          var dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible && !handled.Contains(f));
-          if (dialog == null)
+          var dialog = Application.OpenForms.Cast<Form>().LastOrDefault(f => f.Modal && f.Visible);
+          if (dialog == null || dialog == answered)
           {
+            answered = dialog;
             return;
           }
-          handled.Add(dialog);
+          answered = dialog;
           var text = dialog.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic)?.GetValue(dialog) as string;
           seen.Add(text ?? dialog.GetType().Name);
-          dialog.DialogResult = seen.Count <= answers.Length ? answers[seen.Count - 1](dialog) : DialogResult.Cancel;
+          try
+          {
+            dialog.DialogResult = seen.Count <= answers.Length ? answers[seen.Count - 1](dialog) : DialogResult.Cancel;
+          }
+          catch (Exception ex)
+          {
+            seen.Add("! " + ex.Message);
+            dialog.DialogResult = DialogResult.Cancel;
+          }
         };
         timer.Start();
         action();
@@ -63,7 +72,9 @@ namespace FenveTor.Tests
   {
     public static T Get<T>(Control page, string name) where T : Control => (T)page.Controls.Find(name, true).Single();
 
-    public static void Click(Control page, string button) => Get<Button>(page, button).PerformClick();
+    /// <summary>Raises the button's Click (PerformClick needs the page on screen).</summary>
+    public static void Click(Control page, string button) =>
+      typeof(Button).GetMethod("OnClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(Get<Button>(page, button), new object[] { EventArgs.Empty });
 
     public static string Id(object item) => item?.GetType().GetProperty("Id")?.GetValue(item)?.ToString();
 
@@ -123,7 +134,7 @@ namespace FenveTor.Tests
 
   public class SettingsPageTests
   {
-    static ExtensionSession Open(string file)
+    internal static ExtensionSession Open(string file)
     {
       var session = new ExtensionSession(file, "GeneralSettingsUIExtension");
       var m = Modal.Answer(() => session.Open(session.Repository.Environment)); Assert.True(m.Count == 0, string.Join("|", m));
@@ -207,6 +218,117 @@ namespace FenveTor.Tests
         Assert.Equal("Tag list", Pages.Id(Pages.Get<ComboBox>(page, "tagTemplateViewComboBox").SelectedItem));
         Assert.Equal("Default", Pages.Id(Pages.Get<ComboBox>(page, "documentTemplateViewComboBox").SelectedItem));
         Assert.Equal("Drawing", Pages.Id(Pages.Get<ComboBox>(page, "tagSyncReportsDocTypeComboBox").SelectedItem));
+      }
+    }
+  }
+
+  public class ConfigurationsPageTests
+  {
+    const string Db = "Host=127.0.0.1;Database=fenvetor;Username=fenvetor";
+
+    static ApplicationLinkForm Page(ExtensionSession session) => session.Pages.OfType<ApplicationLinkForm>().Single();
+
+    static ExtensionSession OpenNew()
+    {
+      var repository = ModelsVault.Create();
+      using (IEnvironmentSetEditor editor = new EnvironmentEditor(repository))
+      {
+        editor.Set = ModelsVault.Settings();
+        editor.Write(false);
+      }
+      repository.Save();
+      return SettingsPageTests.Open(repository.Path());
+    }
+
+    [Fact]
+    public void EditsConfigurationsAndSavesThemOnOk()
+    {
+      string file;
+      using (var session = OpenNew())
+      {
+        file = session.Repository.Path();
+        var page = Page(session);
+        var names = Pages.Get<ComboBox>(page, "configurationNameComboBox");
+        Assert.Equal(new object[] { "Default" }, names.Items.Cast<object>());
+        Modal.Answer(() => Pages.Click(page, "newConfigurationButton"), Modal.Fill("nameTextBox", "Temp"));
+        Modal.Answer(() => Pages.Click(page, "newConfigurationButton"), Modal.Fill("nameTextBox", "Plant"));
+        Modal.Answer(() => Pages.Click(page, "renameConfigurationButton"), Modal.Fill("nameTextBox", "PlantB"));
+        names.SelectedItem = "Temp";
+        Modal.Answer(() => Pages.Click(page, "removeConfigurationButton"), Modal.Press(DialogResult.OK));
+        names.SelectedItem = "PlantB";
+
+        Pages.Get<ComboBox>(page, "applicationNameComboBox").SelectedValue = "Maximo";
+        Pages.Get<TextBox>(page, "dbConnectionStringTextBox").Text = Db;
+        Pages.Get<TextBox>(page, "dbPasswordTextBox").Text = "fenvetor";
+        Assert.Equal(new[] { "The database connection succeeded." }, Modal.Answer(() => Pages.Click(page, "testConnectionButton")));
+        Modal.Answer(() => Pages.Click(page, "editOpenUrlButton"), f =>
+        {
+          Modal.Fill("urlTextBox", "http://srv/[TAG]?site=[SITEID]", "tagTextBox", "P-101", "siteIdTextBox", "S1")(f);
+          Assert.Equal("http://srv/P-101?site=S1", Pages.Get<TextBox>(f, "realUrlTextBox").Text);
+          return DialogResult.OK;
+        });
+        Pages.Get<TextBox>(page, "importPathTextBox").Text = @"\\files\import";
+        Pages.Set(Pages.Get<ComboBox>(page, "importDocumentTypeComboBox"), "Drawing");
+        Pages.Get<ListView>(page, "referencesListView").Items.Cast<ListViewItem>().Single(i => i.Text == "TagRef").Checked = true;
+
+        Modal.Answer(() => Pages.Click(page, "newFilterButton"), Modal.Fill("propertyComboBox", "Tags.TagId", "criteriaComboBox", "Equals", "argumentTextBox", "eqnum"));
+        Modal.Answer(() => Pages.Click(page, "newOutputDeviceButton"), Modal.Fill("deviceTextBox", "LPT1", "nameTextBox", "Plotter"));
+        Modal.Answer(() => Pages.Click(page, "newOutputDeviceButton"), Modal.Fill("deviceTextBox", "LPT2", "nameTextBox", "Printer"));
+        Modal.Answer(() => Pages.Click(page, "editOutputDeviceButton"), Modal.Fill("nameTextBox", "Laser"));
+        Pages.SelectRow(Pages.Get<DataGridView>(page, "outputDevicesGridView"), 0);
+        Modal.Answer(() => Pages.Click(page, "removeOutputDeviceButton"), Modal.Press(DialogResult.OK));
+        Modal.Answer(() => Pages.Click(page, "newOutputDriverButton"), Modal.Fill("fileExtensionsTextBox", "dwg", "programIdTextBox", "Plot.Driver"));
+        Modal.Answer(() => Pages.Click(page, "newRwoColumnButton"), Modal.Fill("nameTextBox", "wonum", "headerTextBox", "Work order", "widthTextBox", "80"));
+        Modal.Answer(() => Pages.Click(page, "newAccountMappingButton"), Modal.Fill("meridianUserComboBox", "guest", "userTextBox", "maxuser"));
+        Assert.Empty(Modal.Answer(() => Assert.True(session.Validate())));
+      }
+      using (var session = SettingsPageTests.Open(file))
+      {
+        var page = Page(session);
+        var names = Pages.Get<ComboBox>(page, "configurationNameComboBox");
+        Assert.Equal(new object[] { "Default", "PlantB" }, names.Items.Cast<object>());
+        names.SelectedItem = "PlantB";
+        Assert.Equal("Maximo", Pages.Get<ComboBox>(page, "applicationNameComboBox").SelectedValue);
+        Assert.Equal(Db, Pages.Get<TextBox>(page, "dbConnectionStringTextBox").Text);
+        Assert.Equal("http://srv/[TAG]?site=[SITEID]", Pages.Get<TextBox>(page, "connectionRootUrlTextBox").Text);
+        Assert.Equal(@"\\files\import", Pages.Get<TextBox>(page, "importPathTextBox").Text);
+        Assert.Equal("Drawing", Pages.Id(Pages.Get<ComboBox>(page, "importDocumentTypeComboBox").SelectedItem));
+        Assert.Equal(new[] { "TagRef" }, Pages.Get<ListView>(page, "referencesListView").CheckedItems.Cast<ListViewItem>().Select(i => i.Text));
+        var filter = Assert.Single((List<FilterSettings>)Pages.Get<DataGridView>(page, "filtersGridView").DataSource);
+        Assert.Equal(new[] { "Tags.TagId", "Equals", "eqnum" }, new[] { (string)filter.MeridianProperty, filter.Criteria, filter.Argument });
+        Assert.Equal("Laser", Assert.Single((List<OutputDeviceSettings>)Pages.Get<DataGridView>(page, "outputDevicesGridView").DataSource).Name);
+        Assert.Equal("Plot.Driver", Assert.Single((List<OutputDriverSettings>)Pages.Get<DataGridView>(page, "outputDriversGridView").DataSource).ProgramId);
+        Assert.Equal((ushort?)80, Assert.Single((List<RwoColumn>)Pages.Get<DataGridView>(page, "rwoColumnsGridView").DataSource).Width);
+        Assert.Equal("guest", Assert.Single((List<AccountMappingSettings>)Pages.Get<DataGridView>(page, "accountMappingsGridView").DataSource).MeridianUser);
+      }
+    }
+
+    [Fact]
+    public void TestConnectionReportsTheServersMessage()
+    {
+      using (var session = OpenNew())
+      {
+        var page = Page(session);
+        Pages.Get<TextBox>(page, "dbConnectionStringTextBox").Text = Db;
+        Pages.Get<TextBox>(page, "dbPasswordTextBox").Text = "wrong";
+        var message = Assert.Single(Modal.Answer(() => Pages.Click(page, "testConnectionButton")));
+        Assert.StartsWith("The database connection failed: ", message);
+        Assert.Contains("password authentication failed", message);
+      }
+    }
+
+    [Fact]
+    public void RefusedConfigurationNameAsksAgain()
+    {
+      using (var session = OpenNew())
+      {
+        var page = Page(session);
+        var seen = Modal.Answer(() => Pages.Click(page, "newConfigurationButton"),
+          Modal.Fill("nameTextBox", "Default"), Modal.Press(DialogResult.OK), Modal.Fill("nameTextBox", "9lives"), Modal.Press(DialogResult.OK), Modal.Press(DialogResult.Cancel));
+        Assert.Contains("A configuration named 'Default' already exists.", seen[1]);
+        Assert.Contains("The name '9lives' must start with a letter", seen[3]);
+        Assert.Equal(5, seen.Count);
+        Assert.Equal(new object[] { "Default" }, Pages.Get<ComboBox>(page, "configurationNameComboBox").Items.Cast<object>());
       }
     }
   }

@@ -553,7 +553,11 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 							// The set already carries the new name before its list item is
 							// swapped. Selecting the added item asks the presenter for a set by
 							// that name. The break still runs EndUpdate in the finally block.
+							// Mono raises SelectedIndexChanged when the selected item is removed, which would
+							// drop the renamed set; the handler is kept off for the removal.
+							this.configurationNameComboBox.SelectedIndexChanged -= this.configurationNameComboBox_SelectedValueChanged;
 							this.configurationNameComboBox.Items.RemoveAt(this.configurationNameComboBox.SelectedIndex);
+							this.configurationNameComboBox.SelectedIndexChanged += this.configurationNameComboBox_SelectedValueChanged;
 							this.configurationNameComboBox.SelectedIndex = this.configurationNameComboBox.Items.Add(dialog.NewName);
 							break;
 						}
