@@ -12,7 +12,7 @@ namespace FenveTor.AssetManagement.UI.Tags
     public interface ILinkManagerPresenter:IDisposable
     {
         IAsyncDocumentSetPresenter ReferencedDocumentSetPresenter { get; }
-        IFragmentingDocumentSetPresenter SearchResultPresenter { get; }
+        IAsyncFragmentingDocumentSetPresenter SearchResultPresenter { get; }
         /// <summary>
         /// Boolean-style row flags the view reads to enable unlinking, mark fresh links and allow
         /// linking.

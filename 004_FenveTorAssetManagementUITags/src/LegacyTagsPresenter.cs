@@ -6,9 +6,10 @@ using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.ApplicationLink;
 using FenveTor.AssetManagement.Settings.Common;
-using FenveTor.IxvoRa.Meridian.Client;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Client;
+using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.AssetManagement.UICommon;
+using Utilities = FenveTor.AssetManagement.Models.Utilities;
 
 namespace FenveTor.AssetManagement.UI.Tags
 {
@@ -38,9 +39,9 @@ namespace FenveTor.AssetManagement.UI.Tags
             get { return this.environmentSettings.tagSet == null ? null : this.environmentSettings.tagSet.templateView; }
         }
 
-        protected override MeridianNavigationViewDisplayId DefaultNavigationViewDisplayName { get { return Settings.Common.Names.Legacy.TagViewName; } }
+        protected override MeridianNavigationViewDisplayId DefaultNavigationViewDisplayName { get { return (MeridianNavigationViewDisplayId)Settings.Common.Names.Legacy.TagViewName; } }
 
-        protected override MeridianStoredPropertyCollectionId DefaultViewStoredPropertyCollectionName { get { return Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultTagView; } }
+        protected override MeridianStoredPropertyCollectionId DefaultViewStoredPropertyCollectionName { get { return (MeridianStoredPropertyCollectionId)Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultTagView; } }
 
         #region ILegacyPresenter Members
 

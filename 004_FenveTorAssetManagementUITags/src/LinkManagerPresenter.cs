@@ -5,14 +5,13 @@ using System.Linq;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.UICommon;
 using FenveTor.InnoCielo.Meridian.Server;
-using SystemFS = FenveTor.AssetManagement.Settings.Meridian.FilingStruct.System;
 using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.InnoCielo.Meridian.Client;
-using FenveTor.AssetManagement.Settings.Meridian.FilingStruct;
 using FenveTor.AssetManagement.Settings.Environment;
-using DTagDefQueries = FenveTor.AssetManagement.Models.DocumentTagDefinitionQueries;
 using System.Windows.Forms;
+using JetBrains.Annotations;
+using Utilities = FenveTor.AssetManagement.Models.Utilities;
 
 namespace FenveTor.AssetManagement.UI.Tags {
     /// <summary>
@@ -125,33 +124,33 @@ namespace FenveTor.AssetManagement.UI.Tags {
             // These columns are hidden bookkeeping for per-row checks and are not meant to be
             // shown.
             referencedUnlinkableColumn.ExtendedProperties["Hidden"] = true;
-            referencedDocumentSetPresenter.Data.Columns.Add(referencedUnlinkableColumn);
+            ((IDocumentSetPresenter)referencedDocumentSetPresenter).Data.Columns.Add(referencedUnlinkableColumn);
 
             referencedJustNowLinkedColumn.ExtendedProperties["Hidden"] = true;
-            referencedDocumentSetPresenter.Data.Columns.Add(referencedJustNowLinkedColumn);
+            ((IDocumentSetPresenter)referencedDocumentSetPresenter).Data.Columns.Add(referencedJustNowLinkedColumn);
 
             referencedPopulationCompletedColumn.ExtendedProperties["Hidden"] = true;
-            referencedDocumentSetPresenter.Data.Columns.Add(referencedPopulationCompletedColumn);
+            ((IDocumentSetPresenter)referencedDocumentSetPresenter).Data.Columns.Add(referencedPopulationCompletedColumn);
 
-            referencedDocumentSetPresenter.Data.AcceptChanges();
+            ((IDocumentSetPresenter)referencedDocumentSetPresenter).Data.AcceptChanges();
 
             // The hooks are attached before the first RefreshData so the initial rows are
             // processed too.
             referencedDocumentSetPresenter.NewRowPostProcessor = NewRowPostProcessor;
             referencedDocumentSetPresenter.DelayedRowProcessor = DelayedReferencedRowProcessor;
 
-            referencedDocumentSetPresenter.RefreshData();
+            ((IDocumentSetPresenter)referencedDocumentSetPresenter).RefreshData();
 
 
             searchResultPresenter = new LinkManagerStandaloneSearchResultPresenter(this.currentDocument.Name, this.settings, ProvideSearchParameters, 
                 this.repository, tagDocumentType, includedDocumentTypes, docRefType, true);
 
             foundLinkableColumn.ExtendedProperties["Hidden"] = true;
-            searchResultPresenter.Data.Columns.Add(foundLinkableColumn);
+            ((IDocumentSetPresenter)searchResultPresenter).Data.Columns.Add(foundLinkableColumn);
             foundPopulationCompletedColumn.ExtendedProperties["Hidden"] = true;
-            searchResultPresenter.Data.Columns.Add(foundPopulationCompletedColumn);
+            ((IDocumentSetPresenter)searchResultPresenter).Data.Columns.Add(foundPopulationCompletedColumn);
 
-            searchResultPresenter.Data.AcceptChanges();
+            ((IDocumentSetPresenter)searchResultPresenter).Data.AcceptChanges();
             searchResultPresenter.DelayedRowProcessor = DelayedFoundRowProcessor;
 
 
@@ -201,13 +200,13 @@ namespace FenveTor.AssetManagement.UI.Tags {
                     catch { }
 
                     if(referencedDocumentSetPresenter != null) {
-                        referencedDocumentSetPresenter.Dispose();
+                        ((IDisposable)referencedDocumentSetPresenter).Dispose();
                     }
                     if(searchResultPresenter != null) {
-                        searchResultPresenter.Dispose();
+                        ((IDisposable)searchResultPresenter).Dispose();
                     }
                     if(documentLinkManager != null) {
-                        documentLinkManager.Dispose();
+                        ((IDisposable)documentLinkManager).Dispose();
                     }
                     if((tagDocumentType != null) && !tagDocumentType.IsDisposed) {
                         tagDocumentType.Dispose();
@@ -239,7 +238,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
             }
         }
 
-        IFragmentingDocumentSetPresenter ILinkManagerPresenter.SearchResultPresenter {
+        IAsyncFragmentingDocumentSetPresenter ILinkManagerPresenter.SearchResultPresenter {
             get {
                 return searchResultPresenter;
             }
@@ -308,12 +307,12 @@ namespace FenveTor.AssetManagement.UI.Tags {
 
         void ILinkManagerPresenter.Link(IList<DataRow> foundRows) {
             try {
-                DataTable table = searchResultPresenter.Data;
+                DataTable table = ((IDocumentSetPresenter)searchResultPresenter).Data;
                 try {
                     // Rows that link successfully are removed from the search results and
                     // remembered as just linked. Failed rows stay and carry the error message.
                     foreach(DataRow row in foundRows) {
-                        string docId = searchResultPresenter.GetDocumentIdForRow(row);
+                        string docId = ((IDocumentSetPresenter)searchResultPresenter).GetDocumentIdForRow(row);
                         string errorMessage;
                         if(documentLinkManager.Link(docId, referencesIsIncoming, out errorMessage)) {
                             newlyLinkedDocumentIds.Add(docId);
@@ -336,7 +335,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
             }
             finally {
                 repository.Refresh();
-                referencedDocumentSetPresenter.RefreshData();
+                ((IDocumentSetPresenter)referencedDocumentSetPresenter).RefreshData();
             }
         }
 
@@ -363,7 +362,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
             var rowById = new Dictionary<string, DataRow>(importantRows.Count, StringComparer.Ordinal);
             var idToUnlinkException = new Dictionary<string, Exception>(importantRows.Count, StringComparer.Ordinal);
             foreach(DataRow row in importantRows) {
-                string docId = referencedDocumentSetPresenter.GetDocumentIdForRow(row);
+                string docId = ((IDocumentSetPresenter)referencedDocumentSetPresenter).GetDocumentIdForRow(row);
                 (("Out".Equals(row[referencedDocumentSetPresenter.ReferenceDirectionColumn].ToString(), StringComparison.Ordinal)) ? outgoingReferenceIds : incomingReferenceIds).Add(docId);
                 rowById[docId] = row;
             }
@@ -429,13 +428,13 @@ namespace FenveTor.AssetManagement.UI.Tags {
                 }
             }
             finally {                
-                DataTable table = referencedDocumentSetPresenter.Data;
+                DataTable table = ((IDocumentSetPresenter)referencedDocumentSetPresenter).Data;
                 try {
                     // RefreshData replaces the rows, so errors are set on each row as it is added
                     // back. The handler is removed afterwards so later refreshes leave rows alone.
                     DataRowChangeEventHandler handleRowChange = (sender, e) => {
                         if(e.Action == DataRowAction.Add) {
-                            string docId = referencedDocumentSetPresenter.GetDocumentIdForRow(e.Row);
+                            string docId = ((IDocumentSetPresenter)referencedDocumentSetPresenter).GetDocumentIdForRow(e.Row);
                             if(idToUnlinkException.ContainsKey(docId)) {
                                 e.Row.RowError = Common.ExceptionMessageBuilder.GetMessageWithInner(idToUnlinkException[docId]);
                             }
@@ -444,7 +443,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
 
                     table.RowChanged += handleRowChange;
                     try {
-                        referencedDocumentSetPresenter.RefreshData();
+                        ((IDocumentSetPresenter)referencedDocumentSetPresenter).RefreshData();
                     }
                     finally {
                         table.RowChanged -= handleRowChange;
@@ -466,7 +465,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
                     AssetManagementException error;
                     // If the tag is created but an error is reported, it is not marked as just
                     // linked and the whole transaction is rolled back.
-                    BCDocument tagDoc = tagFactory.CreateTag(new TagInfo { Id = null, Type = null },out error);
+                    BCDocument tagDoc = ((ITagFactory)tagFactory).CreateTag(new TagInfo { Id = null, Type = null },out error);
                     if(tagDoc != null) {
                         if(error == null) {
                             newlyLinkedDocumentIds.Add(tagDoc.ID);
@@ -484,7 +483,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
             finally {
                 Reinitialize();
                 repository.Refresh();
-                referencedDocumentSetPresenter.RefreshData();
+                ((IDocumentSetPresenter)referencedDocumentSetPresenter).RefreshData();
             }
         }
 
@@ -536,12 +535,12 @@ namespace FenveTor.AssetManagement.UI.Tags {
             // The link manager keeps references to currentDocument and docRefType. It must be
             // rebuilt every time they are replaced.
             if(documentLinkManager != null) {
-                documentLinkManager.Dispose();
+                ((IDisposable)documentLinkManager).Dispose();
             }
             documentLinkManager = new DocumentLinkManager(repository, currentDocument, docRefType,null,ownerWin);
 
             referencedDocumentSetPresenter.Reinitialize(repository, currentDocument, tagDocumentType, docRefType, navigationViewPropertyDefs, includedDocumentTypes);                       
-            referencedDocumentSetPresenter.RefreshData();            
+            ((IDocumentSetPresenter)referencedDocumentSetPresenter).RefreshData();            
         }
 
         void ProvideSearchParameters(out string tagId,out string description,out string tagType, out HashSet<string> documentIdsToBeExcluded) {
@@ -555,15 +554,15 @@ namespace FenveTor.AssetManagement.UI.Tags {
 
             // Document IDs for the exclusion set are read from the referenced rows, which requires
             // the name column to be present.
-            if(referencedDocumentSetPresenter.Data.Columns.IndexOf(Common.Names.Propeties.Name.name) < 0) {
+            if(((IDocumentSetPresenter)referencedDocumentSetPresenter).Data.Columns.IndexOf(Common.Names.Propeties.Name.name) < 0) {
                 throw new AssetManagementException(AssetManagement_UI_Tags.LinkManagerPresenter_ErrorMessage_InternalNameColumnIsNotFound);
             }
             // The current document and every document already referenced are excluded, so search
             // never offers them for linking.
             documentIdsToBeExcluded = new HashSet<string>(StringComparer.Ordinal);
             documentIdsToBeExcluded.Add(currentDocumentId);
-            foreach(DataRow row in referencedDocumentSetPresenter.Data.Rows) {
-                documentIdsToBeExcluded.Add(referencedDocumentSetPresenter.GetDocumentIdForRow(row));
+            foreach(DataRow row in ((IDocumentSetPresenter)referencedDocumentSetPresenter).Data.Rows) {
+                documentIdsToBeExcluded.Add(((IDocumentSetPresenter)referencedDocumentSetPresenter).GetDocumentIdForRow(row));
             }
         }
 
@@ -571,7 +570,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
             if(tableRow == null) {
                 throw new ArgumentNullException("tableRow");
             }
-            string docId = referencedDocumentSetPresenter.GetDocumentIdForRow(tableRow);
+            string docId = ((IDocumentSetPresenter)referencedDocumentSetPresenter).GetDocumentIdForRow(tableRow);
             if(!String.IsNullOrEmpty(docId)) {
                 // The PopulationCompleted flag makes the expensive check run once per row. Rows
                 // without a document ID are skipped.
@@ -607,7 +606,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
             if(tableRow == null) {
                 throw new ArgumentNullException("tableRow");
             }
-            string docId = searchResultPresenter.GetDocumentIdForRow(tableRow);
+            string docId = ((IDocumentSetPresenter)searchResultPresenter).GetDocumentIdForRow(tableRow);
             if(!String.IsNullOrEmpty(docId)) {
                 // The check runs once per row. A non-linkable row gets the reason on the Linkable
                 // column.
@@ -639,7 +638,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
         /// here.
         /// </summary>
         void NewRowPostProcessor(object[] fetchedRow, DataRow tableRow, out bool remove) {
-            string docId = referencedDocumentSetPresenter.GetDocumentIdForRow(tableRow);
+            string docId = ((IDocumentSetPresenter)referencedDocumentSetPresenter).GetDocumentIdForRow(tableRow);
             tableRow[referencedJustNowLinkedColumn] = newlyLinkedDocumentIds.Contains(docId);
             remove = false;
         }

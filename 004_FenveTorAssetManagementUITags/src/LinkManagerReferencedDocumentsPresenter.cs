@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Settings.Environment;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.AssetManagement.UICommon;
 
 namespace FenveTor.AssetManagement.UI.Tags
@@ -50,7 +50,7 @@ namespace FenveTor.AssetManagement.UI.Tags
                     // The holder is created by Reinitialize, so it always exists here; the
                     // repository is only dropped, not disposed, because it was passed in rather
                     // than cloned.
-                    this.dataTableHolder.Dispose();
+                    ((IDisposable)this.dataTableHolder).Dispose();
                     this.currentDocument = null;
                     this.navigationViewPropertyDefs = null;
                     this.repository = null;
@@ -101,7 +101,7 @@ namespace FenveTor.AssetManagement.UI.Tags
 
             // The earlier holder is disposed before the new one is built on the same data table,
             // so the table never has two holders at once.
-            if (this.dataTableHolder != null) { this.dataTableHolder.Dispose(); }
+            if (this.dataTableHolder != null) { ((IDisposable)this.dataTableHolder).Dispose(); }
             this.dataTableHolder = new PresenterDataTableHolder(this.dataTable, navigationViewPropertyDefs);
             // Display name stays visible whatever the navigation view property defs would hide.
             this.dataTableHolder.UnhideColumns(new[] { Names.Propeties.DisplayName.name });

@@ -6,9 +6,10 @@ using System.Text.RegularExpressions;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.Environment;
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.AssetManagement.UICommon;
+using Utilities = FenveTor.AssetManagement.Models.Utilities;
 
 namespace FenveTor.AssetManagement.UI.Tags
 {
@@ -74,7 +75,7 @@ namespace FenveTor.AssetManagement.UI.Tags
             // Property filters are only loaded for the repository kind checked below; otherwise
             // they stay null and additional filtering is skipped.
             this.navigationViewPropertyFilters = null;
-            var iniSettings = IniSettingsHelper.GetIniSettings(this.repository );
+            IniSettingsHelper.GetIniSettings(this.repository );
             if(IniSettingsHelper.IsWelvarelApwf(this.repository))
             {
                 this.navigationViewPropertyFilters = Utilities.GetNavigationViewPropertyFilters(settings, useTagNavigationViewPropertyDefs, this.repository.Environment);
@@ -92,7 +93,7 @@ namespace FenveTor.AssetManagement.UI.Tags
             {
                 if (disposing)
                 {
-                    this.dataTableHolder.Dispose();
+                    ((IDisposable)this.dataTableHolder).Dispose();
                     if (this.Documents != null && !this.Documents.IsDisposed) { this.Documents.Dispose(); }
                     // The clone belongs to this presenter, so it is disposed here, unlike the
                     // repository in the referenced-documents presenter.

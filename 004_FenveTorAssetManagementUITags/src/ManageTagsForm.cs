@@ -10,10 +10,12 @@ using FenveTor.AssetManagement.UI.Tags.Properties;
 using FenveTor.AssetManagement.UICommon;
 using DataGridViewAutoFilter;
 using log4net;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 
 namespace FenveTor.AssetManagement.UI.Tags
 {
+   using Settings = Properties.Settings;
+
    /// <summary>
    /// Window with two grids in virtual mode: found search results on one side and items linked to
    /// the document on the other. Rows are filled lazily through the presenters as they are painted.

@@ -3,7 +3,7 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using FenveTor.AssetManagement.UICommon;
 using FenveTor.AssetManagement.UI.Tags.Properties;
-using FenveTor.IxvoRa.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Extensions;
 using log4net;
 
 namespace FenveTor.AssetManagement.UI.Tags {

@@ -8,8 +8,10 @@ using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 using log4net;
+using Utilities = FenveTor.AssetManagement.Models.Utilities;
+using Names = FenveTor.AssetManagement.Common.Names;
 
 namespace FenveTor.AssetManagement.UI.Tags
 {
@@ -73,7 +75,7 @@ namespace FenveTor.AssetManagement.UI.Tags
             {
                 if (disposing)
                 {
-                    dataTableHolder.Dispose();
+                    ((IDisposable)dataTableHolder).Dispose();
 
                     if (Documents != null && !Documents.IsDisposed)
                         Documents.Dispose();

@@ -9,10 +9,10 @@ using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.Settings.Environment.Implementation;
 using FenveTor.AssetManagement.UICommon;
 using FenveTor.AssetManagement.UICommon.UIExtensions;
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Extensions;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Server;
 using log4net;
 
 namespace FenveTor.AssetManagement.UI.Tags {

@@ -1,7 +1,7 @@
 using System;
 using System.Runtime.InteropServices;
 using FenveTor.AssetManagement.UICommon.UIExtensions;
-using FenveTor.IxvoRa.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Extensions;
 
 namespace FenveTor.AssetManagement.UI.Tags
 {

@@ -61,12 +61,12 @@ namespace FenveTor.AssetManagement.UI.Tags
                     try
                     {
                         var env = this.ExtensionHost.Repository.Environment;
-                        var settings = env.GetEnvironmentSettings();
+                        var settings = Models.Utilities.GetEnvironmentSettings(env);
 
                         // The tag types are fetched only to check that they exist and are disposed
                         // right away. The using block still disposes them when the exception is
                         // thrown inside it.
-                        using (var tagDocType = env.GetTagDocumentType(settings))
+                        using (var tagDocType = Models.Utilities.GetTagDocumentType(settings, env))
                         {
                             if (tagDocType == null)
                             {
@@ -74,7 +74,7 @@ namespace FenveTor.AssetManagement.UI.Tags
                             }
                         }
 
-                        using (var tagRefType = env.GetTagReferenceType(settings))
+                        using (var tagRefType = Models.Utilities.GetTagReferenceType(settings, env))
                         {
                             if (tagRefType == null)
                             {
@@ -154,13 +154,13 @@ namespace FenveTor.AssetManagement.UI.Tags
             // a clean set. If either tag type is missing, the extension ends up attached to
             // nothing.
             UIExtensionsHelper.RemoveDocTypeAssociations(extension);
-            var settings = environment.GetEnvironmentSettings();
+            var settings = Models.Utilities.GetEnvironmentSettings(environment);
 
-            using (var tagDocType = environment.GetTagDocumentType(settings))
+            using (var tagDocType = Models.Utilities.GetTagDocumentType(settings, environment))
             {
                 if (tagDocType != null)
                 {
-                    using (var tagRefType = environment.GetTagReferenceType(settings))
+                    using (var tagRefType = Models.Utilities.GetTagReferenceType(settings, environment))
                     {
                         if (tagRefType != null)
                         {
@@ -168,9 +168,9 @@ namespace FenveTor.AssetManagement.UI.Tags
                             // and the placeholder document type. If the name is set but that type
                             // cannot be found, the extension is attached nowhere and does not fall
                             // back to the tag document type.
-                            if (!string.IsNullOrEmpty(settings.GetRefPlaceholderDocumentTypeName()))
+                            if (!string.IsNullOrEmpty(Models.Utilities.GetRefPlaceholderDocumentTypeName(settings)))
                             {
-                                using (var refPlaceholderDocType = environment.GetRefPlaceholderDocumentType(settings))
+                                using (var refPlaceholderDocType = Models.Utilities.GetRefPlaceholderDocumentType(settings, environment))
                                 {
                                     if (refPlaceholderDocType != null)
                                     {
