@@ -28,6 +28,7 @@ namespace FenveTor.AssetManagement.UI.Tags
         {
             InitializeComponent();
             this.statusImageColumn.Image = AssetManagement_UI_Common.Tag_Regular_img;
+            this.statusImageColumn.DefaultCellStyle.NullValue = this.statusImageColumn.Image;
         }
 
         private ILegacyPresenter LegacyPresenter
@@ -105,8 +106,11 @@ namespace FenveTor.AssetManagement.UI.Tags
         {
             try
             {
+                // The grid is bound again so that it makes the columns of the new table.
+                this.tagsDataGridView.DataSource = null;
                 this.tagsDataGridView.AutoGenerateColumns = true;
                 this.bindingSource.DataSource = this.LegacyPresenter.GetReferencedDocuments();
+                this.tagsDataGridView.DataSource = this.bindingSource;
             }
             catch (Exception ex)
             {

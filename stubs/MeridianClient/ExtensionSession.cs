@@ -44,7 +44,8 @@ namespace MeridianClient
       }
       var type = AppDomain.CurrentDomain.GetAssemblies()
         .SelectMany(a => { try { return a.GetTypes(); } catch (ReflectionTypeLoadException e) { return e.Types.Where(t => t != null).ToArray(); } })
-        .FirstOrDefault(t => (t.FullName == className || t.Name == className) && typeof(BCExtensionSink).IsAssignableFrom(t) && Marshal.IsTypeVisibleFromCom(t));
+        .FirstOrDefault(t => (t.FullName == className || t.Name == className) && typeof(BCExtensionSink).IsAssignableFrom(t) && t.IsPublic
+          && ((ComVisibleAttribute)Attribute.GetCustomAttribute(t, typeof(ComVisibleAttribute)))?.Value == true);
       return type ?? throw new ArgumentException("No COM-visible extension class " + className);
     }
 

@@ -1,5 +1,6 @@
 // Stand-in for the host API (not the real product): one property condition of a search query.
 using System;
+using System.Text.RegularExpressions;
 
 namespace FenveTor.InnoCielo.Meridian.Server
 {
@@ -14,6 +15,15 @@ namespace FenveTor.InnoCielo.Meridian.Server
     internal bool Matches(VaultObject data)
     {
       var equal = string.Equals(Convert.ToString(Repository.PropertyValue(data, Property.FullName)), Convert.ToString(Value), StringComparison.OrdinalIgnoreCase);
+      if (Operator == OperatorKind.FOI_MATCHES)
+      {
+        return Convert.ToString(Repository.PropertyValue(data, Property.FullName)).IndexOf(Convert.ToString(Value), StringComparison.OrdinalIgnoreCase) >= 0;
+      }
+      if (Operator == OperatorKind.Like)
+      {
+        var pattern = "^" + Regex.Escape(Convert.ToString(Value)).Replace("\\*", ".*").Replace("\\?", ".") + "$";
+        return Regex.IsMatch(Convert.ToString(Repository.PropertyValue(data, Property.FullName)), pattern, RegexOptions.IgnoreCase);
+      }
       return Operator == OperatorKind.opNotEqual ? !equal : equal;
     }
   }

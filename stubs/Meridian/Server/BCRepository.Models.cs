@@ -26,12 +26,13 @@ namespace FenveTor.InnoCielo.Meridian.Server
     /// <summary>Another connection to the same vault.</summary>
     public BCRepository Clone()
     {
-      return new BCRepository(Vault) { Moment = Moment };
+      return new BCRepository(Vault) { Moment = Moment, snapshot = Snapshot(Vault) };
     }
 
     /// <summary>The stand-in changes the vault at once; a commit writes it to its file.</summary>
     public void Commit()
     {
+      snapshot = null;
       if (Vault.FilePath != null)
       {
         Vault.Save();

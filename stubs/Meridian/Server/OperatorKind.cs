@@ -8,5 +8,10 @@ namespace FenveTor.InnoCielo.Meridian.Server
     opEqual = Equal,
     OperatorEquals = Equal,
     opNotEqual,
+    FOI_MATCHES,
+    okContains = FOI_MATCHES,
+    Contains = FOI_MATCHES,
+    Like,
+    okLike = Like,
   }
 }

@@ -5,5 +5,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
   {
     skDefault,
     sbByNameAsc,
+    skPageOrder = skDefault,
+    PropertyValueDescending,
   }
 }
