@@ -28,6 +28,6 @@ namespace FenveTor.InnoCielo.Meridian.Extensions
     public object CurrentObject { get; set; }
     public BCSBatchOperation BatchOperation { get; set; }
     public BCImportDetails ImportDetails { get; set; }
-    public object UnderlyingObject => this;
+    public override object UnderlyingObject => this;
   }
 }

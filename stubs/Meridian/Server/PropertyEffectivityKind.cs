@@ -5,5 +5,9 @@ namespace FenveTor.InnoCielo.Meridian.Server
   {
     Constant,
     ObjectProperty,
+    SingleValued = Constant,
+    Used = ObjectProperty,
+    pdfInclusive = 2,
+    RuntimeOnce = 3,
   }
 }
