@@ -522,11 +522,11 @@ namespace FenveTor.AssetManagement.UI.Tags
          {
             if (Convert.ToBoolean(dataRow[formPresenter.ReferencedJustNowLinkedColumn]))
             {
-                e.Value = AssetManagement_UI_Common.Tag_Added_ico;
+                e.Value = AssetManagement_UI_Common.Tag_Added_ico.ToBitmap();
             }
             else if (!string.IsNullOrEmpty(dataRow.GetColumnError(formPresenter.ReferencedUnlinkableColumn)))
             {
-                e.Value = AssetManagement_UI_Common.Tag_Grayed_ico;
+                e.Value = AssetManagement_UI_Common.Tag_Grayed_ico.ToBitmap();
             }
          }
       }
@@ -621,7 +621,7 @@ namespace FenveTor.AssetManagement.UI.Tags
 
          if ((columnIndex == foundStatusImageColumn.Index) && !string.IsNullOrEmpty(dataRow.GetColumnError(formPresenter.SearchResultLinkableColumn)))
          {
-             e.Value = AssetManagement_UI_Common.Tag_Grayed_ico;
+             e.Value = AssetManagement_UI_Common.Tag_Grayed_ico.ToBitmap();
          }
       }
 

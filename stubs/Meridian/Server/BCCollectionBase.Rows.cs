@@ -15,11 +15,10 @@ namespace FenveTor.InnoCielo.Meridian.Server
 
     public int ColumnCount => Count == 0 ? 0 : Row(Items[0]).Length;
 
-    /// <summary>The rows first..last (last -1: to the end), each an object[] of column values.</summary>
-    public object[][] GetMultipleRowColumns(int first, int last)
+    /// <summary>count rows from first (count -1: to the end), each an object[] of column values.</summary>
+    public object[][] GetMultipleRowColumns(int first, int count)
     {
-      last = last < 0 ? Count - 1 : Math.Min(last, Count - 1);
-      return Items.Skip(first).Take(last - first + 1).Select(Row).ToArray();
+      return Items.Skip(first).Take(count < 0 ? Count : count).Select(Row).ToArray();
     }
   }
 }
