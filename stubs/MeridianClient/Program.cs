@@ -45,6 +45,9 @@ namespace MeridianClient
       objects.Format += (s, e) => e.Value = e.ListItem is BCFSObject ? ((BCFSObject)e.ListItem).Path : "(vault " + session.Repository.Name + ")";
       objects.Items.AddRange(session.Objects.ToArray());
       objects.SelectedIndexChanged += (s, e) => OpenCurrent();
+      // An extension going to an object (the scripts' Client.Goto) opens that object.
+      session.Host.GoneTo += (s, e) => objects.SelectedItem = objects.Items.OfType<BCFSObject>()
+        .FirstOrDefault(o => o.ID == ((BCFSObject)session.Host.CurrentObject).ID) ?? objects.SelectedItem;
 
       Controls.AddRange(new Control[] { tabs, objects, buttons, menu });
       MainMenuStrip = menu;
