@@ -82,8 +82,14 @@ namespace LotusManager
 
         #region Native calls and ....
 
-        [DllImport("user32.dll")]
-        static extern IntPtr GetDesktopWindow();
+        /// <summary>
+        /// Managed in place of user32's GetDesktopWindow: there is no desktop window to parent the host's
+        /// dialogs to, so the handle is 0 (no parent).
+        /// </summary>
+        static IntPtr GetDesktopWindow()
+        {
+            return IntPtr.Zero;
+        }
 
         [DllImport("kernel32.dll")]
         public static extern IntPtr LoadLibrary(string lpFileName);
@@ -219,7 +225,7 @@ namespace LotusManager
         #region Parts of Destructor...
         private static void SafelyReleaseObject(object obj)
         {
-            if (obj != null)
+            if (obj != null && Marshal.IsComObject(obj))
             {
                 Marshal.ReleaseComObject(obj);
                 obj = null;
@@ -630,7 +636,10 @@ namespace LotusManager
 		{
 			if (m_rep != null)
 			{
-				Marshal.ReleaseComObject(m_rep);
+				if (Marshal.IsComObject(m_rep))
+				{
+					Marshal.ReleaseComObject(m_rep);
+				}
 				m_rep = null;
 			}
 		}
@@ -1273,8 +1282,8 @@ namespace LotusManager
                             // rather than single files. Example: root "C:\tmp" (length 6) and item
                             // "C:\tmp\msg1\a.txt". The search for '\' starts at 7 and finds 11,
                             // which yields "C:\tmp\msg1". An item lying directly in the root has
-                            // no further '\' and is kept as the full file path.
-                            int idx = fileOrFolderPath.IndexOf('\\', rootFolderLength + 1);
+                            // no further separator and is kept as the full file path.
+                            int idx = fileOrFolderPath.IndexOf(Path.DirectorySeparatorChar, rootFolderLength + 1);
                             if (-1 != idx)
                             {
                                 fileOrFolderPath = fileOrFolderPath.Substring(0, idx);

@@ -98,7 +98,7 @@ namespace LotusManager
       if (!string.IsNullOrEmpty(emlFolder) && Directory.Exists(emlFolder))
       {
         // Only .eml files directly in the folder are removed, and subfolders are left alone.
-        string[] emails = Directory.GetFiles(emlFolder, "*.eml");
+        string[] emails = Directory.GetFiles(emlFolder).Where(f => f.EndsWith(".eml", StringComparison.OrdinalIgnoreCase)).ToArray();
         foreach (string filename in emails)
         {
           try

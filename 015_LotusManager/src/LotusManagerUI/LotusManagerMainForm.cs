@@ -356,7 +356,7 @@ namespace LotusManagerUI
                 btnCancel.Text = Properties.Resources.Main_BtnCaption1;
 
                 emailList = new List<EmailMessage>();
-                emlFiles = Directory.GetFiles(emlFolder, "*.eml");
+                emlFiles = Array.FindAll(Directory.GetFiles(emlFolder), f => f.EndsWith(".eml", StringComparison.OrdinalIgnoreCase));
 
                 progressBar.Visible = true;
                 // Each file adds 1 to the bar, and the truncated 1.2 × count never falls below

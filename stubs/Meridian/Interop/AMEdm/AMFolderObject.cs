@@ -75,6 +75,20 @@ namespace FenveTor.InnoCielo.Interop.AMEdm
       return new AMFolderObject(Repository, folder);
     }
 
+    /// <summary>A new document of the type (by name or display name), named "New Document".</summary>
+    public AMDocument NewDocument(string docType)
+    {
+      var type = Vault.DocumentTypes.FirstOrDefault(t => string.Equals(t.Name, docType, StringComparison.OrdinalIgnoreCase))
+                 ?? Vault.DocumentTypes.FirstOrDefault(t => string.Equals(t.DisplayName, docType, StringComparison.OrdinalIgnoreCase));
+      if (type == null)
+      {
+        throw new COMException("No document type " + docType + ".", AMDocumentRepositoryClass.NotFound);
+      }
+      var doc = new VaultObject { Id = Vault.NewId("D"), Name = "New Document", Parent = Id, Type = type.Name };
+      Vault.Documents.Add(doc);
+      return new AMDocumentObject(Repository, doc);
+    }
+
     public void DeleteFSObjectWithID(string id)
     {
       Vault.References.RemoveAll(r => r.Source == id || r.Destination == id);

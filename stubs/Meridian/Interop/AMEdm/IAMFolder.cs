@@ -5,7 +5,8 @@ namespace FenveTor.InnoCielo.Interop.AMEdm
   {
     bool HasChildWithDisplayName(string name);
     object get_FSObjectWithDisplayName(ENUMFOLDERFLAGS flags, string name);
-    IAMFolder NewFolder();
+      IAMFolder NewFolder();
+    AMDocument NewDocument(string docType);
     object get_Elements(ENUMFOLDERFLAGS flags, object filter, int columns);
     void DeleteFSObjectWithID(string id);
   }
