@@ -12,7 +12,7 @@ namespace FenveTor.InnoCielo.Meridian.Extensions
     public BCExtensionBehaviorSink(IBCExtension extension) : base(extension) { }
 
     static BCEnvironment EnvironmentOf(AMSection section) =>
-      new BCRepository(((AMDocumentRepository)((DAMSection)section).SectionHost).Vault).Environment;
+      new BCRepository(((AMDocumentRepositoryClass)((DAMSection)section).SectionHost).Vault).Environment;
 
     void IAMRegisterBehavior.RegisterSystemBehaviors(AMSection section) => ((IAMRegisterBehavior2)this).RegisterSystemBehaviors(section);
 

@@ -23,7 +23,7 @@ namespace FenveTor.InnoCielo.Meridian.Extensions
 
     void _IAMRegisterExtension.RegisterExtension(AMSection section, AMComRef comRef)
     {
-      var repository = new BCRepository(((AMDocumentRepository)((DAMSection)section).SectionHost).Vault);
+      var repository = new BCRepository(((AMDocumentRepositoryClass)((DAMSection)section).SectionHost).Vault);
       OnRegisterExtension(new BCComRef(repository, comRef.Data));
     }
 

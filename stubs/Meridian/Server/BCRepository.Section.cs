@@ -7,7 +7,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
   public partial class BCRepository
   {
     internal BCRepository(IAMDocumentRepository repository, IComTracer tracer, bool ownsRepository)
-      : this(((AMDocumentRepository)repository).Vault)
+      : this(((AMDocumentRepositoryClass)repository).Vault)
     {
     }
   }

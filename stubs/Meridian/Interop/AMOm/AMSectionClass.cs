@@ -16,6 +16,6 @@ namespace FenveTor.InnoCielo.Interop.AMOm
 
     public object MetaStore => new AMMetaStore(vault);
 
-    public object SectionHost => new AMDocumentRepository(vault);
+    public object SectionHost => new AMDocumentRepositoryClass(vault);
   }
 }
