@@ -10,10 +10,12 @@ using FenveTor.AssetManagement.UI.Tags.Properties;
 using FenveTor.AssetManagement.UICommon;
 using DataGridViewAutoFilter;
 using log4net;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 
 namespace FenveTor.AssetManagement.UI.Tags
 {
+   using Settings = Properties.Settings;
+
    /// <summary>
    /// Window with two grids in virtual mode: found search results on one side and items linked to
    /// the document on the other. Rows are filled lazily through the presenters as they are painted.
@@ -520,11 +522,11 @@ namespace FenveTor.AssetManagement.UI.Tags
          {
             if (Convert.ToBoolean(dataRow[formPresenter.ReferencedJustNowLinkedColumn]))
             {
-                e.Value = AssetManagement_UI_Common.Tag_Added_ico;
+                e.Value = AssetManagement_UI_Common.Tag_Added_ico.ToBitmap();
             }
             else if (!string.IsNullOrEmpty(dataRow.GetColumnError(formPresenter.ReferencedUnlinkableColumn)))
             {
-                e.Value = AssetManagement_UI_Common.Tag_Grayed_ico;
+                e.Value = AssetManagement_UI_Common.Tag_Grayed_ico.ToBitmap();
             }
          }
       }
@@ -619,7 +621,7 @@ namespace FenveTor.AssetManagement.UI.Tags
 
          if ((columnIndex == foundStatusImageColumn.Index) && !string.IsNullOrEmpty(dataRow.GetColumnError(formPresenter.SearchResultLinkableColumn)))
          {
-             e.Value = AssetManagement_UI_Common.Tag_Grayed_ico;
+             e.Value = AssetManagement_UI_Common.Tag_Grayed_ico.ToBitmap();
          }
       }
 

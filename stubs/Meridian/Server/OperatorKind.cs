@@ -9,5 +9,9 @@ namespace FenveTor.InnoCielo.Meridian.Server
     OperatorEquals = Equal,
     opNotEqual,
     FOI_MATCHES,
+    okContains = FOI_MATCHES,
+    Contains = FOI_MATCHES,
+    Like,
+    okLike = Like,
   }
 }

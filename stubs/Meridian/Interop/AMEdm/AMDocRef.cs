@@ -4,5 +4,6 @@ namespace FenveTor.InnoCielo.Interop.AMEdm
   public interface AMDocRef
   {
     string ID { get; }
+    string DisplayName { get; set; }
   }
 }
