@@ -157,8 +157,15 @@ namespace FenveTor.Tests
     public void LoadsFillsAndSavesTheSettingsOnOk()
     {
       var file = SavedVault();
+      using (var registrar = new ExtensionSession(file, "AMMRegister"))
+      {
+        registrar.Register();
+      }
       using (var session = Open(file))
       {
+        var tags = session.Repository.Vault.UIExtensions.Single(x => x.Name == "TagsUIExtension");
+        Assert.NotEmpty(tags.AttachedTo);
+        tags.AttachedTo.Clear();
         var page = session.Pages.OfType<GeneralSettingsForm>().Single();
         var status = Pages.Get<ComboBox>(page, "otherStatusMaintenancePropertyComboBox");
         Assert.Equal("Tags.Status", Pages.Id(status.SelectedItem));
@@ -172,6 +179,7 @@ namespace FenveTor.Tests
         Pages.Get<TextBox>(page, "textsearchRegularExpressionTextBox").Text = @"\d+";
         Assert.Empty(Modal.Answer(() => Assert.True(session.Validate())));
         Assert.Equal((int)DocRefTypeFlags.DocRefTypeAMM, session.Repository.Vault.RefTypes.Single().Flags);
+        Assert.NotEmpty(tags.AttachedTo);
       }
       using (var session = Open(file))
       {
