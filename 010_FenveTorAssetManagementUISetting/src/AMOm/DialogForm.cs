@@ -1,4 +1,3 @@
-using System;
 using System.Drawing;
 using System.Windows.Forms;
 
@@ -30,13 +29,6 @@ namespace FenveTor.AssetManagement.AMOm.Forms
 				Controls.Add(new Label { Text = label, Location = new Point(12, nextRowTop + 3), Size = new Size(150, 15) });
 			control.Name = name;
 			control.Text = control.Text ?? string.Empty;
-			ComboBox comboBox = control as ComboBox;
-			if (comboBox != null)
-			{
-				// The empty entry of a selector has no text; the window needs one.
-				comboBox.FormattingEnabled = true;
-				comboBox.Format += (sender, e) => e.Value = Convert.ToString(e.Value) ?? string.Empty;
-			}
 			control.Location = new Point(label != null ? 168 : 12, nextRowTop);
 			control.Width = label != null ? 260 : 416;
 			Controls.Add(control);

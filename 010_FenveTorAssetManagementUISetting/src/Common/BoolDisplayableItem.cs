@@ -72,7 +72,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Common
         /// <returns></returns>
         public override string ToString()
         {
-            return this.Text;
+            return this.Text ?? String.Empty; // Mono needs a text to show the empty entry
         }
 
         /// <summary>

@@ -74,7 +74,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Common
         /// <returns></returns>
         public override string ToString()
         {
-            return this.Text;
+            return this.Text ?? String.Empty; // Mono needs a text to show the empty entry
         }
 
         /// <summary>
@@ -424,7 +424,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Common
         /// <returns></returns>
         public override string ToString()
         {
-            return this.Text;
+            return this.Text ?? String.Empty; // Mono needs a text to show the empty entry
         }
 
         /// <summary>
