@@ -18,7 +18,7 @@ namespace FenveTor.Tests
 {
   /// <summary>Answers the modal dialogs an action opens, one answer a dialog in order, and records
   /// each dialog's message (a message box's text, else the dialog itself).</summary>
-  static class Modal
+  static class Dialogs
   {
     public static List<string> Answer(Action action, params Func<Form, DialogResult>[] answers)
     {
@@ -137,7 +137,7 @@ namespace FenveTor.Tests
     internal static ExtensionSession Open(string file)
     {
       var session = new ExtensionSession(file, "GeneralSettingsUIExtension");
-      var m = Modal.Answer(() => session.Open(session.Repository.Environment)); Assert.True(m.Count == 0, string.Join("|", m));
+      var m = Dialogs.Answer(() => session.Open(session.Repository.Environment)); Assert.True(m.Count == 0, string.Join("|", m));
       return session;
     }
 
@@ -177,7 +177,7 @@ namespace FenveTor.Tests
 
         Pages.Set(status, "Tags.TagType");
         Pages.Get<TextBox>(page, "textsearchRegularExpressionTextBox").Text = @"\d+";
-        Assert.Empty(Modal.Answer(() => Assert.True(session.Validate())));
+        Assert.Empty(Dialogs.Answer(() => Assert.True(session.Validate())));
         Assert.Equal((int)DocRefTypeFlags.DocRefTypeAMM, session.Repository.Vault.RefTypes.Single().Flags);
         Assert.NotEmpty(tags.AttachedTo);
       }
@@ -197,7 +197,7 @@ namespace FenveTor.Tests
       {
         var page = session.Pages.OfType<GeneralSettingsForm>().Single();
         Pages.Set(Pages.Get<ComboBox>(page, "tagIdPropertyComboBox"), null);
-        var messages = Modal.Answer(() => Assert.False(session.Validate()), Modal.Press(DialogResult.Cancel));
+        var messages = Dialogs.Answer(() => Assert.False(session.Validate()), Dialogs.Press(DialogResult.Cancel));
         Assert.StartsWith("The settings contain errors:", Assert.Single(messages));
       }
       using (var session = Open(file))
@@ -218,7 +218,7 @@ namespace FenveTor.Tests
         Assert.Equal("Default", Pages.Id(tagView.SelectedItem));
         Pages.Set(tagView, "Tag list");
         Pages.Set(Pages.Get<ComboBox>(page, "tagSyncReportsDocTypeComboBox"), "Drawing");
-        Assert.Empty(Modal.Answer(() => Assert.True(session.Validate())));
+        Assert.Empty(Dialogs.Answer(() => Assert.True(session.Validate())));
       }
       using (var session = Open(file))
       {
@@ -258,20 +258,20 @@ namespace FenveTor.Tests
         var page = Page(session);
         var names = Pages.Get<ComboBox>(page, "configurationNameComboBox");
         Assert.Equal(new object[] { "Default" }, names.Items.Cast<object>());
-        Modal.Answer(() => Pages.Click(page, "newConfigurationButton"), Modal.Fill("nameTextBox", "Temp"));
-        Modal.Answer(() => Pages.Click(page, "newConfigurationButton"), Modal.Fill("nameTextBox", "Plant"));
-        Modal.Answer(() => Pages.Click(page, "renameConfigurationButton"), Modal.Fill("nameTextBox", "PlantB"));
+        Dialogs.Answer(() => Pages.Click(page, "newConfigurationButton"), Dialogs.Fill("nameTextBox", "Temp"));
+        Dialogs.Answer(() => Pages.Click(page, "newConfigurationButton"), Dialogs.Fill("nameTextBox", "Plant"));
+        Dialogs.Answer(() => Pages.Click(page, "renameConfigurationButton"), Dialogs.Fill("nameTextBox", "PlantB"));
         names.SelectedItem = "Temp";
-        Modal.Answer(() => Pages.Click(page, "removeConfigurationButton"), Modal.Press(DialogResult.OK));
+        Dialogs.Answer(() => Pages.Click(page, "removeConfigurationButton"), Dialogs.Press(DialogResult.OK));
         names.SelectedItem = "PlantB";
 
         Pages.Get<ComboBox>(page, "applicationNameComboBox").SelectedValue = "Maximo";
         Pages.Get<TextBox>(page, "dbConnectionStringTextBox").Text = Db;
         Pages.Get<TextBox>(page, "dbPasswordTextBox").Text = "fenvetor";
-        Assert.Equal(new[] { "The database connection succeeded." }, Modal.Answer(() => Pages.Click(page, "testConnectionButton")));
-        Modal.Answer(() => Pages.Click(page, "editOpenUrlButton"), f =>
+        Assert.Equal(new[] { "The database connection succeeded." }, Dialogs.Answer(() => Pages.Click(page, "testConnectionButton")));
+        Dialogs.Answer(() => Pages.Click(page, "editOpenUrlButton"), f =>
         {
-          Modal.Fill("urlTextBox", "http://srv/[TAG]?site=[SITEID]", "tagTextBox", "P-101", "siteIdTextBox", "S1")(f);
+          Dialogs.Fill("urlTextBox", "http://srv/[TAG]?site=[SITEID]", "tagTextBox", "P-101", "siteIdTextBox", "S1")(f);
           Assert.Equal("http://srv/P-101?site=S1", Pages.Get<TextBox>(f, "realUrlTextBox").Text);
           return DialogResult.OK;
         });
@@ -279,16 +279,16 @@ namespace FenveTor.Tests
         Pages.Set(Pages.Get<ComboBox>(page, "importDocumentTypeComboBox"), "Drawing");
         Pages.Get<ListView>(page, "referencesListView").Items.Cast<ListViewItem>().Single(i => i.Text == "TagRef").Checked = true;
 
-        Modal.Answer(() => Pages.Click(page, "newFilterButton"), Modal.Fill("propertyComboBox", "Tags.TagId", "criteriaComboBox", "Equals", "argumentTextBox", "eqnum"));
-        Modal.Answer(() => Pages.Click(page, "newOutputDeviceButton"), Modal.Fill("deviceTextBox", "LPT1", "nameTextBox", "Plotter"));
-        Modal.Answer(() => Pages.Click(page, "newOutputDeviceButton"), Modal.Fill("deviceTextBox", "LPT2", "nameTextBox", "Printer"));
-        Modal.Answer(() => Pages.Click(page, "editOutputDeviceButton"), Modal.Fill("nameTextBox", "Laser"));
+        Dialogs.Answer(() => Pages.Click(page, "newFilterButton"), Dialogs.Fill("propertyComboBox", "Tags.TagId", "criteriaComboBox", "Equals", "argumentTextBox", "eqnum"));
+        Dialogs.Answer(() => Pages.Click(page, "newOutputDeviceButton"), Dialogs.Fill("deviceTextBox", "LPT1", "nameTextBox", "Plotter"));
+        Dialogs.Answer(() => Pages.Click(page, "newOutputDeviceButton"), Dialogs.Fill("deviceTextBox", "LPT2", "nameTextBox", "Printer"));
+        Dialogs.Answer(() => Pages.Click(page, "editOutputDeviceButton"), Dialogs.Fill("nameTextBox", "Laser"));
         Pages.SelectRow(Pages.Get<DataGridView>(page, "outputDevicesGridView"), 0);
-        Modal.Answer(() => Pages.Click(page, "removeOutputDeviceButton"), Modal.Press(DialogResult.OK));
-        Modal.Answer(() => Pages.Click(page, "newOutputDriverButton"), Modal.Fill("fileExtensionsTextBox", "dwg", "programIdTextBox", "Plot.Driver"));
-        Modal.Answer(() => Pages.Click(page, "newRwoColumnButton"), Modal.Fill("nameTextBox", "wonum", "headerTextBox", "Work order", "widthTextBox", "80"));
-        Modal.Answer(() => Pages.Click(page, "newAccountMappingButton"), Modal.Fill("meridianUserComboBox", "guest", "userTextBox", "maxuser"));
-        Assert.Empty(Modal.Answer(() => Assert.True(session.Validate())));
+        Dialogs.Answer(() => Pages.Click(page, "removeOutputDeviceButton"), Dialogs.Press(DialogResult.OK));
+        Dialogs.Answer(() => Pages.Click(page, "newOutputDriverButton"), Dialogs.Fill("fileExtensionsTextBox", "dwg", "programIdTextBox", "Plot.Driver"));
+        Dialogs.Answer(() => Pages.Click(page, "newRwoColumnButton"), Dialogs.Fill("nameTextBox", "wonum", "headerTextBox", "Work order", "widthTextBox", "80"));
+        Dialogs.Answer(() => Pages.Click(page, "newAccountMappingButton"), Dialogs.Fill("meridianUserComboBox", "guest", "userTextBox", "maxuser"));
+        Assert.Empty(Dialogs.Answer(() => Assert.True(session.Validate())));
       }
       using (var session = SettingsPageTests.Open(file))
       {
@@ -319,7 +319,7 @@ namespace FenveTor.Tests
         var page = Page(session);
         Pages.Get<TextBox>(page, "dbConnectionStringTextBox").Text = Db;
         Pages.Get<TextBox>(page, "dbPasswordTextBox").Text = "wrong";
-        var message = Assert.Single(Modal.Answer(() => Pages.Click(page, "testConnectionButton")));
+        var message = Assert.Single(Dialogs.Answer(() => Pages.Click(page, "testConnectionButton")));
         Assert.StartsWith("The database connection failed: ", message);
         Assert.Contains("password authentication failed", message);
       }
@@ -331,8 +331,8 @@ namespace FenveTor.Tests
       using (var session = OpenNew())
       {
         var page = Page(session);
-        var seen = Modal.Answer(() => Pages.Click(page, "newConfigurationButton"),
-          Modal.Fill("nameTextBox", "Default"), Modal.Press(DialogResult.OK), Modal.Fill("nameTextBox", "9lives"), Modal.Press(DialogResult.OK), Modal.Press(DialogResult.Cancel));
+        var seen = Dialogs.Answer(() => Pages.Click(page, "newConfigurationButton"),
+          Dialogs.Fill("nameTextBox", "Default"), Dialogs.Press(DialogResult.OK), Dialogs.Fill("nameTextBox", "9lives"), Dialogs.Press(DialogResult.OK), Dialogs.Press(DialogResult.Cancel));
         Assert.Contains("A configuration named 'Default' already exists.", seen[1]);
         Assert.Contains("The name '9lives' must start with a letter", seen[3]);
         Assert.Equal(5, seen.Count);
