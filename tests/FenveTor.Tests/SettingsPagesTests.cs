@@ -108,7 +108,7 @@ namespace FenveTor.Tests
       using (var session = new ExtensionSession(ModelsVault.Create().Path(), "AMMRegister"))
       {
         Assert.Equal(0, session.Status());
-        session.Register();
+        Assert.Empty(Dialogs.Answer(session.Register));
         Assert.Equal(Five, session.Repository.Vault.UIExtensions.Select(x => x.Name));
         Assert.Equal(2, session.Status());
         session.Unregister();
@@ -159,7 +159,7 @@ namespace FenveTor.Tests
       var file = SavedVault();
       using (var registrar = new ExtensionSession(file, "AMMRegister"))
       {
-        registrar.Register();
+        Assert.Empty(Dialogs.Answer(registrar.Register));
       }
       using (var session = Open(file))
       {
