@@ -1,5 +1,4 @@
 using System;
-using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -13,22 +12,13 @@ using LotusManagerUI;
 namespace FenveTor.Tests
 {
   /// <summary>
-  /// Runs LotusManager.exe's Main in this process on one UI thread (WinForms under Xvfb), with a user settings
+  /// Runs LotusManager.exe's Main in this process on the test's thread (WinForms under Xvfb), with a user settings
   /// folder, a vault folder and a mail folder of its own. A timer on the UI thread runs the test's steps in turn
   /// while the program runs, closes every message box (keeping its caption) and closes the main window when the
   /// steps are done.
   /// </summary>
   class LotusManagerRun
   {
-    static readonly BlockingCollection<Action> work = new BlockingCollection<Action>();
-
-    static LotusManagerRun()
-    {
-      var thread = new Thread(() => { foreach (var action in work.GetConsumingEnumerable()) action(); }) { IsBackground = true };
-      thread.SetApartmentState(ApartmentState.STA);
-      thread.Start();
-    }
-
     readonly List<Tuple<Func<bool>, Action>> steps = new List<Tuple<Func<bool>, Action>>();
     public readonly List<string> Boxes = new List<string>();
     public readonly string Root = Path.Combine(Path.GetTempPath(), "FenveTor.Tests", "lotus-" + Path.GetRandomFileName());
@@ -99,34 +89,25 @@ namespace FenveTor.Tests
     public void Main(params string[] args)
     {
       var error = (Exception)null;
-      var done = new ManualResetEventSlim();
-      work.Add(() =>
+      // A step runs from the message loop, not inside the timer's tick, so the timer goes on ticking
+      // while the step waits in a dialog.
+      var invoker = new Control();
+      invoker.CreateControl();
+      var timer = new System.Windows.Forms.Timer { Interval = 100 };
+      timer.Tick += (s, e) => Tick(invoker);
+      timer.Start();
+      try
       {
-        // A step runs from the message loop, not inside the timer's tick, so the timer goes on ticking
-        // while the step waits in a dialog.
-        var invoker = new Control();
-        invoker.CreateControl();
-        var timer = new System.Windows.Forms.Timer { Interval = 100 };
-        timer.Tick += (s, e) => Tick(invoker);
-        timer.Start();
-        try
-        {
-          typeof(LotusManagerMainForm).Assembly.EntryPoint.Invoke(null, new object[] { args });
-        }
-        catch (TargetInvocationException e)
-        {
-          error = e.InnerException;
-        }
-        finally
-        {
-          timer.Dispose();
-          invoker.Dispose();
-          done.Set();
-        }
-      });
-      if (!done.Wait(TimeSpan.FromSeconds(90)))
+        typeof(LotusManagerMainForm).Assembly.EntryPoint.Invoke(null, new object[] { args });
+      }
+      catch (TargetInvocationException e)
       {
-        throw new TimeoutException("LotusManager did not end; steps left: " + steps.Count);
+        error = e.InnerException;
+      }
+      finally
+      {
+        timer.Dispose();
+        invoker.Dispose();
       }
       error = stepError ?? error;
       if (error != null)
