@@ -233,5 +233,21 @@ namespace FenveTor.AssetManagement.Common
             return _ForceEnableFiltering;
         }
 
+        /// <summary>
+        /// The cached mode, for callers without a repository; false until IsWelvarelApwf(repository) has read it.
+        /// </summary>
+        public static bool IsWelvarelApwf()
+        {
+            return _welvarelMode ?? false;
+        }
+
+        /// <summary>
+        /// The cached additional-filtering switch, as the repository overload answers once it has read it.
+        /// </summary>
+        public static bool GetUseAdditionalFiltering()
+        {
+            return GetUseAdditionalFiltering(null, false);
+        }
+
     }
 }

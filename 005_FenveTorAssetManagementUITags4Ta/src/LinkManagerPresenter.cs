@@ -4,14 +4,15 @@ using System.Data;
 using System.IO.MemoryMappedFiles;
 using System.Windows.Forms;
 using FenveTor.AssetManagement.Common;
-using FenveTor.AssetManagement.Common.Names;
-using FenveTor.AssetManagement.Common.Names.Propeties;
+using static FenveTor.AssetManagement.Common.Names;
+using static FenveTor.AssetManagement.Common.Names.Propeties;
 using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Server;
+using Utilities = FenveTor.AssetManagement.Models.Utilities;
 
 namespace FenveTor.AssetManagement.UI.Tags4Tag
 {

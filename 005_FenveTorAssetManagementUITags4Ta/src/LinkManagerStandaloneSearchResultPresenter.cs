@@ -7,8 +7,9 @@ using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 using log4net;
+using Utilities = FenveTor.AssetManagement.Models.Utilities;
 
 namespace FenveTor.AssetManagement.UI.Tags4Tag
 {

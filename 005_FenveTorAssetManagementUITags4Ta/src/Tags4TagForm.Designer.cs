@@ -1,7 +1,7 @@
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.Drawing;
-using FenveTor.IxvoRa.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Design;
 
 namespace FenveTor.AssetManagement.UI.Tags4Tag
 {
@@ -223,7 +223,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
         	this.VisibilityCheck += new System.EventHandler<System.ComponentModel.CancelEventArgs>(this.Tags4TagForm_VisibilityCheck);
         	this.ReadOnlyChanged += new System.EventHandler(this.Tags4TagForm_ReadOnlyChanged);
         	this.DataRelease += new System.EventHandler(this.Tags4TagForm_DataRelease);
-        	this.Shown += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.PageShowEventArgs>(this.Tags4TagForm_Shown);
+        	this.Shown += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.PageShowEventArgs>(this.Tags4TagForm_Shown);
         	((System.ComponentModel.ISupportInitialize)(this.referencedDataGridView)).EndInit();
         	((System.ComponentModel.ISupportInitialize)(this.bindingSource)).EndInit();
         	this.ResumeLayout(false);

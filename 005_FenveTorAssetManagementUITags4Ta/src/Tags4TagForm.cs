@@ -7,8 +7,8 @@ using System.Windows.Forms;
 using System.Data;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Server;
  
 namespace FenveTor.AssetManagement.UI.Tags4Tag
 {

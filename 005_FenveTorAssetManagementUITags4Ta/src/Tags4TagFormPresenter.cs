@@ -5,9 +5,10 @@ using System.Windows.Forms;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Server;
 using log4net;
+using Utilities = FenveTor.AssetManagement.Models.Utilities;
 
 namespace FenveTor.AssetManagement.UI.Tags4Tag
 {
@@ -35,7 +36,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
 		/// navigation view throws an error at construction.
 		/// </summary>
 		public Tags4TagFormPresenter(Tags4TagPresenter parent) :
-			base(parent.EnvironmentSettings, useDataTableHolder: true)
+			base(parent.EnvironmentSettings, bidirectional: true)
 		{
 			if (parent == null)
 			{
@@ -147,7 +148,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
 			{
 				throw new AssetManagementException(AssetManagement.UI.Tags4Tag.AssetManagement_UI_Tags4Tag.Tags4TagFormPresenter_ErrorMessage_ReferenceTypeIsNotDefined);
 			}
-			navigationViewPropertyDefs = Utilities.GetNavigationViewPropertyDefs(parent.EnvironmentSettings, useTagNavigationViewPropertyDefs: true, repositoryEnvironment: Repository.Environment);
+			navigationViewPropertyDefs = Utilities.GetNavigationViewPropertyDefs(parent.EnvironmentSettings, tagNavigationView: true, environment: Repository.Environment);
 			if (navigationViewPropertyDefs == null)
 			{
 				throw new AssetManagementException(

@@ -10,7 +10,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// <summary>
         /// Viewer control.
         /// </summary>
-        private AxFenveTor.IxvoRa.Interop.AMViewX2Ex.AxAMViewX axAMViewX1;
+        private AxFenveTor.InnoCielo.Interop.AMViewX2Ex.AxAMViewX axAMViewX1;
 
         /// <summary>
         /// Clean up any resources being used.
@@ -32,7 +32,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         private void InitializeComponent()
         {
             System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(DocumentsViewerForm));
-            this.axAMViewX1 = new AxFenveTor.IxvoRa.Interop.AMViewX2Ex.AxAMViewX();
+            this.axAMViewX1 = new AxFenveTor.InnoCielo.Interop.AMViewX2Ex.AxAMViewX();
             ((System.ComponentModel.ISupportInitialize)(this.axAMViewX1)).BeginInit();
             this.SuspendLayout();
             // 

@@ -9,8 +9,8 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
 
     using FenveTor.AssetManagement.Common;
     using FenveTor.AssetManagement.UI.WhereUsed.Properties;
-    using FenveTor.IxvoRa.Meridian.Client;
-    using FenveTor.IxvoRa.Meridian.Server;
+    using FenveTor.InnoCielo.Meridian.Client;
+    using FenveTor.InnoCielo.Meridian.Server;
 
     /// <summary>
     /// Represents the document content and rendition viewer form.
@@ -291,16 +291,46 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// <param name="hWnd">Window handle.</param>
         /// <param name="bRevert">Revert settings.</param>
         /// <returns>Handle.</returns>
-        [DllImport("user32.dll", SetLastError = true)]
-        private static extern IntPtr GetSystemMenu(IntPtr hWnd, bool bRevert);
+        /// <remarks>Managed replacement of user32's GetSystemMenu, which Mono lacks: the window menu is
+        /// the form's context menu, made on first use, and the window's handle stands for it.</remarks>
+        private static IntPtr GetSystemMenu(IntPtr hWnd, bool bRevert)
+        {
+            var form = (Form)Control.FromHandle(hWnd);
+            if (form.ContextMenuStrip == null)
+                form.ContextMenuStrip = new ContextMenuStrip();
+            return hWnd;
+        }
+
+        /// <summary>
+        /// The window menu that a menu handle stands for; null for none.
+        /// </summary>
+        private static ContextMenuStrip SystemMenuOf(IntPtr hMenu)
+        {
+            return (Control.FromHandle(hMenu) as Form)?.ContextMenuStrip;
+        }
+
+        /// <summary>
+        /// The position of the item with the identifier; -1 for none.
+        /// </summary>
+        private static int IndexOfMenuItem(ContextMenuStrip menu, uint id)
+        {
+            for (int i = 0; i < menu.Items.Count; i++)
+                if (menu.Items[i].Tag is uint && (uint)menu.Items[i].Tag == id)
+                    return i;
+            return -1;
+        }
 
         /// <summary>
         /// Determines the number of items in a menu.
         /// </summary>
         /// <param name="hMenu">Handle to the menu.</param>
         /// <returns>Number of items.</returns>
-        [DllImport("user32.dll", SetLastError = true)]
-        private static extern int GetMenuItemCount(IntPtr hMenu);
+        /// <remarks>Managed replacement of user32's GetMenuItemCount.</remarks>
+        private static int GetMenuItemCount(IntPtr hMenu)
+        {
+            var menu = SystemMenuOf(hMenu);
+            return menu == null ? -1 : menu.Items.Count;
+        }
 
         /// <summary>
         /// Retrieves the menu item identifier of a menu item located at the specified position in a menu.
@@ -308,8 +338,12 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// <param name="hMenu">Handle to the menu.</param>
         /// <param name="nPos">Menu item position.</param>
         /// <returns>Menu item identifier.</returns>
-        [DllImport("user32.dll", SetLastError = true)]
-        private static extern uint GetMenuItemID(IntPtr hMenu, int nPos);
+        /// <remarks>Managed replacement of user32's GetMenuItemID.</remarks>
+        private static uint GetMenuItemID(IntPtr hMenu, int nPos)
+        {
+            var menu = SystemMenuOf(hMenu);
+            return menu != null && nPos >= 0 && nPos < menu.Items.Count && menu.Items[nPos].Tag is uint ? (uint)menu.Items[nPos].Tag : 0xFFFFFFFF;
+        }
 
         /// <summary>
         /// Inserts a new menu item into a menu, moving other items down the menu.
@@ -320,9 +354,12 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// <param name="item_id">The identifier of the new menu item or, if the uFlags parameter has the MF_POPUP flag set, a handle to the drop-down menu or submenu.</param>
         /// <param name="item_text">The content of the new menu item.</param>
         /// <returns>If the function succeeds, the return value is true.</returns>
-        [DllImport("user32", CharSet = CharSet.Auto, SetLastError = true)]
-        [return: MarshalAs(UnmanagedType.Bool)]
-        private static extern bool InsertMenu(IntPtr hmenu, uint position, uint flags, uint item_id, [MarshalAs(UnmanagedType.LPTStr)] string item_text);
+        /// <remarks>Managed replacement of user32's InsertMenu (by command).</remarks>
+        private static bool InsertMenu(IntPtr hmenu, uint position, uint flags, uint item_id, string item_text)
+        {
+            var item = new MENUITEMINFO { fType = (flags & MF_SEPARATOR) != 0 ? MFT_SEPARATOR : MFT_STRING, wID = item_id, dwTypeData = item_text };
+            return InsertMenuItem(hmenu, position, false, ref item);
+        }
 
         /// <summary>
         /// Inserts a new menu item at the specified position in a menu.
@@ -332,8 +369,27 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// <param name="fByPosition">The meaning of uItem and whether the new menu item is inserted by position.</param>
         /// <param name="lpmii">The menu item to insert.</param>
         /// <returns>If the function succeeds, the return value is nonzero.</returns>
-        [DllImport("user32.dll", SetLastError = true)]
-        private static extern bool InsertMenuItem(IntPtr hMenu, uint uItem, bool fByPosition, [In] ref MENUITEMINFO lpmii);
+        /// <remarks>Managed replacement of user32's InsertMenuItem (by command): the new item goes before
+        /// the item with the identifier uItem, or last when none has it. Choosing it sends the form
+        /// WM_SYSCOMMAND with the item's identifier, as the window menu does.</remarks>
+        private static bool InsertMenuItem(IntPtr hMenu, uint uItem, bool fByPosition, [In] ref MENUITEMINFO lpmii)
+        {
+            var menu = SystemMenuOf(hMenu);
+            if (menu == null)
+                return false;
+            var form = (DocumentsViewerForm)Control.FromHandle(hMenu);
+            uint id = lpmii.wID;
+            ToolStripItem item = (lpmii.fType & MFT_SEPARATOR) != 0 ? (ToolStripItem)new ToolStripSeparator() : new ToolStripMenuItem(lpmii.dwTypeData);
+            item.Tag = id;
+            item.Click += (sender, e) =>
+            {
+                var message = Message.Create(hMenu, (int)WM_SYSCOMMAND, new IntPtr(id), IntPtr.Zero);
+                form.WndProc(ref message);
+            };
+            int index = IndexOfMenuItem(menu, uItem);
+            menu.Items.Insert(index < 0 ? menu.Items.Count : index, item);
+            return (lpmii.fMask & MIIM_STATE) == 0 || SetMenuItemInfo(hMenu, id, false, ref lpmii);
+        }
 
         /// <summary>
         /// Retrieves information about a menu item.
@@ -354,8 +410,22 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// <param name="fByPosition">Meaning of uItem.</param>
         /// <param name="lpmii">The new menu item information.</param>
         /// <returns>If the function succeeds, the return value is true.</returns>
-        [DllImport("user32.dll", SetLastError = true)]
-        private static extern bool SetMenuItemInfo(IntPtr hMenu, uint uItem, bool fByPosition, [In] ref MENUITEMINFO lpmii);
+        /// <remarks>Managed replacement of user32's SetMenuItemInfo (by command; the state only).</remarks>
+        private static bool SetMenuItemInfo(IntPtr hMenu, uint uItem, bool fByPosition, [In] ref MENUITEMINFO lpmii)
+        {
+            var menu = SystemMenuOf(hMenu);
+            int index = menu == null ? -1 : IndexOfMenuItem(menu, uItem);
+            if (index < 0)
+                return false;
+            if ((lpmii.fMask & MIIM_STATE) != 0)
+            {
+                menu.Items[index].Enabled = (lpmii.fState & MFS_GRAYED) == 0;
+                var menuItem = menu.Items[index] as ToolStripMenuItem;
+                if (menuItem != null)
+                    menuItem.Checked = (lpmii.fState & MFS_CHECKED) != 0;
+            }
+            return true;
+        }
 
         /// <summary>
         /// Enables, disables, or grays the specified menu item.
@@ -552,7 +622,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             this.Text = AssetManagement_UI_WhereUsed.DocumentViewerForm_ViewerMessage_DocumentIsNotSelected;
             this.axAMViewX1.PutBgString(
                     AssetManagement_UI_WhereUsed.DocumentViewerForm_ViewerMessage_DocumentIsNotSelected,
-                    IxvoRa.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
+                    InnoCielo.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
         }
 
         private void ShowUserHasNotPrivilegeToViewContentOrRendition()
@@ -561,7 +631,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             this.Text = AssetManagement_UI_WhereUsed.DocumentViewerForm_UserHasNotPrivilegeToViewDocumentContentOrRendition;
             this.axAMViewX1.PutBgString(
                     AssetManagement_UI_WhereUsed.DocumentViewerForm_UserHasNotPrivilegeToViewDocumentContentOrRendition,
-                    IxvoRa.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
+                    InnoCielo.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
         }
 
         private void ShowContent()
@@ -591,19 +661,19 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 object editHotspots = "AllowEditHotspots";
                 object notAllow = false;
                 this.axAMViewX1.PutProperty(ref editHotspots, ref notAllow);
-                this.axAMViewX1.ShowFileEx2(this.contentPath, (int)IxvoRa.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2ShowFile, this.contentFormat, this.document.ID, null, null);
+                this.axAMViewX1.ShowFileEx2(this.contentPath, (int)InnoCielo.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2ShowFile, this.contentFormat, this.document.ID, null, null);
                 // Clears any message left from an earlier view once a file is shown.
-                this.axAMViewX1.PutBgString(null, IxvoRa.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
+                this.axAMViewX1.PutBgString(null, InnoCielo.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
             }
             else
             {
                 if (!string.IsNullOrEmpty(this.contentMessage))
-                    this.axAMViewX1.PutBgString(this.contentMessage, IxvoRa.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
+                    this.axAMViewX1.PutBgString(this.contentMessage, InnoCielo.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
                 else
-                    this.axAMViewX1.PutBgString(null, IxvoRa.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
+                    this.axAMViewX1.PutBgString(null, InnoCielo.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
 
                 // No path means no file: the viewer is emptied after the message is set.
-                this.axAMViewX1.ShowFileEx2(null, (int)IxvoRa.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2NoFile, null, null, null, null);
+                this.axAMViewX1.ShowFileEx2(null, (int)InnoCielo.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2NoFile, null, null, null, null);
             }
 
             this.SyncSystemMenuState();
@@ -623,17 +693,17 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 object editHotspots = "AllowEditHotspots";
                 object notAllow = false;
                 this.axAMViewX1.PutProperty(ref editHotspots, ref notAllow);
-                this.axAMViewX1.ShowFileEx2(this.renditionPath, (int)IxvoRa.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2ShowFile, this.renditionFormat, this.document.ID, null, null);
-                this.axAMViewX1.PutBgString(null, IxvoRa.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
+                this.axAMViewX1.ShowFileEx2(this.renditionPath, (int)InnoCielo.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2ShowFile, this.renditionFormat, this.document.ID, null, null);
+                this.axAMViewX1.PutBgString(null, InnoCielo.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
             }
             else
             {
                 if (!string.IsNullOrEmpty(this.renditionMessage))
-                    this.axAMViewX1.PutBgString(this.renditionMessage, IxvoRa.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
+                    this.axAMViewX1.PutBgString(this.renditionMessage, InnoCielo.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
                 else
-                    this.axAMViewX1.PutBgString(null, IxvoRa.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
+                    this.axAMViewX1.PutBgString(null, InnoCielo.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NOELLIPSES);
 
-                this.axAMViewX1.ShowFileEx2(null, (int)IxvoRa.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2NoFile, null, null, null, null);
+                this.axAMViewX1.ShowFileEx2(null, (int)InnoCielo.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2NoFile, null, null, null, null);
             }
 
             this.SyncSystemMenuState();
@@ -666,8 +736,8 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
 
             // The viewer's message and file are cleared along with the fields, so nothing from the
             // old document stays on screen.
-            this.axAMViewX1.PutBgString(null, IxvoRa.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NORMAL);
-            this.axAMViewX1.ShowFileEx2(null, (int)IxvoRa.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2NoFile, null, null, null, null);
+            this.axAMViewX1.PutBgString(null, InnoCielo.Interop.AMViewX2Ex.BGSTRINGTYPES.BGSTR_NORMAL);
+            this.axAMViewX1.ShowFileEx2(null, (int)InnoCielo.Interop.AMViewX2Ex.BCViewerStartupFlags.ShowFileEx2NoFile, null, null, null, null);
 
             // With null, both view items are grayed and unchecked until a view is shown.
             this.renditionSelected = null;

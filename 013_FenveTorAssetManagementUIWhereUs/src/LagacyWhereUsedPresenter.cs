@@ -2,13 +2,10 @@ using System;
 using System.Data;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Models;
-using FenveTor.AssetManagement.Settings.Bindings;
 using FenveTor.AssetManagement.Settings.Common;
-using FenveTor.AssetManagement.Settings.DocNavView;
-using FenveTor.AssetManagement.Settings.StoredProperties;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian.Extensions;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.AssetManagement.Settings.Environment;
 
 namespace FenveTor.AssetManagement.UI.WhereUsed

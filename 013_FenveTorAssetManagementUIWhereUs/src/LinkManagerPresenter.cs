@@ -6,7 +6,7 @@ using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 using System.Windows.Forms;
 using Utilities = FenveTor.AssetManagement.Models.Utilities;
 
@@ -121,7 +121,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 throw new AssetManagementException(AssetManagement_UI_WhereUsed.LinkManagerPresenter_ErrorMessage_ObjectDocumentTypeIsNotSelected);
             }
 
-            this.navigationViewPropertyDefs = Utilities.GetNavigationViewPropertyDefs(this.settings, serverSide: false, environment: this.repository.Environment);
+            this.navigationViewPropertyDefs = Utilities.GetNavigationViewPropertyDefs(this.settings, tagNavigationView: false, environment: this.repository.Environment);
             if (this.navigationViewPropertyDefs == null)
             {
                 throw new AssetManagementException(AssetManagement_UI_WhereUsed.LinkManagerPresenter_ErrorMessage_NavigationViewIsNotDefined);
@@ -146,9 +146,9 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             this.referencesIsIncoming = !(settings.referenceSet?.refenceIsIncomingForDocument ?? false);
             this.userHasPrivilegeForCurrentDocument = Utilities.IsUserPrivilegedToManageDocumentLinks(currentDocument);
 
-            this.documentLinkManager = new DocumentLinkManager(this.repository, this.currentDocument, this.docRefType,newReferenceNameSelector: null,owner);
+            this.documentLinkManager = new DocumentLinkManager(this.repository, this.currentDocument, this.docRefType,customNewReferenceNameSelector: null,owner);
             
-            this.referencedDocumentSetPresenter = new LinkManagerReferencedDocumentsPresenter(this.settings, this.repository, this.currentDocument, this.tagDocumentType, this.docRefType, this.navigationViewPropertyDefs, this.includedDocumentTypes, shouldSupportPropertyReadSpeedup: false);
+            this.referencedDocumentSetPresenter = new LinkManagerReferencedDocumentsPresenter(this.settings, this.repository, this.currentDocument, this.tagDocumentType, this.docRefType, this.navigationViewPropertyDefs, this.includedDocumentTypes, bidirectional: false);
             // The helper columns are added before the first RefreshData so the row processors find
             // them when rows arrive. AcceptChanges leaves the schema change with no pending row
             // state.
@@ -167,12 +167,12 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             ((IDocumentSetPresenter)this.referencedDocumentSetPresenter).RefreshData();
 
             this.searchResultPresenter = new LinkManagerStandaloneSearchResultPresenter(
-                selectedObjectName: this.currentDocument.Name, 
+                currentDocumentName: this.currentDocument.Name, 
                 settings: this.settings, 
                 searchParametersRetriever: this.ProvideSearchParameters, 
                 repository: this.repository, 
                 tagDocumentType: this.tagDocumentType,
-                objectDocumentTypes: this.includedDocumentTypes, 
+                includedDocumentTypes: this.includedDocumentTypes, 
                 docRefType: this.docRefType,
                 false);
             this.foundLinkableColumn.ExtendedProperties["Hidden"] = true;
@@ -280,7 +280,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
 
         IAsyncDocumentSetPresenter ILinkManagerPresenter.ReferencedDocumentSetPresenter => this.referencedDocumentSetPresenter;
 
-        IFragmentingDocumentSetPresenter ILinkManagerPresenter.SearchResultPresenter => this.searchResultPresenter;
+        IAsyncFragmentingDocumentSetPresenter ILinkManagerPresenter.SearchResultPresenter => this.searchResultPresenter;
 
         DataColumn ILinkManagerPresenter.ReferencedUnlinkableColumn => this.referencedUnlinkableColumn;
 
@@ -422,7 +422,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                         // below 65, so the count is 65 - 60 = 5.
                         IList<string> chunk = inDocumentIds.GetRange(index, ((index + chunkSize) < inDocumentIds.Count) ? chunkSize : inDocumentIds.Count - index);
                         var chunkIterator = chunk.GetEnumerator();
-                        var exceptionIterator = this.documentLinkManager.Unlink(chunk, isInLinks: true, true).GetEnumerator();
+                        var exceptionIterator = this.documentLinkManager.Unlink(chunk, incoming: true, true).GetEnumerator();
                         // Ids and results are paired by position, and the loop stops at the
                         // shorter sequence. An id with no paired result gets no entry in
                         // idToUnlinkException, so no error is shown for it.
@@ -451,7 +451,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                     {
                         IList<string> chunk = outDocumentIds.GetRange(index, ((index + chunkSize) < outDocumentIds.Count) ? chunkSize : outDocumentIds.Count - index);
                         var chunkIterator = chunk.GetEnumerator();
-                        var exceptionIterator = this.documentLinkManager.Unlink(chunk, isInLinks: false, true).GetEnumerator();
+                        var exceptionIterator = this.documentLinkManager.Unlink(chunk, incoming: false, true).GetEnumerator();
                         while (chunkIterator.MoveNext() && exceptionIterator.MoveNext())
                         {
                             DataRow row = idToRow[chunkIterator.Current];
@@ -547,7 +547,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 this.navigationViewPropertyDefs.Dispose();
             }
 
-            this.navigationViewPropertyDefs = Utilities.GetNavigationViewPropertyDefs(this.settings, serverSide: false, environment: this.repository.Environment);
+            this.navigationViewPropertyDefs = Utilities.GetNavigationViewPropertyDefs(this.settings, tagNavigationView: false, environment: this.repository.Environment);
             if (this.navigationViewPropertyDefs == null)
             {
                 throw new AssetManagementException(AssetManagement_UI_WhereUsed.LinkManagerPresenter_ErrorMessage_NavigationViewIsNotDefined);
@@ -581,7 +581,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 ((IDisposable)this.documentLinkManager).Dispose();
             }
 
-            this.documentLinkManager = new DocumentLinkManager(this.repository, this.currentDocument, this.docRefType, newReferenceNameSelector: null, owner: ownerWin);
+            this.documentLinkManager = new DocumentLinkManager(this.repository, this.currentDocument, this.docRefType, customNewReferenceNameSelector: null, owner: ownerWin);
 
             this.referencedDocumentSetPresenter.Reinitialize(this.repository, this.currentDocument, this.tagDocumentType, this.docRefType, this.navigationViewPropertyDefs, this.includedDocumentTypes);
             ((IDocumentSetPresenter)this.referencedDocumentSetPresenter).RefreshData();

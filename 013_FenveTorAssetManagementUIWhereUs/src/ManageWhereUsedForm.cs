@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Windows.Forms;
 using log4net;
-using FenveTor.AssetManagement.UI.WhereUsed.Properties;
 using FenveTor.AssetManagement.UICommon;
 using System.Drawing;
 using FenveTor.AssetManagement.Settings;
@@ -11,6 +10,8 @@ using FenveTor.AssetManagement.Common;
 
 namespace FenveTor.AssetManagement.UI.WhereUsed
 {
+    using FenveTor.AssetManagement.UI.WhereUsed.Properties;
+
     public partial class ManageWhereUsedForm : Form
     {
         #region Static (Private)

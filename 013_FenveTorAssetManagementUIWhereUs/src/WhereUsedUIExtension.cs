@@ -1,18 +1,16 @@
 using System;
 using System.Runtime.InteropServices;
 using Microsoft.Win32;
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Server;
-using FenveTor.IxvoRa.Meridian.Client;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Client;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.UICommon;
 using FenveTor.AssetManagement.UICommon.UIExtensions;
 using FenveTor.AssetManagement.Settings;
 using FenveTor.AssetManagement.Settings.Environment;
-using FenveTor.IxvoRa.Meridian.Scripting;
+using FenveTor.InnoCielo.Meridian.Scripting;
 using FenveTor.AssetManagement.Models;
-using FenveTor.AssetManagement.Models.Booking;
-using FenveTor.AssetManagement.Common.Diagnostics;
 
 namespace FenveTor.AssetManagement.UI.WhereUsed
 {

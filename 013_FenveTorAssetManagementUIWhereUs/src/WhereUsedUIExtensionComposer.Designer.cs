@@ -32,9 +32,9 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             // UIExtensionComposer
             // 
             this.DisplayName = "AssetManagementWhereUsed";
-            this.DataInitialize += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.InitializeEventArgs>(this.WhereUsedUIExtensionComposer_DataInitialize);
+            this.DataInitialize += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.InitializeEventArgs>(this.WhereUsedUIExtensionComposer_DataInitialize);
             this.DataRelease += new System.EventHandler(this.WhereUsedUIExtensionComposer_DataRelease);
-            this.ExtensionRegister += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.ExtensionRegisterEventArgs>(this.UIExtensionComposer_ExtensionRegister);
+            this.ExtensionRegister += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.ExtensionRegisterEventArgs>(this.UIExtensionComposer_ExtensionRegister);
 
         }
 

@@ -5,16 +5,15 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using log4net;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.Common;
-using FenveTor.IxvoRa.Meridian.Extensions;
-using FenveTor.IxvoRa.Meridian.Client;
-using FenveTor.IxvoRa.Meridian.Scripting;
+using FenveTor.InnoCielo.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Client;
+using FenveTor.InnoCielo.Meridian.Scripting;
 using FenveTor.AssetManagement.Models;
-using FenveTor.AssetManagement.Common.Diagnostics;
 using FenveTor.AssetManagement.UICommon.UIExtensions;
 namespace FenveTor.AssetManagement.UI.WhereUsed
 {

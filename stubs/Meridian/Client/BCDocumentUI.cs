@@ -1,5 +1,5 @@
 // Stand-in for the host client API (not the real product): a document in the client. The stand-in
-// vault keeps no file content, so no local copy is ever made at the document's location.
+// vault keeps a document's content as text (VaultObject.Content); see BCDocumentUI.Viewer.cs.
 using System;
 using System.IO;
 

@@ -8,5 +8,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
     ScriptData = 2,
     NameAsLabel = 4,
     AttrDefWriteable = 8,
+    WithLock = 16,
   }
 }
