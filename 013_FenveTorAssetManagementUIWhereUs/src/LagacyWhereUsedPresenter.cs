@@ -70,7 +70,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// </summary>
         protected override MeridianNavigationViewDisplayId DefaultNavigationViewDisplayName
         {
-            get { return Settings.Common.Names.Legacy.DocViewName; }
+            get { return (MeridianNavigationViewDisplayId)Settings.Common.Names.Legacy.DocViewName; }
         }
 
 
@@ -78,7 +78,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// </summary>
         protected override MeridianStoredPropertyCollectionId DefaultViewStoredPropertyCollectionName
         {
-            get { return Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultDocumentView; }
+            get { return (MeridianStoredPropertyCollectionId)Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultDocumentView; }
         }
 
         #endregion Properties

@@ -1,5 +1,8 @@
-// Stand-in for the host API (not the real product): one property condition of a search query.
+// Stand-in for the host API (not the real product): one property condition of a search query. A
+// filter without a property matches when any of the object's properties meets it.
 using System;
+using System.Linq;
+using System.Text.RegularExpressions;
 
 namespace FenveTor.InnoCielo.Meridian.Server
 {
@@ -13,7 +16,22 @@ namespace FenveTor.InnoCielo.Meridian.Server
 
     internal bool Matches(VaultObject data)
     {
-      var equal = string.Equals(Convert.ToString(Repository.PropertyValue(data, Property.FullName)), Convert.ToString(Value), StringComparison.OrdinalIgnoreCase);
+      if (Property == null)
+      {
+        return data.Properties.Any(p => Meets(p.Value));
+      }
+      return Meets(Convert.ToString(Repository.PropertyValue(data, Property.FullName)));
+    }
+
+    bool Meets(string value)
+    {
+      value = value ?? string.Empty;
+      var text = Convert.ToString(Value);
+      if (Operator == OperatorKind.Like)
+      {
+        return Regex.IsMatch(value, "^" + Regex.Escape(text).Replace(@"\*", ".*").Replace(@"\?", ".") + "$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+      }
+      var equal = string.Equals(value, text, StringComparison.OrdinalIgnoreCase);
       return Operator == OperatorKind.opNotEqual ? !equal : equal;
     }
   }

@@ -1,4 +1,5 @@
 // Stand-in for the host API (not the real product): comparison of a search query's property filter.
+// Names the files spell differently are aliases of one value.
 namespace FenveTor.InnoCielo.Meridian.Server
 {
   public enum OperatorKind
@@ -7,6 +8,12 @@ namespace FenveTor.InnoCielo.Meridian.Server
     OpEqual = Equal,
     opEqual = Equal,
     OperatorEquals = Equal,
+    koEqual = Equal,
+    oEqual = Equal,
     opNotEqual,
+    /// <summary>Matches with the wildcards * (any text) and ? (one character).</summary>
+    Like,
+    koWithWildcard = Like,
+    oLike = Like,
   }
 }
