@@ -117,7 +117,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
 				{
 					// The table holder is released before the document set and the cloned
 					// repository.
-					dataTableHolder.Dispose();
+					((IDisposable)dataTableHolder).Dispose();
 
 					if (Documents != null && !Documents.IsDisposed)
 					{
@@ -177,7 +177,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
                     }
                     navigationViewPropertyCollection.Add(repository.GetPropertyDef(settings.tagSet.ObjectCategoryProperty.value));
                 }
-                BCCollection<BCDocument> queryResult = repository.ExecuteQuery(
+                var queryResult = repository.ExecuteQuery(
                     searchQuery,
                     navigationViewPropertyCollection,
                     SortKind.UseNavigationViewSortKind);

@@ -56,7 +56,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
 				{
 					if (dataTableHolder != null)
 					{
-						dataTableHolder.Dispose();
+						((IDisposable)dataTableHolder).Dispose();
 					}
 				}
 			}
@@ -171,7 +171,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
 
 			if (dataTableHolder != null)
 			{
-				dataTableHolder.Dispose();
+				((IDisposable)dataTableHolder).Dispose();
 				dataTableHolder = null;
 			}
 

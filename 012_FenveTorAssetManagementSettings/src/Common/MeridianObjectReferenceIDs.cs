@@ -8,7 +8,7 @@ namespace FenveTor.AssetManagement.Settings.Common
     /// </summary>
     public class MeridianObjectId
     {
-        private String value;
+        public String value;
 
         public bool Readable { get; private set; }
 

@@ -15,6 +15,10 @@ namespace FenveTor.AssetManagement.Settings.Environment
         public bool? globalSearchScope { get; set; }
         public bool? newTagsFolderIsSelectable { get; set; }
         public Common.MeridianNavigationViewDisplayId templateView { get; set; }
+        /// <summary>
+        /// The property that holds an object's category; no stored setting holds it yet, so it stays null.
+        /// </summary>
+        public Common.MeridianPropertyId ObjectCategoryProperty { get; set; }
 
         public TagSet() { }
         /// <summary>
