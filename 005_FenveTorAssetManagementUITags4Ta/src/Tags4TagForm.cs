@@ -138,7 +138,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
                         // which the constructor sets to the incoming icon. Every other value shows
                         // the outgoing icon.
                         bool incoming = "In".Equals(dataRow[this.presenter.ReferenceDirectionColumn].ToString(), StringComparison.Ordinal);
-                        e.Value = incoming ? null : AssetManagement_UI_Common.Outgoing_Regular_ico;
+                        e.Value = incoming ? null : AssetManagement_UI_Common.Outgoing_Regular_img;
                     }
                 }
             }

@@ -269,9 +269,9 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
                     // A just-linked row always shows the "added" icon, even if the row also
                     // carries an unlinkable error.
                     if (justNowLinked)
-                        e.Value = AssetManagement_UI_Common.Tag_Added_ico;
+                        e.Value = AssetManagement_UI_Common.Tag_Added_img;
                     else if (unlinkable)
-                        e.Value = AssetManagement_UI_Common.Tag_Grayed_ico;
+                        e.Value = AssetManagement_UI_Common.Tag_Grayed_img;
                 }
                 else if (columnIndex == referencedDirectionIconColumn.Index)
                 {
@@ -279,11 +279,11 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
                     // null value, is drawn as outgoing.
                     bool incoming = "In".Equals(dataRow[referencedRefDirectionDataColumn].ToString(), StringComparison.Ordinal);
                     if (justNowLinked)
-                        e.Value = incoming ? AssetManagement_UI_Common.Incoming_Added_ico : AssetManagement_UI_Common.Outgoing_Added_ico;
+                        e.Value = incoming ? AssetManagement_UI_Common.Incoming_Added_img : AssetManagement_UI_Common.Outgoing_Added_img;
                     else if (unlinkable)
-                        e.Value = incoming ? AssetManagement_UI_Common.Incoming_Grayed_ico : AssetManagement_UI_Common.Outgoing_Grayed_ico;
+                        e.Value = incoming ? AssetManagement_UI_Common.Incoming_Grayed_img : AssetManagement_UI_Common.Outgoing_Grayed_img;
                     else if (!incoming)
-                        e.Value = AssetManagement_UI_Common.Outgoing_Regular_ico;
+                        e.Value = AssetManagement_UI_Common.Outgoing_Regular_img;
                 }
             }
         }
@@ -370,21 +370,21 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
                 if (columnIndex == foundStatusImageColumn.Index)
                 {
                     if (unlinkable)
-                        e.Value = AssetManagement_UI_Common.Tag_Grayed_ico;
+                        e.Value = AssetManagement_UI_Common.Tag_Grayed_img;
                 }
                 else if (columnIndex == foundIncomingLinkingStateColumn.Index)
                 {
                     if (!linkableIn)
-                        e.Value = AssetManagement_UI_Common.Nothing_ico;
+                        e.Value = AssetManagement_UI_Common.Nothing_img;
                     else if (unlinkable)
-                        e.Value = AssetManagement_UI_Common.Incoming_Grayed_ico;
+                        e.Value = AssetManagement_UI_Common.Incoming_Grayed_img;
                 }
                 else if (columnIndex == foundOutgoingLinkingStateColumn.Index)
                 {
                     if (!linkableOut)
-                        e.Value = AssetManagement_UI_Common.Nothing_ico;
+                        e.Value = AssetManagement_UI_Common.Nothing_img;
                     else if (unlinkable)
-                        e.Value = AssetManagement_UI_Common.Outgoing_Grayed_ico;
+                        e.Value = AssetManagement_UI_Common.Outgoing_Grayed_img;
                 }
             }
         }

@@ -542,11 +542,11 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 // referenced row.
                 if ((bool)dataRow[formPresenter.ReferencedJustNowLinkedColumn])
                 {
-                    e.Value = AssetManagement_UI_Common.Document_Added_ico;
+                    e.Value = AssetManagement_UI_Common.Document_Added_img;
                 }
                 else if (dataRow.GetColumnError(formPresenter.ReferencedUnlinkableColumn).Length > 0)
                 {
-                    e.Value = AssetManagement_UI_Common.Document_Grayed_ico;
+                    e.Value = AssetManagement_UI_Common.Document_Grayed_img;
                 }
             }
         }
@@ -650,7 +650,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             if (columnIndex == foundStatusImageColumn.Index
                 && dataRow.GetColumnError(formPresenter.SearchResultLinkableColumn).Length > 0)
             {
-                e.Value = AssetManagement_UI_Common.Document_Grayed_ico;
+                e.Value = AssetManagement_UI_Common.Document_Grayed_img;
             }
         }
 

@@ -303,6 +303,9 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             {
                 DataTable table = this.presenter.GetReferencedDocuments();
                 this.bindingSource.DataSource = table;
+                // The grid takes up a new table only when it is bound again.
+                this.documentsDataGridView.DataSource = null;
+                this.documentsDataGridView.DataSource = this.bindingSource;
                 this.noObjectsFoundLabel.Visible = table == null;
                 ApplyFolderFilter();
             }

@@ -1,0 +1,103 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using FenveTor.AssetManagement.UI.Tags4Tag;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Server;
+using MeridianClient;
+using Xunit;
+
+namespace FenveTor.Tests
+{
+  [Collection("Excel")]
+  public class Tags4TagTests
+  {
+    /// <summary>Tag-to-tag links shown; Pump (T1) points to Valve (T2), Motor (T3) points to Pump; Filter (T4) is free.</summary>
+    static BCRepository Vault(bool tagToTagLinksShown = true)
+    {
+      var settings = ModelsVault.Settings();
+      settings.referenceSet.tag2TagReferencesAreVisible = tagToTagLinksShown;
+      return AssetVault.Create(settings, v =>
+      {
+        v.Documents.Add(new VaultObject { Id = "T3", Name = "Motor.tag", Parent = "F1", Type = "Tag" });
+        v.Documents.Add(new VaultObject { Id = "T4", Name = "Filter.tag", Parent = "F1", Type = "Tag" });
+        v.Documents.Last().SetProperty("Tags.TagId", "F-1");
+        v.References.Add(new VaultReference { Id = "R3", Type = "RT1", Source = "T1", Destination = "T2" });
+        v.References.Add(new VaultReference { Id = "R4", Type = "RT1", Source = "T3", Destination = "T1" });
+      });
+    }
+
+    /// <summary>The page as the composer builds it for a licence holder (the stand-in's licence server refuses).</summary>
+    static BCExtensionPageControl Page(ExtensionHost host)
+    {
+      var composer = new Tags4TagUIExtensionComposer { ExtensionHost = host };
+      composer.RaiseDataInitialize(new InitializeEventArgs { Host = composer.ExtensionHost });
+      var presenter = typeof(Tags4TagUIExtensionComposer).GetField("presenter", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(composer);
+      var pagePresenter = presenter.GetType().GetMethod("GetDocumentListPagePresenter").Invoke(presenter, null);
+      return (BCExtensionPageControl)System.Activator.CreateInstance(typeof(Tags4TagForm), BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { pagePresenter }, null);
+    }
+
+    static List<string> Links(DataGridView grid)
+    {
+      return grid.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["_DISPLAYNAME"].Value + " " + r.Cells["RefDirection"].Value).OrderBy(l => l).ToList();
+    }
+
+    [Theory]
+    [InlineData(true, 1)]
+    [InlineData(false, 0)]
+    public void RegistersOnTheTagTypeWhenTagToTagLinksAreShown(bool shown, int attachments)
+    {
+      var repository = Vault(shown);
+      using (var session = new ExtensionSession(repository.Vault.FilePath, "Tags4TagUIExtension"))
+      {
+        session.Register();
+        Assert.Equal(2, session.Status());
+        Assert.Equal(attachments, session.Repository.Vault.UIExtensions.Single(x => x.Name == "Tags4TagUIExtension").AttachedTo.Count(a => a.Kind == "DocumentType" && a.Target == "DT2"));
+
+        session.Unregister();
+        Assert.Equal(0, session.Status());
+      }
+    }
+
+    [Fact]
+    public void ShowsTheTagsLinkedBothWaysAndLinksAndUnlinksFoundTags()
+    {
+      var repository = Vault();
+      using (var window = new Form())
+      using (var dialogs = new ModalDialogs())
+      {
+        var host = AssetVault.Host(repository, "T1", window);
+        var page = Page(host);
+        Assert.True(AssetVault.Show(page, host, window));
+        var grid = ModalDialogs.Find<DataGridView>(page, "referencedDataGridView");
+        Assert.Equal(new[] { "Motor.tag In", "Valve.tag Out" }, Links(grid));
+
+        List<string> found = null;
+        dialogs.Answer<Tags4TagLinkManagerForm>(form =>
+        {
+          ModalDialogs.Find<TextBox>(form, "objectNumberTextBox").Text = "F-*";
+          ModalDialogs.Find<Button>(form, "findButton").PerformClick();
+          var foundGrid = ModalDialogs.Find<DataGridView>(form, "foundDataGridView");
+          found = AssetVault.Column(foundGrid, "_DISPLAYNAME");
+          foundGrid.Rows[0].Selected = true;
+          ModalDialogs.Find<Button>(form, "createIncomingLinksButton").PerformClick();
+
+          var referenced = ModalDialogs.Find<DataGridView>(form, "referencedDataGridView");
+          referenced.ClearSelection();
+          referenced.Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells["_DISPLAYNAME"].Value == "Valve.tag").Selected = true;
+          ModalDialogs.Find<Button>(form, "removeLinkButton").PerformClick();
+          form.Close();
+        });
+        ModalDialogs.Find<Button>(page, "manageLinksButton").PerformClick();
+
+        Assert.Equal(new[] { "Filter.tag" }, found);
+        Assert.Equal(new[] { "Filter.tag In", "Motor.tag In" }, Links(grid));
+        Assert.Contains(repository.Vault.References, r => r.Source == "T4" && r.Destination == "T1");
+        Assert.Single(dialogs.Messages);
+      }
+    }
+  }
+}
