@@ -90,7 +90,7 @@ namespace FenveTor.InnoCielo.Meridian
     }
   }
 
-  public class VaultUser
+  public partial class VaultUser
   {
     [XmlAttribute] public string Name;
     [XmlAttribute] public string FullName;
@@ -104,14 +104,14 @@ namespace FenveTor.InnoCielo.Meridian
     [XmlAttribute] public string DisplayName;
   }
 
-  public class VaultPropertySet
+  public partial class VaultPropertySet
   {
     [XmlAttribute] public string Name;
     [XmlAttribute] public string DisplayName;
     [XmlElement("PropertyDef")] public List<VaultPropertyDef> PropertyDefs = new List<VaultPropertyDef>();
   }
 
-  public class VaultPropertyDef
+  public partial class VaultPropertyDef
   {
     [XmlAttribute] public string Name;
     [XmlAttribute] public string DisplayName;

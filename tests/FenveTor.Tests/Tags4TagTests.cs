@@ -20,7 +20,7 @@ namespace FenveTor.Tests
     {
       var settings = ModelsVault.Settings();
       settings.referenceSet.tag2TagReferencesAreVisible = tagToTagLinksShown;
-      return AssetVault.Create(settings, v =>
+      return WhereUsedVault.Create(settings, v =>
       {
         v.Documents.Add(new VaultObject { Id = "T3", Name = "Motor.tag", Parent = "F1", Type = "Tag" });
         v.Documents.Add(new VaultObject { Id = "T4", Name = "Filter.tag", Parent = "F1", Type = "Tag" });
@@ -53,7 +53,7 @@ namespace FenveTor.Tests
       var repository = Vault(shown);
       using (var session = new ExtensionSession(repository.Vault.FilePath, "Tags4TagUIExtension"))
       {
-        session.Register();
+        Assert.Empty(Modal.Run(session.Register));
         Assert.Equal(2, session.Status());
         Assert.Equal(attachments, session.Repository.Vault.UIExtensions.Single(x => x.Name == "Tags4TagUIExtension").AttachedTo.Count(a => a.Kind == "DocumentType" && a.Target == "DT2"));
 
@@ -67,36 +67,35 @@ namespace FenveTor.Tests
     {
       var repository = Vault();
       using (var window = new Form())
-      using (var dialogs = new ModalDialogs())
       {
-        var host = AssetVault.Host(repository, "T1", window);
-        var page = Page(host);
-        Assert.True(AssetVault.Show(page, host, window));
-        var grid = ModalDialogs.Find<DataGridView>(page, "referencedDataGridView");
+        var host = WhereUsedVault.Host(repository, "T1", window);
+        BCExtensionPageControl page = null;
+        var licence = Modal.Run(() => page = Page(host));
+        Assert.True(WhereUsedVault.Show(page, host, window));
+        var grid = Modal.Get<DataGridView>(page, "referencedDataGridView");
         Assert.Equal(new[] { "Motor.tag In", "Valve.tag Out" }, Links(grid));
 
         List<string> found = null;
-        dialogs.Answer<Tags4TagLinkManagerForm>(form =>
+        var messages = Modal.Run(() => Modal.Get<Button>(page, "manageLinksButton").PerformClick(), dialog =>
         {
-          ModalDialogs.Find<TextBox>(form, "objectNumberTextBox").Text = "F-*";
-          ModalDialogs.Find<Button>(form, "findButton").PerformClick();
-          var foundGrid = ModalDialogs.Find<DataGridView>(form, "foundDataGridView");
-          found = AssetVault.Column(foundGrid, "_DISPLAYNAME");
+          Modal.Get<TextBox>(dialog, "objectNumberTextBox").Text = "F-*";
+          Modal.Get<Button>(dialog, "findButton").PerformClick();
+          var foundGrid = Modal.Get<DataGridView>(dialog, "foundDataGridView");
+          found = WhereUsedVault.Column(foundGrid, "_DISPLAYNAME");
           foundGrid.Rows[0].Selected = true;
-          ModalDialogs.Find<Button>(form, "createIncomingLinksButton").PerformClick();
-
-          var referenced = ModalDialogs.Find<DataGridView>(form, "referencedDataGridView");
+          Modal.Get<Button>(dialog, "createIncomingLinksButton").PerformClick();
+          var referenced = Modal.Get<DataGridView>(dialog, "referencedDataGridView");
           referenced.ClearSelection();
           referenced.Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells["_DISPLAYNAME"].Value == "Valve.tag").Selected = true;
-          ModalDialogs.Find<Button>(form, "removeLinkButton").PerformClick();
-          form.Close();
+          Modal.Get<Button>(dialog, "removeLinkButton").PerformClick();
+          dialog.Close();
         });
-        ModalDialogs.Find<Button>(page, "manageLinksButton").PerformClick();
 
+        Assert.Contains("client seat is not obtained", licence.Single());
+        Assert.Empty(messages);
         Assert.Equal(new[] { "Filter.tag" }, found);
         Assert.Equal(new[] { "Filter.tag In", "Motor.tag In" }, Links(grid));
         Assert.Contains(repository.Vault.References, r => r.Source == "T4" && r.Destination == "T1");
-        Assert.Single(dialogs.Messages);
       }
     }
   }

@@ -20,9 +20,9 @@ using AxAMViewX = AxFenveTor.InnoCielo.Interop.AMViewX2Ex.AxAMViewX;
 namespace FenveTor.Tests
 {
   /// <summary>The models vault with the asset-management settings written, the scripts the pages ask and
-  /// where-used data: tag T1 (Pump) is used in P-101 (\Plant) and P-102 (\Plant\Area2, whose main tag is T1);
-  /// P-103 uses no tag.</summary>
-  static class AssetVault
+  /// where-used data: tag T1 (Pump), the main tag of the folders, is used in P-101 (\Plant) and P-102
+  /// (\Plant\Area2); P-103 uses no tag.</summary>
+  static class WhereUsedVault
   {
     public static BCRepository Create(EnvironmentSet settings = null, Action<Vault> fill = null)
     {
@@ -30,15 +30,12 @@ namespace FenveTor.Tests
       {
         v.Users[0].Privileges.AddRange(new[] { "ViewAssetManagementPages", "_DOCUMENT_VIEWCONTENT" });
         v.Folders.Add(new VaultObject { Id = "F2", Name = "Area2", Parent = "F1" });
-        v.Folders[1].SetProperty("Tags.MainTag", "T1");
         v.Documents.Add(new VaultObject { Id = "D2", Name = "P-102.txt", Parent = "F2", Type = "Drawing", Content = "Pump P-101, area 2" });
         v.Documents.Add(new VaultObject { Id = "D3", Name = "P-103.dwg", Parent = "F1", Type = "Drawing" });
         v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" });
         v.References.Add(new VaultReference { Id = "R2", Type = "RT1", Source = "T1", Destination = "D2" });
-        v.Scripts.Add(new VaultScript { Name = "AMMUseMainTag", Type = "Boolean", Value = "true" });
-        v.Scripts.Add(new VaultScript { Name = "AMMMainTagDocumentId", Property = "Tags.MainTag" });
-        v.Scripts.Add(new VaultScript { Name = "AMMWhereUsedPageIsVisible", Type = "Boolean", Value = "true" });
-        v.Scripts.Add(new VaultScript { Name = "AMMTags4TagPageIsVisible", Type = "Boolean", Value = "true" });
+        foreach (var script in new[] { "AMMUseMainTag=true", "AMMMainTagDocumentId=T1", "AMMWhereUsedPageIsVisible=true", "AMMTags4TagPageIsVisible=true" })
+          v.ScriptFunctions.Add(new VaultScriptFunction { Name = script.Split('=')[0], Value = script.Split('=')[1] });
         fill?.Invoke(v);
       });
       using (IEnvironmentSetEditor editor = new AssetManagement.Settings.Environment.Implementation.LegacySetEditor(repository))
@@ -87,32 +84,32 @@ namespace FenveTor.Tests
     [Fact]
     public void RegistersAndUnregistersFromTheClient()
     {
-      var repository = AssetVault.Create();
+      var repository = WhereUsedVault.Create();
       using (var session = new ExtensionSession(repository.Vault.FilePath, "WhereUsedUIExtension"))
       {
-        session.Register();
+        Assert.Empty(Modal.Run(session.Register));
         var entry = session.Repository.Vault.UIExtensions.Single(x => x.Name == "WhereUsedUIExtension");
         Assert.Equal(2, session.Status());
         Assert.Equal("AMDocument", entry.TypeID);
-        Assert.Contains(entry.AttachedTo, a => a.Kind == "DocumentType" && a.Target == "DT2");
-        Assert.Contains(entry.AttachedTo, a => a.Kind == "Class" && a.Target == ((int)ObjectKind.FScabinet).ToString());
+        Assert.Equal(new[] { "Class " + (int)ObjectKind.FScabinet, "DocumentType DT2" }, entry.AttachedTo.Select(a => a.Kind + " " + a.Target));
 
         session.Unregister();
         Assert.Equal(0, session.Status());
-        Assert.DoesNotContain(session.Repository.Vault.UIExtensions, x => x.Name == "WhereUsedUIExtension");
+        Assert.Empty(session.Repository.Vault.UIExtensions);
       }
     }
 
-    [Fact]
-    public void WithoutTheLicenceTheClientShowsNoPage()
+    [Theory]
+    [InlineData("WhereUsedUIExtension")]
+    [InlineData("Tags4TagUIExtension")]
+    public void WithoutTheLicenceTheClientShowsNoPage(string extension)
     {
-      var repository = AssetVault.Create();
-      using (var dialogs = new ModalDialogs())
-      using (var session = new ExtensionSession(repository.Vault.FilePath, "WhereUsedUIExtension"))
+      var repository = WhereUsedVault.Create();
+      using (var session = new ExtensionSession(repository.Vault.FilePath, extension))
       {
-        session.Open(repository.GetFSObject("T1"));
+        var messages = Modal.Run(() => session.Open(repository.GetDocument("T1")));
         Assert.Empty(session.Pages);
-        Assert.Single(dialogs.Messages);
+        Assert.Contains("client seat is not obtained", messages.Single());
       }
     }
 
@@ -121,83 +118,80 @@ namespace FenveTor.Tests
     {
       var excel = Path.Combine(Path.GetTempPath(), "FenveTor.Tests", Path.GetRandomFileName());
       Environment.SetEnvironmentVariable("FENVETOR_EXCEL_DIR", excel);
-      var repository = AssetVault.Create();
+      var repository = WhereUsedVault.Create();
       using (var window = new Form())
-      using (var dialogs = new ModalDialogs())
       {
         var page = new WhereUsedForm();
-        Assert.True(AssetVault.Show(page, AssetVault.Host(repository, "F2", window), window));
-        var grid = ModalDialogs.Find<DataGridView>(page, "documentsDataGridView");
-        Assert.Equal(new[] { @"\Plant\P-101.dwg", @"\Plant\Area2\P-102.txt" }, AssetVault.Column(grid, "_ObjectPath"));
+        var grid = Modal.Get<DataGridView>(page, "documentsDataGridView");
+        var messages = Modal.Run(() =>
+        {
+          Assert.True(WhereUsedVault.Show(page, WhereUsedVault.Host(repository, "F2", window), window));
+          Assert.Equal(new[] { @"\Plant\P-101.dwg", @"\Plant\Area2\P-102.txt" }, WhereUsedVault.Column(grid, "_ObjectPath"));
+          Modal.Get<Button>(page, "folderFilterButton").PerformClick();
+          Modal.Get<Button>(page, "reportButton").PerformClick();
+          Modal.Get<Button>(page, "viewerButton").PerformClick();
+        });
 
-        ModalDialogs.Find<Button>(page, "folderFilterButton").PerformClick();
-        Assert.Equal(new[] { "D2" }, AssetVault.Column(grid, "AMID"));
-
-        ModalDialogs.Find<Button>(page, "reportButton").PerformClick();
+        Assert.Empty(messages);
+        Assert.Equal(new[] { "D2" }, WhereUsedVault.Column(grid, "AMID"));
         using (var book = new XLWorkbook(Directory.GetFiles(excel, "*.xlsx").Single()))
         {
           Assert.Equal("Documents using Pump.tag", book.Worksheet(1).Cell(1, 1).GetString());
           Assert.Equal("P-102.txt", book.Worksheet(1).Cell(3, 2).GetString());
         }
-
-        ModalDialogs.Find<Button>(page, "viewerButton").PerformClick();
         var viewer = Application.OpenForms.OfType<DocumentsViewerForm>().Single();
-        Assert.Equal("Pump P-101, area 2", ModalDialogs.Find<AxAMViewX>(viewer, "axAMViewX1").ShownText);
+        Assert.Equal("Pump P-101, area 2", Modal.Get<AxAMViewX>(viewer, "axAMViewX1").ShownText);
         Assert.Equal("P-102.txt - content", viewer.Text);
-        Assert.Empty(dialogs.Messages);
+        viewer.Close();
       }
     }
 
     [Fact]
     public void LinksAndUnlinksDocumentsFoundByName()
     {
-      var repository = AssetVault.Create();
+      var repository = WhereUsedVault.Create();
       using (var window = new Form())
-      using (var dialogs = new ModalDialogs())
       {
         var page = new WhereUsedForm();
-        AssetVault.Show(page, AssetVault.Host(repository, "T1", window), window);
+        WhereUsedVault.Show(page, WhereUsedVault.Host(repository, "T1", window), window);
         List<string> found = null;
-        dialogs.Answer<ManageWhereUsedForm>(form =>
+        var messages = Modal.Run(() => Modal.Get<Button>(page, "manageLinksButton").PerformClick(), dialog =>
         {
-          ModalDialogs.Find<TextBox>(form, "documentNameTextBox").Text = "P-10?.dwg";
-          ModalDialogs.Find<Button>(form, "findButton").PerformClick();
-          var foundGrid = ModalDialogs.Find<DataGridView>(form, "foundDataGridView");
-          found = AssetVault.Column(foundGrid, "_DISPLAYNAME");
+          Modal.Get<TextBox>(dialog, "documentNameTextBox").Text = "P-10?.dwg";
+          Modal.Get<Button>(dialog, "findButton").PerformClick();
+          var foundGrid = Modal.Get<DataGridView>(dialog, "foundDataGridView");
+          found = WhereUsedVault.Column(foundGrid, "_DISPLAYNAME");
           foundGrid.Rows[0].Selected = true;
-          ModalDialogs.Find<Button>(form, "createLinkButton").PerformClick();
-
-          var referenced = ModalDialogs.Find<DataGridView>(form, "referencedDataGridView");
+          Modal.Get<Button>(dialog, "createLinkButton").PerformClick();
+          var referenced = Modal.Get<DataGridView>(dialog, "referencedDataGridView");
           referenced.ClearSelection();
           referenced.Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells["_DISPLAYNAME"].Value == "P-101.dwg").Selected = true;
-          ModalDialogs.Find<Button>(form, "removeLinkButton").PerformClick();
-          form.Close();
+          Modal.Get<Button>(dialog, "removeLinkButton").PerformClick();
+          dialog.Close();
         });
-        ModalDialogs.Find<Button>(page, "manageLinksButton").PerformClick();
 
+        Assert.Empty(messages);
         Assert.Equal(new[] { "P-103.dwg" }, found);
         Assert.Equal(new[] { "D2", "D3" }, repository.Vault.References.Where(r => r.Source == "T1").Select(r => r.Destination).OrderBy(d => d));
-        Assert.Equal(new[] { "P-102.txt", "P-103.dwg" }, AssetVault.Column(ModalDialogs.Find<DataGridView>(page, "documentsDataGridView"), "Name").OrderBy(n => n));
-        Assert.Empty(dialogs.Messages);
+        Assert.Equal(new[] { "P-102.txt", "P-103.dwg" }, WhereUsedVault.Column(Modal.Get<DataGridView>(page, "documentsDataGridView"), "Name").OrderBy(n => n));
       }
     }
+
     [Theory]
     [InlineData("false", new[] { "DocumentType DT2" }, 0)]
     [InlineData(null, new string[0], 1)]
     public void TheMainTagScriptDecidesTheCabinetAttachmentAndItsLackFailsTheRegistration(string useMainTag, string[] attachments, int messages)
     {
-      var repository = AssetVault.Create(fill: v =>
+      var repository = WhereUsedVault.Create(fill: v =>
       {
-        v.Scripts.RemoveAll(x => x.Name == "AMMUseMainTag");
+        v.ScriptFunctions.RemoveAll(f => f.Name == "AMMUseMainTag");
         if (useMainTag != null)
-          v.Scripts.Add(new VaultScript { Name = "AMMUseMainTag", Type = "Boolean", Value = useMainTag });
+          v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMUseMainTag", Value = useMainTag });
       });
-      using (var dialogs = new ModalDialogs())
       using (var session = new ExtensionSession(repository.Vault.FilePath, "WhereUsedUIExtension"))
       {
-        session.Register();
+        Assert.Equal(messages, Modal.Run(session.Register).Count);
         Assert.Equal(attachments, session.Repository.Vault.UIExtensions.Single().AttachedTo.Select(a => a.Kind + " " + a.Target));
-        Assert.Equal(messages, dialogs.Messages.Count);
       }
     }
 
@@ -208,48 +202,46 @@ namespace FenveTor.Tests
     [InlineData("ViewAssetManagementPages", null, false, 1)]
     public void ThePageShowsToPrivilegedUsersUnlessTheScriptSaysNo(string privilege, string visible, bool shown, int messages)
     {
-      var repository = AssetVault.Create(fill: v =>
+      var repository = WhereUsedVault.Create(fill: v =>
       {
         v.Users[0].Privileges.Remove("ViewAssetManagementPages");
         if (privilege != null)
           v.Users[0].Privileges.Add(privilege);
-        v.Scripts.RemoveAll(x => x.Name == "AMMWhereUsedPageIsVisible");
+        v.ScriptFunctions.RemoveAll(f => f.Name == "AMMWhereUsedPageIsVisible");
         if (visible != null)
-          v.Scripts.Add(new VaultScript { Name = "AMMWhereUsedPageIsVisible", Type = "Boolean", Value = visible });
+          v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMWhereUsedPageIsVisible", Value = visible });
       });
       using (var window = new Form())
-      using (var dialogs = new ModalDialogs())
       {
-        Assert.Equal(shown, AssetVault.Show(new WhereUsedForm(), AssetVault.Host(repository, "T1", window), window));
-        Assert.Equal(messages, dialogs.Messages.Count);
+        var result = false;
+        Assert.Equal(messages, Modal.Run(() => result = WhereUsedVault.Show(new WhereUsedForm(), WhereUsedVault.Host(repository, "T1", window), window)).Count);
+        Assert.Equal(shown, result);
       }
     }
 
     [Fact]
     public void AFolderWithoutAMainTagListsNothingAndSaysWhy()
     {
-      var repository = AssetVault.Create(fill: v => v.Folders[1].SetProperty("Tags.MainTag", null));
+      var repository = WhereUsedVault.Create(fill: v => v.ScriptFunctions.Single(f => f.Name == "AMMMainTagDocumentId").Value = "");
       using (var window = new Form())
-      using (var dialogs = new ModalDialogs())
       {
         var page = new WhereUsedForm();
-        AssetVault.Show(page, AssetVault.Host(repository, "F2", window), window);
-        Assert.Empty(AssetVault.Column(ModalDialogs.Find<DataGridView>(page, "documentsDataGridView"), "AMID"));
-        Assert.Contains("The main tag of the folder could not be retrieved.", dialogs.Messages.Single());
-        Assert.False(ModalDialogs.Find<Button>(page, "manageLinksButton").Enabled);
+        var messages = Modal.Run(() => WhereUsedVault.Show(page, WhereUsedVault.Host(repository, "F2", window), window));
+        Assert.Contains("The main tag of the folder could not be retrieved.", messages.Single());
+        Assert.Empty(WhereUsedVault.Column(Modal.Get<DataGridView>(page, "documentsDataGridView"), "AMID"));
+        Assert.False(Modal.Get<Button>(page, "manageLinksButton").Enabled);
       }
     }
 
     [Fact]
     public void TheViewerShowsNoContentWithoutThePrivilege()
     {
-      var repository = AssetVault.Create(fill: v => v.Users[0].Privileges.Add("_DOCUMENT_VIEWRENDITION"));
-      repository.Vault.Users[0].Privileges.Remove("_DOCUMENT_VIEWCONTENT");
+      var repository = WhereUsedVault.Create(fill: v => v.Users[0].Privileges[v.Users[0].Privileges.IndexOf("_DOCUMENT_VIEWCONTENT")] = "_DOCUMENT_VIEWRENDITION");
       using (var viewer = new DocumentsViewerForm())
       {
         viewer.Show();
         viewer.Document = repository.GetDocument("D2");
-        var control = ModalDialogs.Find<AxAMViewX>(viewer, "axAMViewX1");
+        var control = Modal.Get<AxAMViewX>(viewer, "axAMViewX1");
         Assert.Null(control.FileName);
         Assert.Equal("You have no privilege to view the document's content.", control.BgString);
       }
@@ -258,16 +250,15 @@ namespace FenveTor.Tests
     [Fact]
     public void WithoutTheEditTagsPrivilegeTheLinkManagerLinksNothing()
     {
-      var repository = AssetVault.Create(fill: v => v.Users[0].Privileges.Remove("EditTags"));
+      var repository = WhereUsedVault.Create(fill: v => v.Users[0].Privileges.Remove("EditTags"));
       using (IDisposable presenter = new LinkManagerPresenter(repository, ModelsVault.Settings(), repository.GetDocument("T1"), null))
       using (var form = new ManageWhereUsedForm((ILinkManagerPresenter)presenter))
       {
         form.Show();
-        ModalDialogs.Find<Button>(form, "findButton").PerformClick();
-        var found = ModalDialogs.Find<DataGridView>(form, "foundDataGridView");
-        found.Rows[0].Selected = true;
+        Modal.Get<Button>(form, "findButton").PerformClick();
+        Modal.Get<DataGridView>(form, "foundDataGridView").Rows[0].Selected = true;
         Assert.EndsWith("(You have no privilege to edit the links of this object.)", form.Text);
-        Assert.False(ModalDialogs.Find<Button>(form, "createLinkButton").Enabled);
+        Assert.False(Modal.Get<Button>(form, "createLinkButton").Enabled);
       }
     }
   }

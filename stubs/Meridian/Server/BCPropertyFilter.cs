@@ -1,5 +1,4 @@
-// Stand-in for the host API (not the real product): one property condition of a search query. A
-// filter without a property matches when any of the object's properties meets it.
+// Stand-in for the host API (not the real product): one property condition of a search query.
 using System;
 using System.Linq;
 using System.Text.RegularExpressions;
@@ -16,22 +15,20 @@ namespace FenveTor.InnoCielo.Meridian.Server
 
     internal bool Matches(VaultObject data)
     {
-      if (Property == null)
+      // A filter without a property looks in all the document's properties and its name.
+      var values = Property == null ? data.Properties.Select(p => p.Value).Concat(new[] { data.Name })
+        : new[] { Convert.ToString(Repository.PropertyValue(data, Property.FullName)) };
+      var value = Convert.ToString(Value);
+      if (Operator == OperatorKind.FOI_MATCHES)
       {
-        return data.Properties.Any(p => Meets(p.Value));
+        return values.Any(v => v != null && v.IndexOf(value, StringComparison.OrdinalIgnoreCase) >= 0);
       }
-      return Meets(Convert.ToString(Repository.PropertyValue(data, Property.FullName)));
-    }
-
-    bool Meets(string value)
-    {
-      value = value ?? string.Empty;
-      var text = Convert.ToString(Value);
       if (Operator == OperatorKind.Like)
       {
-        return Regex.IsMatch(value, "^" + Regex.Escape(text).Replace(@"\*", ".*").Replace(@"\?", ".") + "$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+        var pattern = "^" + Regex.Escape(value).Replace("\\*", ".*").Replace("\\?", ".") + "$";
+        return values.Any(v => v != null && Regex.IsMatch(v, pattern, RegexOptions.IgnoreCase));
       }
-      var equal = string.Equals(value, text, StringComparison.OrdinalIgnoreCase);
+      var equal = values.Any(v => string.Equals(v, value, StringComparison.OrdinalIgnoreCase));
       return Operator == OperatorKind.opNotEqual ? !equal : equal;
     }
   }

@@ -11,8 +11,11 @@ namespace FenveTor.InnoCielo.Meridian.Server
     koEqual = Equal,
     oEqual = Equal,
     opNotEqual,
-    /// <summary>Matches with the wildcards * (any text) and ? (one character).</summary>
+    FOI_MATCHES,
+    okContains = FOI_MATCHES,
+    Contains = FOI_MATCHES,
     Like,
+    okLike = Like,
     koWithWildcard = Like,
     oLike = Like,
   }

@@ -8,6 +8,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     ScriptData = 2,
     NameAsLabel = 4,
     AttrDefWriteable = 8,
-    WithLock = 16,
+    Indexable = 16,
+    WithLock = 32,
   }
 }

@@ -8,5 +8,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     UseNavigationViewSortKind = skDefault,
     sbByNameAsc,
     skAscending = sbByNameAsc,
+    skPageOrder = skDefault,
+    PropertyValueDescending,
   }
 }
