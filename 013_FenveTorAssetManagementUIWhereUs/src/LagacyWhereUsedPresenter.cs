@@ -2,13 +2,10 @@ using System;
 using System.Data;
 using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Models;
-using FenveTor.AssetManagement.Settings.Bindings;
 using FenveTor.AssetManagement.Settings.Common;
-using FenveTor.AssetManagement.Settings.DocNavView;
-using FenveTor.AssetManagement.Settings.StoredProperties;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian.Extensions;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Extensions;
+using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.AssetManagement.Settings.Environment;
 
 namespace FenveTor.AssetManagement.UI.WhereUsed
@@ -73,7 +70,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// </summary>
         protected override MeridianNavigationViewDisplayId DefaultNavigationViewDisplayName
         {
-            get { return Settings.Common.Names.Legacy.DocViewName; }
+            get { return (MeridianNavigationViewDisplayId)Settings.Common.Names.Legacy.DocViewName; }
         }
 
 
@@ -81,7 +78,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
         /// </summary>
         protected override MeridianStoredPropertyCollectionId DefaultViewStoredPropertyCollectionName
         {
-            get { return Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultDocumentView; }
+            get { return (MeridianStoredPropertyCollectionId)Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultDocumentView; }
         }
 
         #endregion Properties
