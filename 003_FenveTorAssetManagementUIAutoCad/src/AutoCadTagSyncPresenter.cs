@@ -12,11 +12,14 @@ using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.Settings.Environment;
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Client;
-using FenveTor.IxvoRa.Meridian.Scripting;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Client;
+using FenveTor.InnoCielo.Meridian.Scripting;
+using FenveTor.InnoCielo.Meridian.Server;
 using Excel = Microsoft.Office.Interop.Excel;
+using GridDataSet = FenveTor.AssetManagement.UI.ModelsGridDataSet;
+using Names = FenveTor.AssetManagement.Common.Names;
+using Resources = FenveTor.AssetManagement.UI.AutoCadTagSync;
 
 namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 {
@@ -132,7 +135,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
           }
           catch (Exception e)
           {
-            throw new AssetManagementException(String.Format(Resources.AssetManagement_UI_AutoCadTagSync.AutoCadTagSyncPresenter_ErrorMessage_CannotAccessVaultDocument, documentPath), e);
+            throw new AssetManagementException(String.Format(Resources.AssetManagement_UI_AutoCadTagSync.AutoCadTagSyncPresenter_ErrorMessage_CannotAccessVaultDocument, documentPath, (repository != null) ? repository.Name : null), e);
           }
 
           // Core keeps only document IDs and a repository clone, and reloads its own objects, so
@@ -912,9 +915,9 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
             var doc = fsObject as BCDocument;
 
             if (doc == null)
-              throw new AssetManagementException(String.Format(Resources.AssetManagement_UI_AutoCadTagSync.AutoCadTagSyncPresenter_ErrorMessage_DocumentIsNotFoundInTheRepository, documentId));
+              throw new AssetManagementException(String.Format(Resources.AssetManagement_UI_AutoCadTagSync.AutoCadTagSyncPresenter_ErrorMessage_DocumentIsNotFoundInTheRepository, documentId, this.core.Repository.Name));
 
-            var amLinkWorkSpace = new FenveTor.IxvoRa.Interop.AMLink.AMLinkWorkSpaceClass();
+            var amLinkWorkSpace = new FenveTor.InnoCielo.Interop.AMLink.AMLinkWorkSpaceClass();
 
             try
             {
@@ -938,7 +941,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
                 }
                 finally
                 {
-                  FenveTor.IxvoRa.Meridian.Utils.DisposeOrRelease(null, amLinkDoc);
+                  FenveTor.InnoCielo.Meridian.Utils.DisposeOrRelease(null, amLinkDoc);
                 }
               }
               finally
@@ -948,7 +951,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
             }
             finally
             {
-              FenveTor.IxvoRa.Meridian.Utils.DisposeOrRelease(null, amLinkWorkSpace);
+              FenveTor.InnoCielo.Meridian.Utils.DisposeOrRelease(null, amLinkWorkSpace);
             }
           }
 
@@ -1026,7 +1029,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
       if (this.settings.otherSet == null || MeridianObjectId.IsNullOrEmpty(this.settings.otherSet.tagSyncReportDocumentType))
         return null;
 
-      var documentType = this.core.Repository.Environment.DocumentTypes[this.settings.otherSet.tagSyncReportDocumentType];
+      var documentType = this.core.Repository.Environment.DocumentTypes[(string)this.settings.otherSet.tagSyncReportDocumentType];
 
       if (documentType == null)
         return null;
@@ -1080,10 +1083,10 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         // An empty template id means no template, so the report goes to a plain workbook.
         if (!String.IsNullOrEmpty(templateId))
         {
-          using (var documentType = this.core.Repository.Environment.DocumentTypes[this.settings.otherSet.tagSyncReportDocumentType])
+          using (var documentType = this.core.Repository.Environment.DocumentTypes[(string)this.settings.otherSet.tagSyncReportDocumentType])
           {
             if (documentType == null)
-              throw new AssetManagementException(String.Format(Resources.AssetManagement_UI_AutoCadTagSync.AutoCadTagSyncPresenter_ErrorMessage_CannotGetReportTemplatesDocumentType, (string)this.settings.otherSet.tagSyncReportDocumentType));
+              throw new AssetManagementException(String.Format(Resources.AssetManagement_UI_AutoCadTagSync.AutoCadTagSyncPresenter_ErrorMessage_CannotGetReportTemplatesDocumentType, null, this.core.Repository.Name, this.core.Repository.User, (string)this.settings.otherSet.tagSyncReportDocumentType));
 
             try
             {
@@ -1182,7 +1185,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         }
         finally
         {
-          while (System.Runtime.InteropServices.Marshal.ReleaseComObject(excel) > 0) ;
+          while (System.Runtime.InteropServices.Marshal.IsComObject(excel) && System.Runtime.InteropServices.Marshal.ReleaseComObject(excel) > 0) ;
 
           excel = null;
         }
@@ -2119,7 +2122,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
                     }
                     finally
                     {
-                      while (System.Runtime.InteropServices.Marshal.ReleaseComObject(rowRange) > 0) ;
+                      while (System.Runtime.InteropServices.Marshal.IsComObject(rowRange) && System.Runtime.InteropServices.Marshal.ReleaseComObject(rowRange) > 0) ;
 
                       rowRange = null;
                     }
@@ -2127,21 +2130,21 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
                 }
                 finally
                 {
-                  while (System.Runtime.InteropServices.Marshal.ReleaseComObject(rowRangeForEachRow) > 0) ;
+                  while (System.Runtime.InteropServices.Marshal.IsComObject(rowRangeForEachRow) && System.Runtime.InteropServices.Marshal.ReleaseComObject(rowRangeForEachRow) > 0) ;
 
                   rowRangeForEachRow = null;
                 }
               }
               finally
               {
-                while (System.Runtime.InteropServices.Marshal.ReleaseComObject(tableRange) > 0) ;
+                while (System.Runtime.InteropServices.Marshal.IsComObject(tableRange) && System.Runtime.InteropServices.Marshal.ReleaseComObject(tableRange) > 0) ;
 
                 tableRange = null;
               }
             }
             finally
             {
-              while (System.Runtime.InteropServices.Marshal.ReleaseComObject(table) > 0) ;
+              while (System.Runtime.InteropServices.Marshal.IsComObject(table) && System.Runtime.InteropServices.Marshal.ReleaseComObject(table) > 0) ;
 
               table = null;
             }
@@ -2169,7 +2172,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
           }
           finally
           {
-            while (System.Runtime.InteropServices.Marshal.ReleaseComObject(headerFooterRange) > 0) ;
+            while (System.Runtime.InteropServices.Marshal.IsComObject(headerFooterRange) && System.Runtime.InteropServices.Marshal.ReleaseComObject(headerFooterRange) > 0) ;
 
             headerFooterRange = null;
           }
@@ -2181,7 +2184,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
       }
       finally
       {
-        while (System.Runtime.InteropServices.Marshal.ReleaseComObject(workbook) > 0) ;
+        while (System.Runtime.InteropServices.Marshal.IsComObject(workbook) && System.Runtime.InteropServices.Marshal.ReleaseComObject(workbook) > 0) ;
 
         workbook = null;
       }
@@ -2230,7 +2233,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
             }
             finally
             {
-              while (System.Runtime.InteropServices.Marshal.ReleaseComObject(area) > 0) ;
+              while (System.Runtime.InteropServices.Marshal.IsComObject(area) && System.Runtime.InteropServices.Marshal.ReleaseComObject(area) > 0) ;
 
               area = null;
             }
@@ -2238,7 +2241,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         }
         finally
         {
-          while (System.Runtime.InteropServices.Marshal.ReleaseComObject(areas) > 0) ;
+          while (System.Runtime.InteropServices.Marshal.IsComObject(areas) && System.Runtime.InteropServices.Marshal.ReleaseComObject(areas) > 0) ;
 
           areas = null;
         }
@@ -2727,12 +2730,12 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 
           if (this.PropertyCollection != null)
           {
-            this.PropertyCollection.Dispose();
+            ((IDisposable)this.PropertyCollection).Dispose();
           }
 
           if (this.DocumentLinkManager != null)
           {
-            this.DocumentLinkManager.Dispose();
+            ((IDisposable)this.DocumentLinkManager).Dispose();
           }
 
           this.Repository.Commit();
@@ -2788,12 +2791,12 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 
               if (this.DocumentLinkManager != null)
               {
-                this.DocumentLinkManager.Dispose();
+                ((IDisposable)this.DocumentLinkManager).Dispose();
               }
 
               if (this.PropertyCollection != null)
               {
-                this.PropertyCollection.Dispose();
+                ((IDisposable)this.PropertyCollection).Dispose();
               }
 
               if (this.TagDocumentType != null && !this.TagDocumentType.IsDisposed)
@@ -2877,14 +2880,14 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 
           if (this.PropertyCollection != null)
           {
-            this.PropertyCollection.Dispose();
+            ((IDisposable)this.PropertyCollection).Dispose();
           }
 
           this.PropertyCollection = new PropertyCollectionForAutoCadSynchronizerSearch(this.Repository.Environment, this.settings);
 
           if (this.DocumentLinkManager != null)
           {
-            this.DocumentLinkManager.Dispose();
+            ((IDisposable)this.DocumentLinkManager).Dispose();
           }
 
           // The link manager is recreated on every reload. It gets the first owner window kept in

@@ -1,5 +1,5 @@
 using FenveTor.AssetManagement.Common;
-using FenveTor.IxvoRa.Interop.ICTagExtractor;
+using FenveTor.InnoCielo.Interop.ICTagExtractor;
 using System;
 using System.Collections;
 using System.Collections.Concurrent;

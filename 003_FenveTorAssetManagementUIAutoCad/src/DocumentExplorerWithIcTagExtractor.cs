@@ -2,9 +2,9 @@ using System;
 using System.Runtime.InteropServices;
 
 using FenveTor.AssetManagement.Common;
-using FenveTor.IxvoRa.Interop.ICTagExtractor;
+using FenveTor.InnoCielo.Interop.ICTagExtractor;
 
-using ICElements = FenveTor.IxvoRa.Interop.ICTagExtractor.IIcAcadAssets;
+using ICElements = FenveTor.InnoCielo.Interop.ICTagExtractor.IIcAcadAssets;
 
 namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 {
@@ -50,7 +50,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         {
           // The object was created but will not be returned, so every runtime-callable reference
           // is dropped here; otherwise the COM component would stay alive after a failed open.
-          while (Marshal.ReleaseComObject(icTagExtractorObject) > 0)
+          while (Marshal.IsComObject(icTagExtractorObject) && Marshal.ReleaseComObject(icTagExtractorObject) > 0)
           {
           }
 

@@ -7,7 +7,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
     /// </summary>
     internal class AutoCadAsset : IAutoCadAsset, IDisposable
     {
-        private readonly FenveTor.IxvoRa.Interop.ICTagExtractor.IIcTagObject theObject;
+        private readonly FenveTor.InnoCielo.Interop.ICTagExtractor.IIcTagObject theObject;
         private readonly string layerPropertyName;
 
         /// <summary>
@@ -20,7 +20,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         /// </summary>
         /// <param name="asset">AutoCAD asset.</param>
         /// <param name="layerPropertyName">Layer property name, method tries to extract AutoCAD asset's layer with the specified name.</param>
-        public AutoCadAsset(FenveTor.IxvoRa.Interop.ICTagExtractor.IIcTagObject asset, string layerPropertyName = null)
+        public AutoCadAsset(FenveTor.InnoCielo.Interop.ICTagExtractor.IIcTagObject asset, string layerPropertyName = null)
         {
             // A null asset is rejected here, so later members never meet a null wrapped object.
             if (asset == null)
@@ -147,7 +147,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
     /// </summary>
     internal class AutoCadObject : IAutoCadAsset, IDisposable
     {
-        private readonly FenveTor.IxvoRa.Interop.ICTagExtractor.IIcTag theObject;
+        private readonly FenveTor.InnoCielo.Interop.ICTagExtractor.IIcTag theObject;
 
         /// <summary>
         /// Gets or sets value indicating whether the object has been disposed.
@@ -158,7 +158,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         /// Initializes a new instance of the <see cref="AutoCadObject"/> class.
         /// </summary>
         /// <param name="tag">AutoCAD tag or asset.</param>
-        public AutoCadObject(FenveTor.IxvoRa.Interop.ICTagExtractor.IIcTag tag)
+        public AutoCadObject(FenveTor.InnoCielo.Interop.ICTagExtractor.IIcTag tag)
         {
             // A null tag is rejected at construction, so members never see a null wrapped object.
             if (tag == null)

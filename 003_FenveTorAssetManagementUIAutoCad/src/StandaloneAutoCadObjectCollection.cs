@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Runtime.InteropServices;
 
-using FenveTor.IxvoRa.Interop.ICTagExtractor;
+using FenveTor.InnoCielo.Interop.ICTagExtractor;
 
 namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 {

@@ -73,20 +73,22 @@ namespace Microsoft.Office.Interop.Excel
 
     public _Workbook Add(object template)
     {
-      var workbook = new _Workbook(Path.Combine(application.OutputFolder, "Book" + DateTime.Now.ToString("yyyyMMdd-HHmmss-fff") + ".xlsx"));
+      var workbook = new _Workbook(Path.Combine(application.OutputFolder, "Book" + DateTime.Now.ToString("yyyyMMdd-HHmmss-fff") + ".xlsx"), template as string);
       Items.Add(workbook);
       return workbook;
     }
   }
 
-  public class _Workbook
+  public partial class _Workbook
   {
-    internal readonly XLWorkbook Book = new XLWorkbook();
+    internal readonly XLWorkbook Book;
 
-    internal _Workbook(string fullName)
+    /// <summary>A new workbook, or one made from a template file (which stays unchanged).</summary>
+    internal _Workbook(string fullName, string template)
     {
       FullName = fullName;
-      ActiveSheet = new _Worksheet(Book.AddWorksheet("Sheet1"));
+      Book = template != null ? new XLWorkbook(template) : new XLWorkbook();
+      ActiveSheet = new _Worksheet(template != null ? Book.Worksheet(1) : Book.AddWorksheet("Sheet1"));
     }
 
     public string FullName { get; private set; }
@@ -130,7 +132,7 @@ namespace Microsoft.Office.Interop.Excel
     public Range this[object cell1, object cell2] => sheet.get_Range(cell1, cell2);
   }
 
-  public class Range
+  public partial class Range
   {
     readonly IXLWorksheet sheet;
 
@@ -157,12 +159,15 @@ namespace Microsoft.Office.Interop.Excel
     {
       get
       {
-        int r = Row + Convert.ToInt32(row) - 1, c = Column + Convert.ToInt32(column) - 1;
+        int r, c;
+        Position(row, column, out r, out c);
         return new Range(sheet, r, c, r, c);
       }
       set
       {
-        var cell = sheet.Cell(Row + Convert.ToInt32(row) - 1, Column + Convert.ToInt32(column) - 1);
+        int r, c;
+        Position(row, column, out r, out c);
+        var cell = sheet.Cell(r, c);
         cell.Value = value is Range || value is DBNull ? Blank.Value : XLCellValue.FromObject((object)value);
       }
     }

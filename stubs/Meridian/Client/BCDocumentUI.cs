@@ -1,5 +1,6 @@
 // Stand-in for the host client API (not the real product): a document in the client. The stand-in
-// vault keeps no file content, so no local copy is ever made at the document's location.
+// vault keeps no file content, so no local copy is ever made at the document's location (in the local
+// workspace, Client/LocalWorkspace.cs); a file put there stands for it.
 using System;
 using System.IO;
 
@@ -19,7 +20,7 @@ namespace FenveTor.InnoCielo.Meridian.Client
     /// <summary>Where the client keeps the document's local copy.</summary>
     public string Location()
     {
-      return System.IO.Path.Combine(System.IO.Path.GetTempPath(), "MeridianLocal", document.ID, document.Name);
+      return LocalWorkspace.LocalCopy(document);
     }
 
     public void Dispose() { }

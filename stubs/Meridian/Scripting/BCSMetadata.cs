@@ -1,7 +1,7 @@
 // Stand-in for the host scripting API (not the real product): the script objects of the host client
 // and the evaluation of the vault's server scripts. The extension host hands out the instance that
-// knows it (Host) and so its current object. The stand-in vault has no server scripts, so every
-// expression names one that does not exist.
+// knows it (Host) and so its current object. The vault's server scripts are in
+// BCSMetadata.TagSync.cs.
 using System;
 using FenveTor.InnoCielo.Meridian.Client;
 using FenveTor.InnoCielo.Meridian.Extensions;
@@ -23,9 +23,9 @@ namespace FenveTor.InnoCielo.Meridian.Scripting
 
     public object EvaluateScriptExpression(string expression)
     {
-      throw new MeridianException("The vault has no script '" + expression + "'.");
+      return EvaluateScriptExpression(expression, null);
     }
 
-    public void Dispose() { }
+    public void Dispose() { IsDisposed = true; }
   }
 }

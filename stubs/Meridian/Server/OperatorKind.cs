@@ -7,6 +7,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     OpEqual = Equal,
     opEqual = Equal,
     OperatorEquals = Equal,
+    cfEqual = Equal,
     opNotEqual,
   }
 }
