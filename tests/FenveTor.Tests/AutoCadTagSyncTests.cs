@@ -17,6 +17,38 @@ namespace FenveTor.Tests
         .Select(r => string.Join("|", new[] { "Id", "Status", "Type", "Referenced" }.Select(c => r.Cells[c].FormattedValue))).ToList();
     }
 
+    /// <summary>Selects the rows of these tag ids and clicks the button.</summary>
+    static void Click(Form form, string button, params string[] tagIds)
+    {
+      var grid = Dialogs.Find<DataGridView>(form, "Tags");
+      grid.ClearSelection();
+      foreach (DataGridViewRow row in grid.Rows)
+      {
+        row.Selected = tagIds.Contains((string)row.Cells["Id"].Value);
+      }
+      Dialogs.Find<Button>(form, button).PerformClick();
+    }
+
+    static VaultObject Tag(string id, string tagId, string type)
+    {
+      var tag = new VaultObject { Id = id, Name = tagId + ".tag", Parent = "F1", Type = "Tag" };
+      tag.SetProperty("Tags.TagId", tagId);
+      tag.SetProperty("Tags.TagType", type);
+      return tag;
+    }
+
+    /// <summary>Shows the dialog for the drawing of D1, hands it to the answer, and closes it.</summary>
+    static Dialogs Show(string drawing, Action<Form> answer)
+    {
+      var dialogs = new Dialogs();
+      using (dialogs.Answer<AutoCadTagSyncForm>(form => { answer(form); form.Close(); }))
+      using (IDisposable sync = new StandaloneAutoCadTagSynchronizer(drawing, null))
+      {
+        ((StandaloneAutoCadTagSynchronizer)sync).ShowDialog(null);
+      }
+      return dialogs;
+    }
+
     [Fact]
     public void StandaloneSyncShowsEachTagOfTheDrawingAndTheVaultWithItsStatus()
     {
@@ -37,6 +69,35 @@ namespace FenveTor.Tests
       }
 
       Assert.Equal(new[] { "P-101|Ok|Pump|True", "TK-3|Only in File|Tank|False", "V-7|Not Linked|Valve|False", "X-1|Only in Vault||True" }, rows);
+    }
+
+    [Fact]
+    public void LinksUnlinksCreatesTheMissingTagsAndWritesAVaultTagIdIntoTheDrawing()
+    {
+      var repository = TagSyncVault.Create(v =>
+      {
+        v.Documents.Add(Tag("T3", "X-1", "Tank"));
+        v.References.Add(new VaultReference { Id = "R2", Type = "RT1", Source = "T2", Destination = "D1" });
+        v.References.Add(new VaultReference { Id = "R3", Type = "RT1", Source = "T3", Destination = "D1" });
+      });
+      var drawing = TagSyncVault.Drawing(repository, "D1",
+        "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A2 | EQUIPMENT | Filter | 5 | 5 | TAG=F-3", "1A3 | EQUIPMENT | Tank | 8 | 5 | TAG=TK-?");
+      List<string> rows = null;
+
+      Show(drawing, form =>
+      {
+        Click(form, "Link", "P-101");
+        Click(form, "Unlink", "V-7");
+        Click(form, "Create", "F-3");
+        Click(form, "Assign", "X-1", "TK-?");
+        rows = Rows(form);
+      });
+
+      Assert.Equal(new[] { "F-3|Ok|Filter|True", "P-101|Ok|Pump|True", "V-7|Only in Vault|Valve|False", "X-1|Ok|Tank|True" }, rows);
+      var vault = TagSyncVault.Saved(repository);
+      var created = vault.Documents.Single(d => d.GetProperty("Tags.TagId") == "F-3");
+      Assert.Equal(new[] { "T3>D1", "T1>D1", created.Id + ">D1" }, vault.References.Select(r => r.Source + ">" + r.Destination));
+      Assert.Contains("1A3 | EQUIPMENT | Tank | 8 | 5 | TAG=X-1", System.IO.File.ReadAllLines(drawing));
     }
   }
 }

@@ -41,28 +41,37 @@ namespace FenveTor.Tests
         {
           continue;
         }
-        try
+        var answer = answers.FirstOrDefault(a => a.Key.IsInstanceOfType(form)).Value;
+        if (answer != null)
         {
-          var answer = answers.FirstOrDefault(a => a.Key.IsInstanceOfType(form)).Value;
-          if (answer != null)
+          // Run from the message loop, not inside this tick, so that the timer keeps ticking in the
+          // modal loops the answer opens.
+          form.BeginInvoke((Action)(() => Run(() => answer(form))));
+        }
+        else if (form.GetType().Name.Contains("MessageBox"))
+        {
+          Run(() =>
           {
-            answer(form);
-          }
-          else if (form.GetType().Name.Contains("MessageBox"))
-          {
-            var text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance)?.GetValue(form);
-            Messages.Add((string)text);
+            Messages.Add((string)form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance)?.GetValue(form));
             var button = All(form).OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == MessageAnswer);
             if (button != null) button.PerformClick(); else form.Close();
-          }
+          });
         }
-        catch (Exception ex)
+      }
+    }
+
+    void Run(Action action)
+    {
+      try
+      {
+        action();
+      }
+      catch (Exception ex)
+      {
+        error = error ?? ex;
+        foreach (var open in Application.OpenForms.Cast<Form>().Reverse().ToList())
         {
-          error = error ?? ex;
-          foreach (var open in Application.OpenForms.Cast<Form>().Reverse().ToList())
-          {
-            open.Close();
-          }
+          open.Close();
         }
       }
     }
