@@ -38,9 +38,9 @@ namespace FenveTor.Tests
     }
 
     /// <summary>Shows the dialog for the drawing of D1, hands it to the answer, and closes it.</summary>
-    static Dialogs Show(string drawing, Action<Form> answer)
+    static Dialogs Show(string drawing, Action<Form> answer, Dialogs dialogs = null)
     {
-      var dialogs = new Dialogs();
+      dialogs = dialogs ?? new Dialogs();
       using (dialogs.Answer<AutoCadTagSyncForm>(form => { answer(form); form.Close(); }))
       using (IDisposable sync = new StandaloneAutoCadTagSynchronizer(drawing, null))
       {
@@ -98,6 +98,39 @@ namespace FenveTor.Tests
       var created = vault.Documents.Single(d => d.GetProperty("Tags.TagId") == "F-3");
       Assert.Equal(new[] { "T3>D1", "T1>D1", created.Id + ">D1" }, vault.References.Select(r => r.Source + ">" + r.Destination));
       Assert.Contains("1A3 | EQUIPMENT | Tank | 8 | 5 | TAG=X-1", System.IO.File.ReadAllLines(drawing));
+    }
+
+    [Fact]
+    public void ScriptColumnsObjectPropertiesAndZoom()
+    {
+      var repository = TagSyncVault.Create(v =>
+      {
+        v.Scripts.Clear();
+        v.Scripts.Add(new VaultScript { Name = "AMMGetCustomColumnHeaders", Text = "Array(\"Maker\", \"Drawing type\")" });
+        v.Scripts.Add(new VaultScript { Name = "AMMPropertiesToBeRequested", Text = "Array(\"MAKER\")" });
+        v.Scripts.Add(new VaultScript { Name = "AMMGetCustomColumnValues", Text = "Array(Args(3)(4)(0), Args(3)(0) & \" at \" & Args(3)(1))" });
+        v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" });
+      });
+      var drawing = TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101; MAKER=Acme");
+      string[] custom = null;
+      var dialogs = new Dialogs().Answer("AMPropertiesDialog", properties =>
+      {
+        var grid = Dialogs.Find<DataGridView>(properties, "Properties");
+        grid.Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells[0].Value == "Tags.TagType").Cells[1].Value = "Centrifugal pump";
+        Dialogs.Find<Button>(properties, "OK").PerformClick();
+      });
+
+      Show(drawing, form =>
+      {
+        var row = Dialogs.Find<DataGridView>(form, "Tags").Rows[0];
+        custom = new[] { "CC#00", "CC#01" }.Select(c => (string)row.Cells[c].FormattedValue).ToArray();
+        Click(form, "Edit", "P-101");
+        Click(form, "Zoom", "P-101");
+      }, dialogs);
+
+      Assert.Equal(new[] { "Acme", "Pump at 10" }, custom);
+      Assert.Equal("Centrifugal pump", TagSyncVault.Saved(repository).Documents.Single(d => d.Id == "T1").GetProperty("Tags.TagType"));
+      Assert.Contains("Zoom " + System.IO.Path.GetFileName(drawing) + " 1A0", InnoCielo.Interop.ICTagExtractor.CadCalls.Recorded);
     }
   }
 }

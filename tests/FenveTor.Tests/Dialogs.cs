@@ -13,7 +13,7 @@ namespace FenveTor.Tests
   sealed class Dialogs : IDisposable
   {
     readonly Timer timer = new Timer { Interval = 50 };
-    readonly List<KeyValuePair<Type, Action<Form>>> answers = new List<KeyValuePair<Type, Action<Form>>>();
+    readonly List<KeyValuePair<Func<Form, bool>, Action<Form>>> answers = new List<KeyValuePair<Func<Form, bool>, Action<Form>>>();
     readonly HashSet<Form> seen = new HashSet<Form>();
     Exception error;
 
@@ -29,7 +29,14 @@ namespace FenveTor.Tests
 
     public Dialogs Answer<T>(Action<T> action) where T : Form
     {
-      answers.Add(new KeyValuePair<Type, Action<Form>>(typeof(T), f => action((T)f)));
+      answers.Add(new KeyValuePair<Func<Form, bool>, Action<Form>>(f => f is T, f => action((T)f)));
+      return this;
+    }
+
+    /// <summary>Answers the form of this name.</summary>
+    public Dialogs Answer(string formName, Action<Form> action)
+    {
+      answers.Add(new KeyValuePair<Func<Form, bool>, Action<Form>>(f => f.Name == formName, action));
       return this;
     }
 
@@ -41,7 +48,7 @@ namespace FenveTor.Tests
         {
           continue;
         }
-        var answer = answers.FirstOrDefault(a => a.Key.IsInstanceOfType(form)).Value;
+        var answer = answers.FirstOrDefault(a => a.Key(form)).Value;
         if (answer != null)
         {
           // Run from the message loop, not inside this tick, so that the timer keeps ticking in the
