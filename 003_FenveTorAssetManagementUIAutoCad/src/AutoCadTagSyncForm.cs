@@ -12,8 +12,8 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 {
   /// <summary>
   /// The tag sync dialog: the presenter's rows in a grid and one button per presenter command. The
-  /// commands work on the selected rows; link, unlink and create work on all rows when none is
-  /// selected. Closing the dialog does not dispose it; disposing it disposes the presenter.
+  /// commands work on the selected rows (none is selected after a refresh); link, unlink, create and
+  /// the report work on all rows when none is selected. Closing the dialog does not dispose it; disposing it disposes the presenter.
   /// </summary>
   public class AutoCadTagSyncForm : Form
   {
@@ -246,6 +246,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
       {
         this.presenter.SetOwnerWindow(this);
         this.presenter.RefreshData(this);
+        this.grid.ClearSelection();
         this.LoadReportTemplates();
       }
       catch (Exception ex)
@@ -294,6 +295,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
       try
       {
         this.presenter.RefreshData(this);
+        this.grid.ClearSelection();
       }
       catch (Exception ex)
       {

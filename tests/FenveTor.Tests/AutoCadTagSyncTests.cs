@@ -1,13 +1,17 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using ClosedXML.Excel;
 using FenveTor.AssetManagement.UI.AutoCadTagSync;
+using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.InnoCielo.Meridian;
 using Xunit;
 
 namespace FenveTor.Tests
 {
+  [Collection("Excel")]
   public class AutoCadTagSyncTests
   {
     static List<string> Rows(Form form)
@@ -131,6 +135,53 @@ namespace FenveTor.Tests
       Assert.Equal(new[] { "Acme", "Pump at 10" }, custom);
       Assert.Equal("Centrifugal pump", TagSyncVault.Saved(repository).Documents.Single(d => d.Id == "T1").GetProperty("Tags.TagType"));
       Assert.Contains("Zoom " + System.IO.Path.GetFileName(drawing) + " 1A0", InnoCielo.Interop.ICTagExtractor.CadCalls.Recorded);
+    }
+
+    [Fact]
+    public void ReportGoesToACopyOfTheTemplateWithARowPerTag()
+    {
+      var template = Path.Combine(Path.GetTempPath(), "FenveTor.Tests", Path.GetRandomFileName() + ".xlsx");
+      using (var book = new XLWorkbook())
+      {
+        var sheet = book.AddWorksheet("Tags");
+        sheet.Cell("A2").Value = "Tag";
+        sheet.Cell("B6").Value = "footer";
+        book.DefinedNames.Add("AMMTable", sheet.Range("A3:C4"));
+        book.DefinedNames.Add("AMMHeaderFooter", "Tags!$B$1,Tags!$B$6");
+        book.SaveAs(template);
+      }
+      var settings = ModelsVault.Settings();
+      settings.otherSet.tagSyncReportDocumentType = (MeridianDocumentTypeId)"Report";
+      var repository = TagSyncVault.Create(v =>
+      {
+        v.DocumentTypes.Add(new VaultType { Id = "DT3", Name = "Report" });
+        v.DocumentTemplates.Add(new VaultTemplate { Id = "RT-1", Name = "Tag report", DocumentType = "Report", File = template });
+        v.Scripts.Add(new VaultScript { Name = "AMMGetReportTableRowValues", Text = "Array(Array(Args(0), Args(2)(0), Args(3)(0)), Args(4))" });
+        v.Scripts.Add(new VaultScript { Name = "AMMGetReportCustomHeaderValues", Text = "Array(\"Tags of P-101.dwg\", \"End\")" });
+        v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" });
+      }, settings);
+      var drawing = TagSyncVault.Drawing(repository, "D1",
+        "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A1 | VALVES | Valve | 30 | 20 | TAG=V-7", "1A2 | EQUIPMENT | Tank | 5 | 5 | TAG=TK-3");
+      var reports = Path.Combine(Path.GetTempPath(), "FenveTor.Tests", Path.GetRandomFileName());
+      Environment.SetEnvironmentVariable("FENVETOR_EXCEL_DIR", reports);
+
+      var messages = Show(drawing, form =>
+      {
+        Dialogs.Find<ComboBox>(form, "ReportTemplates").SelectedValue = "RT-1";
+        Dialogs.Find<Button>(form, "Report").PerformClick();
+      }).Messages;
+
+      Assert.Empty(messages);
+
+      using (var book = new XLWorkbook(Directory.GetFiles(reports, "*.xlsx").Single()))
+      {
+        var sheet = book.Worksheet("Tags");
+        Assert.Equal(new[] { "Tags of P-101.dwg", "Tag", "P-101|T1|Pump", "TK-3||Tank", "V-7|T2|Valve", "End" },
+          new[] { sheet.Cell("B1").GetString(), sheet.Cell("A2").GetString() }
+            .Concat(new[] { 3, 4, 5 }.Select(r => string.Join("|", new[] { 1, 2, 3 }.Select(c => sheet.Cell(r, c).GetString()))))
+            .Concat(new[] { sheet.Cell("B7").GetString() }));
+      }
+      Assert.Equal("footer", new XLWorkbook(template).Worksheet("Tags").Cell("B6").GetString());
     }
   }
 }

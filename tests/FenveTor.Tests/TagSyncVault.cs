@@ -20,6 +20,7 @@ namespace FenveTor.Tests
         v.Documents.Single(d => d.Id == "T2").SetProperty("Tags.TagType", "Valve");
         v.Scripts.Add(new VaultScript { Name = "AMMGetCustomColumnHeaders", Text = "Array()" });
         v.Scripts.Add(new VaultScript { Name = "AMMPropertiesToBeRequested", Text = "Array()" });
+        v.Scripts.Add(new VaultScript { Name = "AMMGetCustomColumnValues", Text = "Array()" });
         fill?.Invoke(v);
       });
       using (IEnvironmentSetEditor editor = new AssetManagement.Settings.Environment.Implementation.LegacySetEditor(repository))
