@@ -1,5 +1,4 @@
-// Stand-in for the host's vault (not the real product): the document templates of document types and
-// the server scripts the vault holds.
+// Stand-in for the host's vault (not the real product): the document templates of document types.
 using System.Collections.Generic;
 using System.Xml.Serialization;
 
@@ -8,7 +7,6 @@ namespace FenveTor.InnoCielo.Meridian
   public partial class Vault
   {
     [XmlElement("DocumentTemplate")] public List<VaultTemplate> DocumentTemplates = new List<VaultTemplate>();
-    [XmlElement("Script")] public List<VaultScript> Scripts = new List<VaultScript>();
   }
 
   /// <summary>A template of a document type; its content is the file File (relative to the vault file's folder).</summary>
@@ -18,12 +16,5 @@ namespace FenveTor.InnoCielo.Meridian
     [XmlAttribute] public string Name;
     [XmlAttribute] public string DocumentType;
     [XmlAttribute] public string File;
-  }
-
-  /// <summary>A server script function: its name and its body, an expression (see Scripting/ScriptExpression.cs).</summary>
-  public class VaultScript
-  {
-    [XmlAttribute] public string Name;
-    [XmlText] public string Text;
   }
 }

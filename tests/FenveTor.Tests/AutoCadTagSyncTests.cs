@@ -109,10 +109,10 @@ namespace FenveTor.Tests
     {
       var repository = TagSyncVault.Create(v =>
       {
-        v.Scripts.Clear();
-        v.Scripts.Add(new VaultScript { Name = "AMMGetCustomColumnHeaders", Text = "Array(\"Maker\", \"Drawing type\")" });
-        v.Scripts.Add(new VaultScript { Name = "AMMPropertiesToBeRequested", Text = "Array(\"MAKER\")" });
-        v.Scripts.Add(new VaultScript { Name = "AMMGetCustomColumnValues", Text = "Array(Args(3)(4)(0), Args(3)(0) & \" at \" & Args(3)(1))" });
+        v.ScriptFunctions.Clear();
+        v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMGetCustomColumnHeaders", Value = "=Array(\"Maker\", \"Drawing type\")" });
+        v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMPropertiesToBeRequested", Value = "=Array(\"MAKER\")" });
+        v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMGetCustomColumnValues", Value = "=Array(Args(3)(4)(0), Args(3)(0) & \" at \" & Args(3)(1))" });
         v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" });
       });
       var drawing = TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101; MAKER=Acme");
@@ -156,8 +156,8 @@ namespace FenveTor.Tests
       {
         v.DocumentTypes.Add(new VaultType { Id = "DT3", Name = "Report" });
         v.DocumentTemplates.Add(new VaultTemplate { Id = "RT-1", Name = "Tag report", DocumentType = "Report", File = template });
-        v.Scripts.Add(new VaultScript { Name = "AMMGetReportTableRowValues", Text = "Array(Array(Args(0), Args(2)(0), Args(3)(0)), Args(4))" });
-        v.Scripts.Add(new VaultScript { Name = "AMMGetReportCustomHeaderValues", Text = "Array(\"Tags of P-101.dwg\", \"End\")" });
+        v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMGetReportTableRowValues", Value = "=Array(Array(Args(0), Args(2)(0), Args(3)(0)), Args(4))" });
+        v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMGetReportCustomHeaderValues", Value = "=Array(\"Tags of P-101.dwg\", \"End\")" });
         v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" });
       }, settings);
       var drawing = TagSyncVault.Drawing(repository, "D1",

@@ -18,9 +18,9 @@ namespace FenveTor.Tests
       {
         v.Documents.Single(d => d.Id == "T1").SetProperty("Tags.TagType", "Pump");
         v.Documents.Single(d => d.Id == "T2").SetProperty("Tags.TagType", "Valve");
-        v.Scripts.Add(new VaultScript { Name = "AMMGetCustomColumnHeaders", Text = "Array()" });
-        v.Scripts.Add(new VaultScript { Name = "AMMPropertiesToBeRequested", Text = "Array()" });
-        v.Scripts.Add(new VaultScript { Name = "AMMGetCustomColumnValues", Text = "Array()" });
+        v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMGetCustomColumnHeaders", Value = "=Array()" });
+        v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMPropertiesToBeRequested", Value = "=Array()" });
+        v.ScriptFunctions.Add(new VaultScriptFunction { Name = "AMMGetCustomColumnValues", Value = "=Array()" });
         fill?.Invoke(v);
       });
       using (IEnvironmentSetEditor editor = new AssetManagement.Settings.Environment.Implementation.LegacySetEditor(repository))

@@ -1,7 +1,6 @@
 // Stand-in for the host scripting API (not the real product): the script objects of the host client
 // and the evaluation of the vault's server scripts. The extension host hands out the instance that
-// knows it (Host) and so its current object. The vault's server scripts are in
-// BCSMetadata.TagSync.cs.
+// knows it (Host) and so its current object. The vault's script functions are in VaultScripts.
 using System;
 using FenveTor.InnoCielo.Meridian.Client;
 using FenveTor.InnoCielo.Meridian.Extensions;

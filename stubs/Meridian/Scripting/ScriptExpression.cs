@@ -1,5 +1,5 @@
-// Stand-in for the host's script engine (not the real product). A vault script function's body is one
-// expression of this small language, in the host's script syntax:
+// Stand-in for the host's script engine (not the real product). A vault script function kept as an
+// expression ('=' and the expression, VaultScripts.cs) is one expression of this small language:
 //   "text" (quotes doubled inside), 12, True, False, Empty / Null / Nothing,
 //   Array(e1, e2, ...), Args (the function's arguments), e(i) (item i of an array; Null when there is none),
 //   e1 & e2 (text joined).

@@ -26,12 +26,13 @@ namespace FenveTor.InnoCielo.Meridian.Server
     /// <summary>Another connection to the same vault.</summary>
     public BCRepository Clone()
     {
-      return new BCRepository(Vault) { Moment = Moment };
+      return new BCRepository(Vault) { Moment = Moment, snapshot = Snapshot(Vault) };
     }
 
     /// <summary>The stand-in changes the vault at once; a commit writes it to its file.</summary>
     public void Commit()
     {
+      snapshot = null;
       if (Vault.FilePath != null)
       {
         Vault.Save();
@@ -56,8 +57,9 @@ namespace FenveTor.InnoCielo.Meridian.Server
       {
         return new BCFolder(this, new VaultObject { Id = Vault.RootId, Name = string.Empty });
       }
-      var data = Vault.FindObject(id) ?? throw new MeridianException("The object '" + id + "' does not exist.");
-      return Vault.Folders.Contains(data) ? new BCFolder(this, data) : (BCFSObject)new BCDocument(this, data);
+      var data = (id != null && id.StartsWith("\\") ? FindByPath(id) : Vault.FindObject(id))
+        ?? throw new MeridianException("The object '" + id + "' does not exist.", new System.Runtime.InteropServices.COMException("Object not found.", -2147213106));
+      return Vault.Folders.Contains(data) ? (data.IsProject ? new BCProject(this, data) : new BCFolder(this, data)) : (BCFSObject)new BCDocument(this, data);
     }
 
     /// <summary>Whether a folder or document has this path (\Folder\Name, case ignored).</summary>
@@ -105,7 +107,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
         found = found.OrderBy(d => d.Name, StringComparer.OrdinalIgnoreCase);
       }
       var columns = new[] { "CommonPropertySet.AMID", "CommonPropertySet.CLSID", "CommonPropertySet._INTERNALNAME", "CommonPropertySet._DISPLAYNAME" }.Concat(propertyDefs?.Select(p => p.FullName) ?? Enumerable.Empty<string>()).ToList();
-      return new BCReadOnlyCollection<BCDocument>(found.Select(d => new BCDocument(this, d)).ToList(),
+      return new BCSearchResults(found.Select(d => new BCDocument(this, d)).ToList(),
         doc => columns.Select(name => PropertyValue(doc.Data, name)).ToArray());
     }
 
@@ -153,7 +155,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
 
     internal object PropertyValue(VaultObject data, string fullName)
     {
-      return BuiltInProperties.TryGetValue(fullName, out var builtIn) ? builtIn(data) : (object)data.GetProperty(fullName) ?? DBNull.Value;
+      return BuiltInProperties.TryGetValue(fullName, out var builtIn) ? builtIn(data) : PropertyValues.Typed(FindPropertyDef(fullName), data.GetProperty(fullName)) ?? DBNull.Value;
     }
 
     /// <summary>The vault's property sets, after the built-in ones.</summary>

@@ -9,5 +9,10 @@ namespace FenveTor.InnoCielo.Meridian.Server
     OperatorEquals = Equal,
     cfEqual = Equal,
     opNotEqual,
+    FOI_MATCHES,
+    okContains = FOI_MATCHES,
+    Contains = FOI_MATCHES,
+    Like,
+    okLike = Like,
   }
 }

@@ -4,5 +4,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
   public enum SearchAreaKind
   {
     saFSArea,
+    SA_PATH_TREE = saFSArea,
   }
 }
