@@ -11,23 +11,28 @@ using FenveTor.AssetManagement.UI.AutoCadTagSync;
 
 internal partial class AssetDialogModule
 {
-	[DllImport("msvcrt.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint = "malloc", SetLastError = true)]
-	[SuppressUnmanagedCodeSecurity]
-	[MethodImpl(MethodImplOptions.Unmanaged)]
-	internal unsafe static extern void* malloc(uint p0);
+	// msvcrt's malloc, as a managed method: memory from the process heap.
+	internal unsafe static void* malloc(uint p0)
+	{
+		return (void*)Marshal.AllocHGlobal((int)p0);
+	}
 
-	[MethodImpl(MethodImplOptions.Unmanaged)]
-	[DllImport("user32.dll", CallingConvention = CallingConvention.StdCall, EntryPoint = "MessageBoxW", SetLastError = true)]
-	[SuppressUnmanagedCodeSecurity]
-	internal unsafe static extern int MessageBoxW(HWND__* p0, char* p1, char* p2, uint p3);
+	// user32's MessageBoxW, as a managed method: a message box owned by the window.
+	internal unsafe static int MessageBoxW(HWND__* p0, char* p1, char* p2, uint p3)
+	{
+		return (int)MessageBox.Show(Control.FromHandle((IntPtr)p0), new string(p1), new string(p2), MessageBoxButtons.OK, ((p3 & 0x10) != 0) ? MessageBoxIcon.Error : MessageBoxIcon.None);
+	}
 
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	internal unsafe static extern void delete(void* p0);
 
-	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-	[SuppressUnmanagedCodeSecurity]
-	internal unsafe static extern int AmCMD_UpdateHotspots();
+	// The CAD program's hotspot update, as a managed method: the CAD program stand-in records it.
+	internal unsafe static int AmCMD_UpdateHotspots()
+	{
+		CadCalls.Record("AmCMD_UpdateHotspots");
+		return 0;
+	}
 
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
@@ -41,9 +46,15 @@ internal partial class AssetDialogModule
 	[SuppressUnmanagedCodeSecurity]
 	internal unsafe static extern int AssignManagStr(CManagStrBase* p0, char* p1);
 
-	[SuppressUnmanagedCodeSecurity]
-	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-	internal unsafe static extern void ReleaseString(CManagStrBase* p0, char** p1);
+	// The native string release, as a managed method: frees a string malloc gave and clears its pointer.
+	internal unsafe static void ReleaseString(CManagStrBase* p0, char** p1)
+	{
+		if (*p1 != null)
+		{
+			Marshal.FreeHGlobal((IntPtr)(*p1));
+			*p1 = null;
+		}
+	}
 
 	[SuppressUnmanagedCodeSecurity]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
@@ -262,7 +273,7 @@ public class WindowWrapper : IWin32Window
 	}
 }
 
-public class CTagObject : IIcTagObject
+public partial class CTagObject : IIcTagObject
 {
 	public unsafe CAssetDialogImpl* m_pLinker;
 

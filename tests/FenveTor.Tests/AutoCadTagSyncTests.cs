@@ -183,5 +183,27 @@ namespace FenveTor.Tests
       }
       Assert.Equal("footer", new XLWorkbook(template).Worksheet("Tags").Cell("B6").GetString());
     }
+
+    [Fact]
+    public void CadProgramShowsTheDialogForTheOpenDrawingThroughThePlugIn()
+    {
+      var repository = TagSyncVault.Create(v => v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" }));
+      var drawing = TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A1 | VALVES | Valve | 30 | 20 | TAG=V-7");
+      List<string> rows = null;
+
+      using (var cad = new CadProgram.CadWindow(drawing))
+      using (new Dialogs().Answer<AutoCadTagSyncForm>(form =>
+      {
+        rows = Rows(form);
+        Dialogs.Find<Button>(form, "Hotspots").PerformClick();
+        cad.Close();
+      }))
+      {
+        cad.ShowDialog();
+      }
+
+      Assert.Equal(new[] { "P-101|Ok|Pump|True", "V-7|Not Linked|Valve|False" }, rows);
+      Assert.Contains("AmCMD_UpdateHotspots", InnoCielo.Interop.ICTagExtractor.CadCalls.Recorded);
+    }
   }
 }

@@ -3,7 +3,6 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using FenveTor.AssetManagement.Models;
 using FenveTor.InnoCielo.Interop.ICTagExtractor;
-using FenveTor.InnoCielo.Interop.ICMeridian;
 
 namespace AMStationEx
 {
@@ -11,21 +10,17 @@ namespace AMStationEx
     {
         public virtual ictResultCode UpdateHotspots()
         {
-            Module1.AmCMD_UpdateHotspots();
+            AssetDialogModule.AmCMD_UpdateHotspots();
             // Always reports ictrsOK; nothing from the hotspot update is passed back.
             return ictResultCode.ictrsOK;
             
         }
-        [IndexerName("AssetsCollection")]
-        public virtual IIcAssetsCollection this[ref ictResultCode ResCode]
+        public virtual IIcAssetsCollection get_AssetsCollection(ref ictResultCode ResCode)
         {
-            get
-            {
-                // A null collection is still returned, but the caller gets ictrsWrongParameter
-                // instead of ictrsOK, so callers must check ResCode before using the result.
-                ResCode = ((m_pAssetsCollection == null) ? (ictResultCode.ictrsWrongParameter) : (ictResultCode.ictrsOK));
-                return m_pAssetsCollection;
-            }
+            // A null collection is still returned, but the caller gets ictrsWrongParameter
+            // instead of ictrsOK, so callers must check ResCode before using the result.
+            ResCode = ((m_pAssetsCollection == null) ? (ictResultCode.ictrsWrongParameter) : (ictResultCode.ictrsOK));
+            return m_pAssetsCollection;
         }
         public virtual bool CanModifyDrawing
         {
