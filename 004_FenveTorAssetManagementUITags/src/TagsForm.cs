@@ -14,8 +14,8 @@ namespace FenveTor.AssetManagement.UI.Tags
 {
     /// <summary>
     /// The "Tags" page the host shows for a document (or a folder with a reference placeholder): the
-    /// tags linked to it, with buttons to go to a tag, show its properties, send the list to Excel and
-    /// manage the links.
+    /// tags linked to it, with buttons to go to a tag, show its properties, send the list to Excel,
+    /// manage the links and synchronize them with the drawing's tags.
     /// </summary>
     [System.Runtime.InteropServices.ComVisible(false)]
     public class TagsForm : BCExtensionPageControl
@@ -225,6 +225,32 @@ namespace FenveTor.AssetManagement.UI.Tags
             }
         }
 
+        /// <summary>
+        /// Opens the tag synchronizer of the drawing (or of its text tags when the drawing type has no
+        /// tag extraction) and shows the links it left.
+        /// </summary>
+        private void autoCadSyncButton_Click(object sender, EventArgs e)
+        {
+            try
+            {
+                bool fromText = !this.presenter.IsAutoCadTagSynchronizationSupported;
+                using (var synchronizerPresenter = this.presenter.CreateAutoCadTagSynchronizerPresenter(fromText, this))
+                using (var form = new AutoCadTagSynchronizerForm(synchronizerPresenter))
+                {
+                    form.ShowDialog(this);
+                }
+            }
+            catch (Exception ex)
+            {
+                logger.Error(AssetManagement_UI_Tags.TagsForm_ErrorMessage_AutoCadTagLinksSynchronizerFailed, ex);
+                MessageBox.Show(string.Format(AssetManagement_UI_Tags.TagsForm_ErrorMessage_AutoCadTagLinksSynchronizerFailed, ex.Message), AssetManagement_UI_Tags.TagsForm_AutoCadTagLinksSynchronizer_MsgBoxTitle, MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+            finally
+            {
+                this.LegacyPresenter.OnReferencedDocumentsChanged();
+            }
+        }
+
         private void TuneButtons()
         {
             this.showAllLabel.Visible = !string.IsNullOrEmpty(DataGridViewAutoFilter.DataGridViewAutoFilterColumnHeaderCell.GetFilterStatus(this.tagsDataGridView));
@@ -232,6 +258,8 @@ namespace FenveTor.AssetManagement.UI.Tags
             this.goToObjectButton.Enabled = this.propertiesButton.Enabled = oneSelected;
             this.reportButton.Enabled = this.tagsDataGridView.RowCount > 0;
             this.manageLinksButton.Enabled = this.presenter != null && !this.ReadOnly;
+            this.autoCadSyncButton.Visible = this.presenter != null && (this.presenter.IsAutoCadTagSynchronizationSupported || this.presenter.IsTextTagsSupported);
+            this.autoCadSyncButton.Enabled = !this.ReadOnly;
         }
 
         #endregion
@@ -248,6 +276,7 @@ namespace FenveTor.AssetManagement.UI.Tags
         private Button propertiesButton;
         private Button reportButton;
         private Button manageLinksButton;
+        private Button autoCadSyncButton;
 
         protected override void Dispose(bool disposing)
         {
@@ -270,6 +299,7 @@ namespace FenveTor.AssetManagement.UI.Tags
             this.propertiesButton = new Button();
             this.reportButton = new Button();
             this.manageLinksButton = new Button();
+            this.autoCadSyncButton = new Button();
             ((ISupportInitialize)(this.tagsDataGridView)).BeginInit();
             ((ISupportInitialize)(this.bindingSource)).BeginInit();
             this.buttonsPanel.SuspendLayout();
@@ -311,7 +341,7 @@ namespace FenveTor.AssetManagement.UI.Tags
             // buttonsPanel
             //
             this.buttonsPanel.AutoSize = true;
-            this.buttonsPanel.Controls.AddRange(new Control[] { this.goToObjectButton, this.propertiesButton, this.reportButton, this.manageLinksButton });
+            this.buttonsPanel.Controls.AddRange(new Control[] { this.goToObjectButton, this.propertiesButton, this.reportButton, this.manageLinksButton, this.autoCadSyncButton });
             this.buttonsPanel.Dock = DockStyle.Bottom;
             this.buttonsPanel.Name = "buttonsPanel";
             //
@@ -333,6 +363,10 @@ namespace FenveTor.AssetManagement.UI.Tags
             this.manageLinksButton.Name = "manageLinksButton";
             this.manageLinksButton.Text = "&Manage links...";
             this.manageLinksButton.Click += new EventHandler(this.manageLinksButton_Click);
+            this.autoCadSyncButton.AutoSize = true;
+            this.autoCadSyncButton.Name = "autoCadSyncButton";
+            this.autoCadSyncButton.Text = "&Synchronize Tags...";
+            this.autoCadSyncButton.Click += new EventHandler(this.autoCadSyncButton_Click);
             //
             // TagsForm
             //

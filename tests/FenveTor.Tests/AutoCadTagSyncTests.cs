@@ -5,6 +5,8 @@ using System.Linq;
 using System.Windows.Forms;
 using ClosedXML.Excel;
 using FenveTor.AssetManagement.UI.AutoCadTagSync;
+using FenveTor.AssetManagement.UI.Tags;
+using FenveTor.InnoCielo.Meridian.Extensions;
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.InnoCielo.Meridian;
 using Xunit;
@@ -204,6 +206,59 @@ namespace FenveTor.Tests
 
       Assert.Equal(new[] { "P-101|Ok|Pump|True", "V-7|Not Linked|Valve|False" }, rows);
       Assert.Contains("AmCMD_UpdateHotspots", InnoCielo.Interop.ICTagExtractor.CadCalls.Recorded);
+    }
+  }
+
+  public class TagsPageTagSynchronizerTests
+  {
+    static List<string> Rows(Form form)
+    {
+      return Dialogs.Find<DataGridView>(form, "tagsDataGridView").Rows.Cast<DataGridViewRow>()
+        .Select(r => string.Join("|", new[] { "Id", "Referenced", "ExistsInFile" }.Select(c => r.Cells[c].FormattedValue))).ToList();
+    }
+
+    [Fact]
+    public void TagsPageOpensTheSynchronizerOfTheDrawingAndShowsTheLinksItLeaves()
+    {
+      var repository = TagsVault.Create(v =>
+      {
+        v.Documents.Single(d => d.Id == "T1").SetProperty("Tags.TagType", "Pump");
+        v.Documents.Single(d => d.Id == "T2").SetProperty("Tags.TagType", "Valve");
+      });
+      TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A2 | EQUIPMENT | Tank | 5 | 5 | TAG=TK-3");
+      var host = new ExtensionHost(repository) { CurrentObject = repository.GetDocument("D1") };
+      var page = new TagsForm { ExtensionHost = host, Dock = DockStyle.Fill };
+      List<string> before = null, after = null;
+      string status = null;
+      object[] pageTags = null;
+
+      using (var window = new Form())
+      using (new Dialogs().Answer<AutoCadTagSynchronizerForm>(form =>
+      {
+        before = Rows(form);
+        var grid = Dialogs.Find<DataGridView>(form, "tagsDataGridView");
+        status = (string)grid.Rows[0].Cells["Status"].Value;
+        grid.ClearSelection();
+        grid.Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells["Id"].Value == "V-7").Selected = true;
+        Dialogs.Find<Button>(form, "unlinkButton").PerformClick();
+        after = Rows(form);
+        form.Close();
+      }))
+      {
+        window.Controls.Add(page);
+        window.Show();
+        page.RaiseVisibilityCheck();
+        page.RaiseDataInitialize();
+        page.RaiseShown();
+        Dialogs.Find<Button>(page, "autoCadSyncButton").PerformClick();
+        pageTags = Dialogs.Find<DataGridView>(page, "tagsDataGridView").Rows.Cast<DataGridViewRow>().Select(r => r.Cells["TagId"].Value).ToArray();
+      }
+
+      // P-101 linked and in the drawing, V-7 linked but not in it, TK-3 only in it; V-7 unlinked.
+      Assert.Equal(new[] { "P-101|True|True", "V-7|True|", "TK-3||True" }, before);
+      Assert.Equal(new[] { "P-101|True|True", "TK-3||True" }, after);
+      Assert.Equal("Linked and synchronized properly.", status);
+      Assert.Equal(new object[] { "P-101" }, pageTags);
     }
   }
 }
