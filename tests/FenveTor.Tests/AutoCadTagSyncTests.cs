@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using ClosedXML.Excel;
+using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.UI.AutoCadTagSync;
 using FenveTor.AssetManagement.UI.Tags;
 using FenveTor.InnoCielo.Meridian.Extensions;
@@ -206,6 +207,116 @@ namespace FenveTor.Tests
 
       Assert.Equal(new[] { "P-101|Ok|Pump|True", "V-7|Not Linked|Valve|False" }, rows);
       Assert.Contains("AmCMD_UpdateHotspots", InnoCielo.Interop.ICTagExtractor.CadCalls.Recorded);
+    }
+
+    [Fact]
+    public void ADrawingOutsideTheVaultOrUnreadableGivesNoDialog()
+    {
+      var repository = TagSyncVault.Create();
+      var outside = Path.Combine(Path.GetTempPath(), "FenveTor.Tests", Path.GetRandomFileName() + ".dwg");
+      File.WriteAllText(outside, "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101");
+      var unreadable = TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump");
+
+      var error = Assert.Throws<AssetManagementException>(() => new StandaloneAutoCadTagSynchronizer(outside, null));
+      Assert.StartsWith("Cannot access the vault document '" + outside + "' in the vault ''", error.Message);
+      error = Assert.Throws<AssetManagementException>(() => new StandaloneAutoCadTagSynchronizer(unreadable, null));
+      Assert.Equal("Not AM document.", error.InnerException.Message);
+    }
+
+    [Fact]
+    public void DialogCommandsAskForApplicableRowsAndTheLinkPrivilege()
+    {
+      var repository = TagSyncVault.Create(v => v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" }));
+      var drawing = TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A1 | VALVES | Valve | 30 | 20 | TAG=V-7");
+      var dialogs = new Dialogs { MessageAnswer = "Cancel" };
+
+      Show(drawing, form =>
+      {
+        Click(form, "Link");
+        Click(form, "Zoom", "P-101", "V-7");
+        Click(form, "Assign", "V-7");
+      }, dialogs);
+      repository.Vault.User = "guest";
+      repository.Commit();
+      var guest = Show(drawing, form => Click(form, "Link", "V-7"));
+
+      Assert.Equal(new[]
+      {
+        "There are no selected references, operation will be applicable for all references.",
+        "The operation is allowed only for one selected object.",
+        "There are no items applicable for the operation.",
+        "The current user does not have required privilege for the manage of document links, link table manipulation is not allowed.",
+      }, dialogs.Messages.Concat(guest.Messages));
+      Assert.Single(TagSyncVault.Saved(repository).References);
+    }
+
+    [Fact]
+    public void AssignToAReadOnlyDrawingFailsAndLeavesItAsItWas()
+    {
+      var repository = TagSyncVault.Create(v => v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" }));
+      var drawing = TagSyncVault.Drawing(repository, "D1", "1A3 | EQUIPMENT | Pump | 8 | 5 | TAG=P-?");
+      File.SetAttributes(drawing, FileAttributes.ReadOnly);
+
+      var messages = Show(drawing, form => Click(form, "Assign", "P-101", "P-?")).Messages;
+
+      File.SetAttributes(drawing, FileAttributes.Normal);
+      var message = Assert.Single(messages);
+      Assert.StartsWith("An error occurred while assigning the tag to the drawing object.", message);
+      Assert.EndsWith("is read-only.", message);
+      Assert.Equal(new[] { "1A3 | EQUIPMENT | Pump | 8 | 5 | TAG=P-?" }, File.ReadAllLines(drawing));
+    }
+
+    [Fact]
+    public void ReportWithoutATemplateGoesToAPlainWorkbookAndATemplateNeedsItsRanges()
+    {
+      var template = Path.Combine(Path.GetTempPath(), "FenveTor.Tests", Path.GetRandomFileName() + ".xlsx");
+      using (var book = new XLWorkbook())
+      {
+        book.AddWorksheet("Tags").Cell("A1").Value = "no names";
+        book.SaveAs(template);
+      }
+      var settings = ModelsVault.Settings();
+      settings.otherSet.tagSyncReportDocumentType = (MeridianDocumentTypeId)"Report";
+      var repository = TagSyncVault.Create(v =>
+      {
+        v.DocumentTypes.Add(new VaultType { Id = "DT3", Name = "Report" });
+        v.DocumentTemplates.Add(new VaultTemplate { Id = "RT-1", Name = "Tag report", DocumentType = "Report", File = template });
+        v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" });
+      }, settings);
+      var drawing = TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A2 | EQUIPMENT | Tank | 5 | 5 | TAG=TK-3");
+      var reports = Path.Combine(Path.GetTempPath(), "FenveTor.Tests", Path.GetRandomFileName());
+      Environment.SetEnvironmentVariable("FENVETOR_EXCEL_DIR", reports);
+
+      var messages = Show(drawing, form =>
+      {
+        Dialogs.Find<Button>(form, "Report").PerformClick();
+        Dialogs.Find<ComboBox>(form, "ReportTemplates").SelectedValue = "RT-1";
+        Dialogs.Find<Button>(form, "Report").PerformClick();
+      }).Messages;
+
+      using (var book = new XLWorkbook(Directory.GetFiles(reports, "*.xlsx").Single()))
+      {
+        var sheet = book.Worksheet(1);
+        Assert.Equal(new[] { "Tag ID|Status|Type in Vault|Type in File|Object", "P-101|Ok|Pump|Pump|Pump.tag", "TK-3|Only in File||Tank|" },
+          new[] { 1, 2, 3 }.Select(r => string.Join("|", new[] { 1, 2, 3, 4, 5 }.Select(c => sheet.Cell(r, c).GetString()))));
+      }
+      Assert.Contains("Cannot find report table range.", Assert.Single(messages));
+    }
+
+    [Fact]
+    public void CadProgramIsToldWhenTheOpenDrawingIsNotInTheVault()
+    {
+      var outside = Path.Combine(Path.GetTempPath(), "FenveTor.Tests", Path.GetRandomFileName() + ".dwg");
+      File.WriteAllText(outside, "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101");
+      var dialogs = new Dialogs();
+
+      using (var cad = new CadProgram.CadWindow(outside))
+      using (dialogs.Answer<CadProgram.CadWindow>(window => window.Close()))
+      {
+        cad.ShowDialog();
+      }
+
+      Assert.Contains("Cannot access the vault document '" + outside + "'", Assert.Single(dialogs.Messages));
     }
   }
 
