@@ -72,12 +72,11 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 
       var table = this.presenter.Data;
 
-      foreach (DataColumn column in table.Columns)
-      {
-        var custom = column.ExtendedProperties[this.presenter.CustomColumnAttributeName] as bool? == true;
+      var customColumns = table.Columns.Cast<DataColumn>().Where(c => c.ExtendedProperties[this.presenter.CustomColumnAttributeName] as bool? == true);
 
-        if (!custom && !shownColumns.Contains(column.ColumnName))
-          continue;
+      foreach (var column in shownColumns.Select(name => table.Columns[name]).Concat(customColumns))
+      {
+        var custom = !shownColumns.Contains(column.ColumnName);
 
         var gridColumn = (column.DataType == typeof(bool)) ? (DataGridViewColumn)new DataGridViewCheckBoxColumn() : new DataGridViewTextBoxColumn();
 

@@ -2,7 +2,7 @@
 // Its main window opens a drawing (the file format of stubs/ICTagExtractor/Drawing.cs), puts the
 // drawing's tagged objects into the plug-in's native tag storage, and calls the plug-in's managed half
 // (AMStationEx's AssetDialogModule) as the native plug-in does: InitDialog and ShowDialog when the
-// window is shown, CloseDialog when it closes.  Usage: CadProgram <drawing>
+// window is shown, CloseDialog when it closes.  Usage: CadProgram <drawing> | CadProgram --standalone <drawing>
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -93,10 +93,20 @@ namespace CadProgram
 
   static class Program
   {
+    /// <summary>CadProgram drawing: the window, and its plug-in's dialog. CadProgram --standalone drawing: the
+    /// dialog alone, as the standalone plug-in interface opens it over the drawing file.</summary>
     [STAThread]
     static void Main(string[] args)
     {
-      Application.Run(new CadWindow(args[0]));
+      if (args[0] != "--standalone")
+      {
+        Application.Run(new CadWindow(args[0]));
+        return;
+      }
+      using (IDisposable synchronizer = new FenveTor.AssetManagement.UI.AutoCadTagSync.StandaloneAutoCadTagSynchronizer(Path.GetFullPath(args[1]), null))
+      {
+        ((FenveTor.AssetManagement.UI.AutoCadTagSync.StandaloneAutoCadTagSynchronizer)synchronizer).ShowDialog(null);
+      }
     }
   }
 }
