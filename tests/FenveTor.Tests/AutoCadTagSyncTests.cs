@@ -5,11 +5,11 @@ using System.Linq;
 using System.Windows.Forms;
 using ClosedXML.Excel;
 using FenveTor.AssetManagement.Common;
+using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.UI.AutoCadTagSync;
 using FenveTor.AssetManagement.UI.Tags;
-using FenveTor.InnoCielo.Meridian.Extensions;
-using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Extensions;
 using Xunit;
 
 namespace FenveTor.Tests
@@ -61,7 +61,7 @@ namespace FenveTor.Tests
     {
       var repository = TagSyncVault.Create(v =>
       {
-        v.Documents.Add(new VaultObject { Id = "T3", Name = "Tank.tag", Parent = "F1", Type = "Tag", Properties = { new VaultProperty { Name = "Tags.TagId", Value = "X-1" } } });
+        v.Documents.Add(Tag("T3", "X-1", null));
         v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" });
         v.References.Add(new VaultReference { Id = "R2", Type = "RT1", Source = "T3", Destination = "D1" });
       });
@@ -69,11 +69,7 @@ namespace FenveTor.Tests
         "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A1 | VALVES | Valve | 30 | 20 | TAG=V-7", "1A2 | EQUIPMENT | Tank | 5 | 5 | TAG=TK-3");
       List<string> rows = null;
 
-      using (var dialogs = new Dialogs().Answer<AutoCadTagSyncForm>(form => { rows = Rows(form); form.Close(); }))
-      using (IDisposable sync = new StandaloneAutoCadTagSynchronizer(drawing, null))
-      {
-        ((StandaloneAutoCadTagSynchronizer)sync).ShowDialog(null);
-      }
+      Show(drawing, form => rows = Rows(form));
 
       Assert.Equal(new[] { "P-101|Ok|Pump|True", "TK-3|Only in File|Tank|False", "V-7|Not Linked|Valve|False", "X-1|Only in Vault||True" }, rows);
     }
