@@ -6,5 +6,6 @@ namespace FenveTor.InnoCielo.Meridian.Client
   {
     csyncNoSync = 0,
     csyncSyncDocument = 1,
+    cspGet = csyncSyncDocument,
   }
 }

@@ -25,6 +25,6 @@ namespace FenveTor.InnoCielo.Meridian.Scripting
       return EvaluateScriptExpression(expression, null);
     }
 
-    public void Dispose() { }
+    public void Dispose() { IsDisposed = true; }
   }
 }

@@ -10,6 +10,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     OperatorEquals = Equal,
     koEqual = Equal,
     oEqual = Equal,
+    cfEqual = Equal,
     opNotEqual,
     FOI_MATCHES,
     okContains = FOI_MATCHES,
