@@ -22,13 +22,11 @@ using FenveTor.InnoCielo.Meridian.Scripting;
 using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.InnoCielo.Interop.AMEdm;
 using FenveTor.InnoCielo.Interop.AMUI;
-using FenveTor.Publisher.Enums;
-using FenveTor.Publisher.MeridianAPI.DataModel;
-using FenveTor.Publisher.MeridianAPI.DataModel.Metadata;
+using FenveTor.Publisher.MeridianUI.DialogForms;
 using FenveTor.Publisher.MeridianUI.Forms;
+using FenveTor.Publisher.MeridianUI.Integration;
 using FenveTor.Publisher.MeridianUI.MasterManagement;
 using FenveTor.Publisher.MeridianUI.Properties;
-using BCESBase = FenveTor.EnterpriseService.Contracts.DataContracts.Base;
 using BCESMetadata = FenveTor.EnterpriseService.Contracts.DataContracts.Metadata;
 using BCESNotification = FenveTor.EnterpriseService.Contracts.DataContracts.Notifications;
 using BCESMasterMgt = FenveTor.EnterpriseService.Contracts.DataContracts.MasterManagement;
@@ -210,7 +208,7 @@ namespace FenveTor.Publisher.MeridianUI
             {
               // When no batch is open, the document goes out at once as a single-item batch and
               // its queue item ids are returned.
-              rval = Utils.SubmitBatch(services, batch).Select(qi => qi.Id).ToArray();
+              rval = Utils.SubmitBatch(services, batch).Select(qi => (object)qi.Id).ToArray();
             }
           }
         }
@@ -259,7 +257,7 @@ namespace FenveTor.Publisher.MeridianUI
           Batch batch = _localBatch ?? Batch.Load(services, BatchDataName, false);
           if (batch != null)
           {
-            rval = Utils.SubmitBatch(services, batch).Select(qi => qi.Id).ToArray();
+            rval = Utils.SubmitBatch(services, batch).Select(qi => (object)qi.Id).ToArray();
           }
         }
       }

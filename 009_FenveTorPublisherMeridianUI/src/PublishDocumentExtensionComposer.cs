@@ -1,9 +1,10 @@
 using System;
 using System.ComponentModel;
 using FenveTor.EnterpriseService.Contracts.DataContracts.Publishing;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Server;
-using FenveTor.IxvoRa.Meridian.Scripting;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Scripting;
+using FenveTor.Publisher.MeridianUI.DialogForms;
 using FenveTor.Publisher.MeridianUI.Forms;
 using FenveTor.Publisher.MeridianUI.Properties;
 

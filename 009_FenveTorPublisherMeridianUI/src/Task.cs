@@ -2,9 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
 using System.Linq;
-using FenveTor.IxvoRa.Meridian.Client;
-using FenveTor.IxvoRa.Meridian.Server;
-using FenveTor.IxvoRa.Meridian.Scripting;
+using FenveTor.InnoCielo.Meridian.Client;
+using FenveTor.InnoCielo.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Scripting;
 using EC = FenveTor.EnterpriseService.Contracts.DataContracts.Publishing;
 using FenveTor.Publisher.MeridianUI.Properties;
 

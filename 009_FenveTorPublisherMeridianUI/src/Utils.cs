@@ -14,15 +14,15 @@ namespace FenveTor.Publisher.MeridianUI
     using FenveTor.EnterpriseService.Contracts.DataContracts.Publishing;
     using FenveTor.EnterpriseService.Contracts.DataContracts.Renditions;
     using FenveTor.EnterpriseService.Contracts.DataContracts.Renditions.LookUpList;
-    using FenveTor.IxvoRa.Interop.AMAutoEx;
-    using FenveTor.IxvoRa.Interop.AMEdm;
-    using FenveTor.IxvoRa.Interop.AMEdmUI;
-    using FenveTor.IxvoRa.Interop.AMOm;
-    using FenveTor.IxvoRa.Interop.AMUI;
-    using FenveTor.IxvoRa.Meridian;
-    using FenveTor.IxvoRa.Meridian.Client;
-    using FenveTor.IxvoRa.Meridian.Scripting;
-    using FenveTor.IxvoRa.Meridian.Server;
+    using FenveTor.InnoCielo.Interop.AMAutoEx;
+    using FenveTor.InnoCielo.Interop.AMEdm;
+    using FenveTor.InnoCielo.Interop.AMEdmUI;
+    using FenveTor.InnoCielo.Interop.AMOm;
+    using FenveTor.InnoCielo.Interop.AMUI;
+    using FenveTor.InnoCielo.Meridian;
+    using FenveTor.InnoCielo.Meridian.Client;
+    using FenveTor.InnoCielo.Meridian.Scripting;
+    using FenveTor.InnoCielo.Meridian.Server;
     using FenveTor.Publisher.MeridianUI.Properties;
 
     internal static class Utils

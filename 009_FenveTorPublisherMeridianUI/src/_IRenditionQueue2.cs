@@ -11,7 +11,7 @@ namespace FenveTor.Publisher.MeridianUI {
     [ComImport]
     [Guid("03727F26-B800-4032-A343-03E02960BDE0")]
     [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
-    internal interface _IRenditionQueue2 : FenveTor.IxvoRa.Interop.AMEdmUI.IRenditionQueue {
+    internal interface _IRenditionQueue2 : FenveTor.InnoCielo.Interop.AMEdmUI.IRenditionQueue {
         /// <summary>
         /// Document and Services are marshalled as IDispatch, so callers must pass COM-visible
         /// automation objects.

@@ -3,7 +3,7 @@ using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
 using System.Security;
 
-using FenveTor.IxvoRa.Interop.AMEdmUI;
+using FenveTor.InnoCielo.Interop.AMEdmUI;
 
 namespace FenveTor.Publisher.MeridianUI {
 

@@ -7,8 +7,8 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using FenveTor.Publisher.MeridianUI.Properties;
 using FenveTor.EnterpriseService.Client;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Server;
 
 #endregion
 

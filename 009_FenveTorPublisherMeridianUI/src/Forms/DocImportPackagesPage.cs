@@ -10,11 +10,10 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using FenveTor.EnterpriseService.Client;
 using FenveTor.EnterpriseService.Contracts.DataContracts.Packages;
-using FenveTor.EnterpriseService.Interfaces;
-using FenveTor.IxvoRa.Interop.AMEdm;
-using FenveTor.IxvoRa.Interop.AMEdmUI;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Interop.AMEdm;
+using FenveTor.InnoCielo.Interop.AMEdmUI;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Server;
 using FenveTor.Publisher.MeridianUI.Properties;
 
 #endregion
@@ -55,7 +54,7 @@ namespace FenveTor.Publisher.MeridianUI.Forms
 			var allow = false;
 
 			var metadataService = (IAMMetaDataService) ExtensionHost.ScriptObjects.UnderlyingObject;
-			var metadataExtendedService = metadataService.MetaData as IxvoRa.Interop.AMAutoEx.IAEMetaData10;
+			var metadataExtendedService = metadataService.MetaData as InnoCielo.Interop.AMAutoEx.IAEMetaData10;
 			if (metadataExtendedService != null)
 			{
 				object value = null;

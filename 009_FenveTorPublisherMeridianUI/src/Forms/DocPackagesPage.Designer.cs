@@ -170,11 +170,11 @@ namespace FenveTor.Publisher.MeridianUI.Forms
             this.Size = new System.Drawing.Size(489, 374);
             this.VisibilityCheck += new System.EventHandler<System.ComponentModel.CancelEventArgs>(this.DocPackagesPage_VisibilityCheck);
             this.ReadOnlyChanged += new System.EventHandler(this.DocPackagesPage_ReadOnlyChanged);
-            this.DataValidating += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.PageDataValidateEventArgs>(this.DocPackagesPage_DataValidating);
+            this.DataValidating += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.PageDataValidateEventArgs>(this.DocPackagesPage_DataValidating);
             this.DataValidated += new System.EventHandler(this.DocPackagesPage_DataValidated);
-            this.DataInitialize += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.InitializeEventArgs>(this.DocPackagesPage_DataInitialize);
+            this.DataInitialize += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.InitializeEventArgs>(this.DocPackagesPage_DataInitialize);
             this.DataRelease += new System.EventHandler(this.DocPackagesPage_DataRelease);
-            this.Shown += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.PageShowEventArgs>(this.DocPackagesPage_Shown);
+            this.Shown += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.PageShowEventArgs>(this.DocPackagesPage_Shown);
             this.Hidden += new System.EventHandler(this.DocPackagesPage_Hidden);
             ((System.ComponentModel.ISupportInitialize)(this.dataGridView1)).EndInit();
             this.contextMenuStrip1.ResumeLayout(false);

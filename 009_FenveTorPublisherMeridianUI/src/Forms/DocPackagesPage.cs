@@ -5,12 +5,12 @@ using System.Windows.Forms;
 
 using FenveTor.EnterpriseService.Contracts;
 using FenveTor.EnterpriseService.Contracts.Dms;
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Meridian.Server;
-using FenveTor.IxvoRa.Interop.AMEdmUI;
-using FenveTor.IxvoRa.Interop.AMAutoEx;
-using FenveTor.IxvoRa.Interop.AMOm;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Design;
+using FenveTor.InnoCielo.Meridian.Server;
+using FenveTor.InnoCielo.Interop.AMEdmUI;
+using FenveTor.InnoCielo.Interop.AMAutoEx;
+using FenveTor.InnoCielo.Interop.AMOm;
 using FenveTor.Publisher.MeridianUI.Properties;
 using FenveTor.Publisher.MeridianAPI;
 using FenveTor.Publisher.MeridianAPI.Local;
@@ -18,7 +18,7 @@ using FenveTor.Publisher.MeridianAPI.Local;
 namespace FenveTor.Publisher.MeridianUI.Forms
 {
     [System.Runtime.InteropServices.ComVisible(false)]
-    public class DocPackagesPage : BCExtensionPageControl{
+    public partial class DocPackagesPage : BCExtensionPageControl{
 
         private bool RunTimenMode => this.ExtensionHost.CurrentObject is BCDocument;
 

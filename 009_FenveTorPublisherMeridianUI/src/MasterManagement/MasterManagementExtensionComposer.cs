@@ -5,18 +5,17 @@ using System.ComponentModel;
 using System.Collections.Generic;
 using System.Windows.Forms;
 
-using FenveTor.IxvoRa.Meridian;
-using FenveTor.IxvoRa.Meridian.Server;
-using FenveTor.IxvoRa.Meridian.Client;
-using FenveTor.IxvoRa.Meridian.Design;
-using FenveTor.IxvoRa.Log;
+using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Client;
+using FenveTor.InnoCielo.Meridian.Design;
 
 using System.Linq.Expressions;
 using System.Linq;
 using FenveTor.Publisher.MeridianUI.Properties;
 using FenveTor.Publisher.MeridianAPI;
 using FenveTor.Publisher.MeridianUI.DialogForms;
-using FenveTor.Publisher.MeridianUI.Utils;
+using static FenveTor.Publisher.MeridianUI.Utils;
 using FenveTor.Publisher.MeridianUI.Integration;
 
 namespace FenveTor.Publisher.MeridianUI.MasterManagement
@@ -56,7 +55,7 @@ namespace FenveTor.Publisher.MeridianUI.MasterManagement
                 {
                     // The project import passes the project's global ID, path, definition name and
                     // definition display name, in that order.
-                    new MasterManagementQueue(ExtensionHost.Repository.UnderlyingObject, ExtensionHost.Handle.ToInt32(), ExtensionHost.Services.UnderlyingObject)
+                    ((_IMasterManagementQueue)new MasterManagementQueue(ExtensionHost.Repository.UnderlyingObject, ExtensionHost.Handle.ToInt32(), ExtensionHost.Services.UnderlyingObject))
                         .ImportMasters(currentProject.GlobalID, currentProject.Path, currentProject.ProjectDefinition.Name, currentProject.ProjectDefinition.DisplayName);
                 }
                 catch (Exception ex)
@@ -72,11 +71,11 @@ namespace FenveTor.Publisher.MeridianUI.MasterManagement
                 {
                     // Any current object that is not a project triggers a global import, with all
                     // four project arguments null.
-                    _IResult result = new MasterManagementQueue(
+                    _IResult result = ((_IMasterManagementQueue)new MasterManagementQueue(
                         ExtensionHost.Repository.UnderlyingObject,
                         ExtensionHost.Handle.ToInt32(),
                         ExtensionHost.Services.UnderlyingObject
-                    ).ImportMasters(null, null, null, null).FirstOrDefault(r => r.hr != 0);
+                    )).ImportMasters(null, null, null, null).FirstOrDefault(r => r.hr != 0);
 
                     if (result != null)
                     {
@@ -123,11 +122,11 @@ namespace FenveTor.Publisher.MeridianUI.MasterManagement
             {
                 // A non-zero hr marks a failed result. Only the first failure is shown, and later
                 // failures are not reported.
-                _IResult result = new MasterManagementQueue(
+                _IResult result = ((_IMasterManagementQueue)new MasterManagementQueue(
                        ExtensionHost.Repository.UnderlyingObject,
                        ExtensionHost.Handle.ToInt32(),
                        ExtensionHost.Services.UnderlyingObject
-                ).DownloadMasters(globalIDList.ToArray(), true).FirstOrDefault(r => r.hr != 0);
+                )).DownloadMasters(globalIDList.ToArray(), true).FirstOrDefault(r => r.hr != 0);
 
                 if (result != null)
                 {
@@ -195,11 +194,11 @@ namespace FenveTor.Publisher.MeridianUI.MasterManagement
 
             try
             {
-                _IResult result = new MasterManagementQueue(
+                _IResult result = ((_IMasterManagementQueue)new MasterManagementQueue(
                        ExtensionHost.Repository.UnderlyingObject,
                        ExtensionHost.Handle.ToInt32(),
                        ExtensionHost.Services.UnderlyingObject
-                ).UploadMasters(globalIDList.ToArray(), true).FirstOrDefault(r => r.hr != 0);
+                )).UploadMasters(globalIDList.ToArray(), true).FirstOrDefault(r => r.hr != 0);
 
                 if (result != null)
                 {
@@ -262,11 +261,11 @@ namespace FenveTor.Publisher.MeridianUI.MasterManagement
 
             try
             {
-                _IResult result = new MasterManagementQueue(
+                _IResult result = ((_IMasterManagementQueue)new MasterManagementQueue(
                        ExtensionHost.Repository.UnderlyingObject,
                        ExtensionHost.Handle.ToInt32(),
                        ExtensionHost.Services.UnderlyingObject
-                ).DeleteMasterDocuments(globalIDList.ToArray()).FirstOrDefault(r => r.hr != 0);
+                )).DeleteMasterDocuments(globalIDList.ToArray()).FirstOrDefault(r => r.hr != 0);
 
                 if (result != null)
                 {
@@ -465,8 +464,8 @@ namespace FenveTor.Publisher.MeridianUI.MasterManagement
         private void InitializeComponent()
         {
             this.DisplayName = "Meridian Master Management";
-            this.ExtensionRegister += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.ExtensionRegisterEventArgs>(this.BCMasterManagementExtensionComposer_ExtensionRegister);
-            this.ExtensionUnregister += new System.EventHandler<FenveTor.IxvoRa.Meridian.Design.ExtensionRegisterEventArgs>(this.MasterManagementExtensionComposer_ExtensionUnregister);
+            this.ExtensionRegister += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.ExtensionRegisterEventArgs>(this.BCMasterManagementExtensionComposer_ExtensionRegister);
+            this.ExtensionUnregister += new System.EventHandler<FenveTor.InnoCielo.Meridian.Design.ExtensionRegisterEventArgs>(this.MasterManagementExtensionComposer_ExtensionUnregister);
         }
 
         #endregion
