@@ -1,9 +1,9 @@
 // Stand-in for the host API (not the real product): one property written to or read from a briefcase.
 namespace FenveTor.InnoCielo.Meridian.Design
 {
-  public partial class CancelBriefcasePropertyEventArgs : BriefcaseEventArgs
+  public partial class CancelBriefcasePropertyEventArgs : CancelCurrentObjectEventArgs
   {
-    public bool Cancel { get; set; }
+    public Scripting.BCSBriefcase Briefcase { get; set; }
     public string PropertyName { get; set; }
     public object PropertyValue { get; set; }
   }

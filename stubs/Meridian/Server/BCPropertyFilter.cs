@@ -14,6 +14,10 @@ namespace FenveTor.InnoCielo.Meridian.Server
     internal bool Matches(VaultObject data)
     {
       var equal = string.Equals(Convert.ToString(Repository.PropertyValue(data, Property.FullName)), Convert.ToString(Value), StringComparison.OrdinalIgnoreCase);
+      if (Operator == OperatorKind.FOI_MATCHES)
+      {
+        return Convert.ToString(Repository.PropertyValue(data, Property.FullName)).IndexOf(Convert.ToString(Value), StringComparison.OrdinalIgnoreCase) >= 0;
+      }
       return Operator == OperatorKind.opNotEqual ? !equal : equal;
     }
   }

@@ -4,7 +4,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
 {
   public partial class BCRepository
   {
-    public BCServer AMServer { get; } = new BCServer();
+    public BCServer AMServer => server ?? (server = new BCServer { Repository = this });
 
     public BCLicense AMLicense => null;
   }

@@ -15,6 +15,10 @@ namespace FenveTor.InnoCielo.Meridian.Server
     bmPropValDate = 7,
     DateTime = bmPropValDate,
     bmPropValBool = 8,
+    Boolean = bmPropValBool,
+    Number = bmPropValDouble,
+    Timestamp = DateTime,
+    ListString = List | String,
     List = 0x100,
   }
 }
