@@ -7,7 +7,7 @@ namespace FenveTor.InnoCielo.Meridian
 {
   public static partial class Utils
   {
-    public static T QueryInterface<T>(object comObject)
+    public static T QueryInterface<T>(this object comObject)
     {
       return (T)comObject;
     }

@@ -45,7 +45,7 @@ namespace FenveTor.Publisher.MeridianUI.MasterManagement
 
         private void OnMasterCommandExecute(object sender, CommandEventArgs e)
         {
-            IBCUser currentUser = this.ExtensionHost.Repository.User;
+            IBCUser currentUser = this.ExtensionHost.ScriptObjects.User;
 
             BCProject currentProject = e.CurrentObject as BCProject;
 

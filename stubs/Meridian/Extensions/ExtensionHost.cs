@@ -26,7 +26,7 @@ namespace FenveTor.InnoCielo.Meridian.Extensions
     public BCSMetadata ScriptObjects { get; private set; }
     public BCServiceProvider Services { get; private set; }
     public object CurrentObject { get; set; }
-    public BCSBatchOperation BatchOperation { get; set; }
+    public BCSBatchOperation BatchOperation { get { return Services.BatchOperation; } set { Services.BatchOperation = value; } }
     public BCImportDetails ImportDetails { get; set; }
     public override object UnderlyingObject => this;
   }

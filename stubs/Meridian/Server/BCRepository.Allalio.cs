@@ -113,7 +113,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
   {
     internal BCRepository Repository { get; set; }
 
-    public BCUserDB UserDB => new BCUserDB(Repository.Vault);
+    public BCUserDB UserDB => new BCUserDB(Repository?.Vault);
 
     /// <summary>True when the data store writes the audit trail (vault property EnableAudit).</summary>
     public bool EnableAudit(string dataStoreName) => string.Equals(Repository.Vault.GetProperty("EnableAudit"), "True", StringComparison.OrdinalIgnoreCase);

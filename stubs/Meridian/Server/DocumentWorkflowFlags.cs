@@ -22,5 +22,9 @@ namespace FenveTor.InnoCielo.Meridian.Server
     CriticalToDo = 0x400,
     ConfidentialCriticalToDo = 0x800,
     CriticalUpdate = 0x1000,
+    NotUnderWorkflow = 0x2000,
+    NotUnderWorkflowAndReleased = 0x4000,
+    Released = dwfReleased,
+    InReview = dwfToApprove,
   }
 }

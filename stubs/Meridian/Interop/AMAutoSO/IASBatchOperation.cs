@@ -7,7 +7,7 @@ namespace FenveTor.InnoCielo.Interop.AMAutoSO
   [Guid("6f1f4a52-93c4-4c0e-9c5e-1d2b7a8e3c01")]
   public interface IASBatchOperation
   {
-    BCSBatchArguments Argument { get; }
+    BCSArguments Argument { get; }
     void set_Argument(string name, ref object value);
   }
 }

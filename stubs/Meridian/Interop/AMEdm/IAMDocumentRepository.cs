@@ -3,5 +3,7 @@ namespace FenveTor.InnoCielo.Interop.AMEdm
 {
   public interface IAMDocumentRepository
   {
+    /// <summary>\\server\data store of the vault.</summary>
+    string get_Path(bool flags);
   }
 }
