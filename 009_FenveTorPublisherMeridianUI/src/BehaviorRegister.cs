@@ -47,7 +47,8 @@ namespace FenveTor.Publisher.MeridianUI
                 return new List<Type>
                            {
                                typeof(PublishDocumentExtension),
-                               typeof(SettingsExtension)
+                               typeof(SettingsExtension),
+                               typeof(MasterManagement.MasterManagementExtension)
                            };
             }
         }

@@ -880,7 +880,7 @@ namespace FenveTor.Publisher.MeridianUI.MasterManagement
 
   #region MasterManagementExtension
 
-  internal class MasterManagementExtension : BCExtensionSink
+  internal class MasterManagementExtension : MeridianExtension
   {
     public MasterManagementExtension()
       : base(new MasterManagementExtensionComposer())

@@ -31,9 +31,11 @@ namespace FenveTor.Publisher.MeridianAPI
     Aborted,
   }
 
-  /// <summary>The state of an import package as the publishing server reports it.</summary>
+  /// <summary>The state of an import package as the publishing server reports it (Received: not
+  /// yet imported).</summary>
   public enum _BcEsImportPackageState
   {
+    Received,
   }
 
   public interface _IBcEsCollectionService

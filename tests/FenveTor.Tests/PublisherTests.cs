@@ -52,7 +52,7 @@ namespace FenveTor.Tests
       var w = new PublisherWorld();
       foreach (var registrar in new[] { "BehaviorRegister", "PackagesBehaviorRegister" })
       {
-        using (var session = new ExtensionSession(w.VaultFile, registrar))
+        using (var session = new ExtensionSession(w.VaultFile, registrar, new Form()))
         {
           session.Register();
         }
@@ -74,7 +74,7 @@ namespace FenveTor.Tests
     {
       var w = WithJobs();
       List<string> seen;
-      using (var session = new ExtensionSession(w.VaultFile, "PublishDocumentExtension"))
+      using (var session = new ExtensionSession(w.VaultFile, "PublishDocumentExtension", new Form()))
       {
         var batch = new BCSBatchOperation { BatchSize = 2, IsLastInBatch = false };
         session.Host.BatchOperation = batch;
@@ -102,7 +102,7 @@ namespace FenveTor.Tests
     {
       var w = WithJobs();
       var batch = new BCSBatchOperation { BatchSize = 2, IsLastInBatch = false };
-      using (var session = new ExtensionSession(w.VaultFile, "PublishDocumentExtension"))
+      using (var session = new ExtensionSession(w.VaultFile, "PublishDocumentExtension", new Form()))
       {
         session.Host.BatchOperation = batch;
         session.Open(session.Repository.GetDocument("D1"));
@@ -120,7 +120,7 @@ namespace FenveTor.Tests
         v.Documents.Single(d => d.Id == "D2").WorkflowState = (int)DocumentWorkflowFlags.Released;
         v.Documents.Add(new VaultObject { Id = "D3", Name = "Hybrid", Parent = "F1", Type = "_HybridPartDocument" });
       });
-      using (var session = new ExtensionSession(w.VaultFile, "PublishDocumentExtension"))
+      using (var session = new ExtensionSession(w.VaultFile, "PublishDocumentExtension", new Form()))
       {
         Func<string, bool> offered = id =>
         {
@@ -142,7 +142,7 @@ namespace FenveTor.Tests
       var w = new PublisherWorld();
       w.Server(s => s.Packages.Add(new PackageRecord { Repository = "Explorer-" + w.Name, Package = new BceCollection { ID = 7, Name = "Handover" } }));
       string globalId;
-      using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt"))
+      using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt", new Form()))
       {
         session.Open(session.Repository.GetDocument("D1"));
         Modal.Answer(() => Run(session, 0), f =>
@@ -161,7 +161,7 @@ namespace FenveTor.Tests
       var w = WithJobs(settings: s => s.RenditionJob = s.UpdateToDocJob = null);
       w.Server(s => s.RenderClusters.Add(new RenderCapability { MachineName = "render1", Engines = { new LookUpListCapability { PageMediaSizeNames = { "A3", "A4" } } } }));
       List<string> seen;
-      using (var session = new ExtensionSession(w.VaultFile, "SettingsExtension"))
+      using (var session = new ExtensionSession(w.VaultFile, "SettingsExtension", new Form()))
       {
         session.Open(session.Repository.Environment);
         var page = session.Pages.Single();
@@ -184,7 +184,7 @@ namespace FenveTor.Tests
     public void SettingsAreNotSavedWhenThePublishingServerCannotBeReached()
     {
       var w = new PublisherWorld(settings: s => { s.ServerAddress = "not a url"; s.RenditionJob = "Old"; }, linked: false);
-      using (var session = new ExtensionSession(w.VaultFile, "SettingsExtension"))
+      using (var session = new ExtensionSession(w.VaultFile, "SettingsExtension", new Form()))
       {
         session.Open(session.Repository.Environment);
         List<string> seen = null;
@@ -313,7 +313,7 @@ namespace FenveTor.Tests
         s.ImportPackages.Add(new ImportPackage { ID = 3, Name = "From vendor", CreatedByUserID = 9, ReceivedDate = DateTime.UtcNow, MeridianIDs = { "{G1}" } });
         s.Users.Add(new User { ID = 9, Name = "Vendor" });
       });
-      using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt"))
+      using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt", new Form()))
       using (var form = new Form())
       {
         session.Open(session.Repository.GetDocument("D1"));
@@ -324,7 +324,7 @@ namespace FenveTor.Tests
         Assert.Equal("Handover", ((BceCollection)grids[0].Rows.Cast<DataGridViewRow>().Single().DataBoundItem).Name);
         Assert.Equal("From vendor", grids[1].Rows[0].Cells["clName"].Value);
       }
-      using (var session = new ExtensionSession(w.VaultFile, "VaultPackagesExt"))
+      using (var session = new ExtensionSession(w.VaultFile, "VaultPackagesExt", new Form()))
       {
         session.Open(session.Repository.Environment);
         var seen = Modal.Answer(() => { Run(session, 0); Run(session, 1); });
@@ -337,7 +337,7 @@ namespace FenveTor.Tests
     public void ImportPackagesPageStaysHiddenWhenTheVaultScriptDoesNotAllowIt()
     {
       var w = new PublisherWorld();
-      using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt"))
+      using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt", new Form()))
       {
         session.Open(session.Repository.GetDocument("D1"));
         Assert.Equal(new[] { "Export Packages" }, session.Pages.Select(p => p.Caption));

@@ -50,7 +50,7 @@ namespace FenveTor.Tests
     /// <summary>A job from this vault to the targets (by name).</summary>
     public PublishingConfiguration Job(string name, PublishBehavior behavior, params string[] targets)
     {
-      var job = new PublishingConfiguration { Name = name, DisplayName = name + " job", IsActive = true, Behavior = behavior, SourceDmsCategory = DmsCategory.Meridian, TargetDmsCategory = DmsCategory.Meridian };
+      var job = new PublishingConfiguration { Name = name, DisplayName = name, IsActive = true, Behavior = behavior, SourceDmsCategory = DmsCategory.Meridian, TargetDmsCategory = DmsCategory.Meridian };
       job.SourceSystems.Add(Source);
       foreach (var target in targets) job.TargetSystems.Add(new DmsSpecification { Name = target });
       return job;

@@ -14,6 +14,7 @@ namespace FenveTor.Publisher.MeridianUI.DialogForms
     public class OpenJobDialog : Form
     {
         private readonly PublishingConfiguration[] _jobs;
+        private bool _batchProcessing = true;
         private Label lblVault;
         private Label lblJob;
         private ComboBox cbJob;
@@ -49,8 +50,8 @@ namespace FenveTor.Publisher.MeridianUI.DialogForms
 
         public bool BatchProcessing
         {
-            get { return chbApplyForAll.Visible; }
-            set { chbApplyForAll.Visible = value; }
+            get { return _batchProcessing; }
+            set { chbApplyForAll.Visible = _batchProcessing = value; }
         }
 
         public PublishingConfiguration Job
