@@ -79,15 +79,15 @@ namespace FenveTor.Tests
         var batch = new BCSBatchOperation { BatchSize = 2, IsLastInBatch = false };
         session.Host.BatchOperation = batch;
         session.Open(session.Repository.GetDocument("D1"));
-        seen = Modal.Answer(() => Run(session, 0), f =>
+        seen = ModalWindows.Answer(() => Run(session, 0), f =>
         {
-          Modal.Find<ComboBox>(f, "cbJob").SelectedIndex = 1;
-          Modal.Find<ComboBox>(f, "cbTarget").SelectedIndex = 1;
-          Modal.Click(f, "btnOK");
+          ModalWindows.Find<ComboBox>(f, "cbJob").SelectedIndex = 1;
+          ModalWindows.Find<ComboBox>(f, "cbTarget").SelectedIndex = 1;
+          ModalWindows.Click(f, "btnOK");
         });
         batch.IsLastInBatch = true;
         session.Open(session.Repository.GetDocument("D2"));
-        seen.AddRange(Modal.Answer(() => Run(session, 0)));
+        seen.AddRange(ModalWindows.Answer(() => Run(session, 0)));
       }
       Assert.Equal(new[] { "Publish P-101.dwg: " }, seen);
       var queue = w.Server().Queue;
@@ -106,7 +106,7 @@ namespace FenveTor.Tests
       {
         session.Host.BatchOperation = batch;
         session.Open(session.Repository.GetDocument("D1"));
-        Modal.Answer(() => Run(session, 0), f => Modal.Click(f, "btnCancel"));
+        ModalWindows.Answer(() => Run(session, 0), f => ModalWindows.Click(f, "btnCancel"));
       }
       Assert.True(batch.Aborted);
       Assert.Empty(w.Server().Queue);
@@ -145,10 +145,10 @@ namespace FenveTor.Tests
       using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt", new Form()))
       {
         session.Open(session.Repository.GetDocument("D1"));
-        Modal.Answer(() => Run(session, 0), f =>
+        ModalWindows.Answer(() => Run(session, 0), f =>
         {
-          Modal.Find<ListView>(f, "lvPackages").Items[0].Selected = true;
-          Modal.Click(f, "btnOK");
+          ModalWindows.Find<ListView>(f, "lvPackages").Items[0].Selected = true;
+          ModalWindows.Click(f, "btnOK");
         });
         globalId = session.Repository.GetDocument("D1").GlobalID;
       }
@@ -165,12 +165,12 @@ namespace FenveTor.Tests
       {
         session.Open(session.Repository.Environment);
         var page = session.Pages.Single();
-        Modal.Find<ComboBox>(page, "cbRenditionJob").SelectedItem = "Render";
-        Modal.Find<ComboBox>(page, "cbSyncTbToDoc").SelectedItem = "TitleTo";
-        Modal.Find<CheckBox>(page, "chbSyncRenditionLookups").Checked = true;
+        ModalWindows.Find<ComboBox>(page, "cbRenditionJob").SelectedItem = "Render";
+        ModalWindows.Find<ComboBox>(page, "cbSyncTbToDoc").SelectedItem = "TitleTo";
+        ModalWindows.Find<CheckBox>(page, "chbSyncRenditionLookups").Checked = true;
         Assert.True(session.Validate());
         session.Composer.RaiseCommandLoad(session.Composer.Commands[0]);
-        seen = Modal.Answer(() => Run(session, 0));
+        seen = ModalWindows.Answer(() => Run(session, 0));
       }
       var vault = Vault.Load(w.VaultFile);
       var settings = Settings.Load(new BCSMetadata(new BCServiceProvider(new BCRepository(vault))));
@@ -188,7 +188,7 @@ namespace FenveTor.Tests
       {
         session.Open(session.Repository.Environment);
         List<string> seen = null;
-        Assert.False(RunAndKeep(() => session.Validate(), a => seen = Modal.Answer(a)));
+        Assert.False(RunAndKeep(() => session.Validate(), a => seen = ModalWindows.Answer(a)));
         Assert.Contains("'not a url' is not available", Assert.Single(seen));
       }
       Assert.Equal("Old", Settings.Load(new BCSMetadata(new BCServiceProvider(BCRepository.Open(w.VaultFile)))).RenditionJob);
@@ -320,14 +320,14 @@ namespace FenveTor.Tests
         Assert.Equal(new[] { "Export Packages", "Import Packages" }, session.Pages.Select(p => p.Caption));
         session.Pages.ForEach(p => form.Controls.Add(p));
         form.Show();
-        var grids = session.Pages.Select(p => Modal.Find<DataGridView>(p, "dataGridView1")).ToList();
+        var grids = session.Pages.Select(p => ModalWindows.Find<DataGridView>(p, "dataGridView1")).ToList();
         Assert.Equal("Handover", ((BceCollection)grids[0].Rows.Cast<DataGridViewRow>().Single().DataBoundItem).Name);
         Assert.Equal("From vendor", grids[1].Rows[0].Cells["clName"].Value);
       }
       using (var session = new ExtensionSession(w.VaultFile, "VaultPackagesExt", new Form()))
       {
         session.Open(session.Repository.Environment);
-        var seen = Modal.Answer(() => { Run(session, 0); Run(session, 1); });
+        var seen = ModalWindows.Answer(() => { Run(session, 0); Run(session, 1); });
         Assert.Contains(w.Url + "/Explorer?RN=Explorer-" + w.Name + "&ViewCat=Package", seen[0]);
         Assert.Contains(w.Url + "/Administration?MOD=IMPORT&HOME=NO", seen[1]);
       }

@@ -70,7 +70,7 @@ namespace FenveTor.Tests
 
   /// <summary>Answers the modal windows (dialogs, message boxes) that open while an action runs, as a
   /// person would, through the windows' own controls.</summary>
-  static class Modal
+  static class ModalWindows
   {
     /// <summary>Runs the action; each modal window that shows is handed to answer (or closed) and its
     /// caption and message are returned.</summary>
