@@ -32,6 +32,10 @@ namespace FenveTor.InnoCielo.Interop.AMEdm
       get { return Data.Id; }
     }
 
+    object IAMDocument.Repository => Repository;
+
+    string IAMDocument.Path => Repository.IDToPath(Data.Id);
+
     public string DisplayName
     {
       get { return Data.Name; }
