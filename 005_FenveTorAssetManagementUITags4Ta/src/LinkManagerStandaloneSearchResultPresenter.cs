@@ -7,8 +7,9 @@ using FenveTor.AssetManagement.Common;
 using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.UICommon;
-using FenveTor.IxvoRa.Meridian.Server;
+using FenveTor.InnoCielo.Meridian.Server;
 using log4net;
+using Utilities = FenveTor.AssetManagement.Models.Utilities;
 
 namespace FenveTor.AssetManagement.UI.Tags4Tag
 {
@@ -116,7 +117,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
 				{
 					// The table holder is released before the document set and the cloned
 					// repository.
-					dataTableHolder.Dispose();
+					((IDisposable)dataTableHolder).Dispose();
 
 					if (Documents != null && !Documents.IsDisposed)
 					{
@@ -176,7 +177,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
                     }
                     navigationViewPropertyCollection.Add(repository.GetPropertyDef(settings.tagSet.ObjectCategoryProperty.value));
                 }
-                BCCollection<BCDocument> queryResult = repository.ExecuteQuery(
+                var queryResult = repository.ExecuteQuery(
                     searchQuery,
                     navigationViewPropertyCollection,
                     SortKind.UseNavigationViewSortKind);

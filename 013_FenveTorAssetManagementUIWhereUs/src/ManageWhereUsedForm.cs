@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Windows.Forms;
 using log4net;
-using FenveTor.AssetManagement.UI.WhereUsed.Properties;
 using FenveTor.AssetManagement.UICommon;
 using System.Drawing;
 using FenveTor.AssetManagement.Settings;
@@ -11,6 +10,8 @@ using FenveTor.AssetManagement.Common;
 
 namespace FenveTor.AssetManagement.UI.WhereUsed
 {
+    using FenveTor.AssetManagement.UI.WhereUsed.Properties;
+
     public partial class ManageWhereUsedForm : Form
     {
         #region Static (Private)
@@ -541,11 +542,11 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 // referenced row.
                 if ((bool)dataRow[formPresenter.ReferencedJustNowLinkedColumn])
                 {
-                    e.Value = AssetManagement_UI_Common.Document_Added_ico;
+                    e.Value = AssetManagement_UI_Common.Document_Added_img;
                 }
                 else if (dataRow.GetColumnError(formPresenter.ReferencedUnlinkableColumn).Length > 0)
                 {
-                    e.Value = AssetManagement_UI_Common.Document_Grayed_ico;
+                    e.Value = AssetManagement_UI_Common.Document_Grayed_img;
                 }
             }
         }
@@ -649,7 +650,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             if (columnIndex == foundStatusImageColumn.Index
                 && dataRow.GetColumnError(formPresenter.SearchResultLinkableColumn).Length > 0)
             {
-                e.Value = AssetManagement_UI_Common.Document_Grayed_ico;
+                e.Value = AssetManagement_UI_Common.Document_Grayed_img;
             }
         }
 

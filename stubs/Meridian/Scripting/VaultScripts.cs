@@ -1,7 +1,7 @@
 // Stand-in for the host's vault scripts (not the real product): the script functions a vault holds. The
 // ALLALIO functions a remote site calls are written here as the sites' vault scripts write them: they create
-// the script-callable FenveTor.AllalioSupport object by its ProgId and call it. Other functions are settings
-// kept in the vault as values (Vault.ScriptFunctions).
+// the script-callable FenveTor.AllalioSupport object by its ProgId and call it. Other functions are kept in
+// the vault (Vault.ScriptFunctions): a value, or after '=' an expression over the arguments (ScriptExpression.cs).
 using System;
 using System.Linq;
 using System.Reflection;
@@ -42,7 +42,8 @@ namespace FenveTor.InnoCielo.Meridian.Scripting
       {
         throw new MeridianException("Script function not found: " + name, new COMException("Unknown script function " + name, -2147352319));
       }
-      return string.IsNullOrEmpty(function.Value) ? null : ValueOf(function.Value);
+      return string.IsNullOrEmpty(function.Value) ? null
+        : function.Value.StartsWith("=") ? ScriptExpression.Evaluate(function.Value.Substring(1), args) : ValueOf(function.Value);
     }
 
     static object ValueOf(string text)

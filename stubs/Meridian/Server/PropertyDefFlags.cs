@@ -9,5 +9,6 @@ namespace FenveTor.InnoCielo.Meridian.Server
     NameAsLabel = 4,
     AttrDefWriteable = 8,
     Indexable = 16,
+    WithLock = 32,
   }
 }

@@ -9,7 +9,7 @@ using FenveTor.InnoCielo.Meridian;
 
 namespace FenveTor.InnoCielo.Interop.AMEdm
 {
-  public class AMDocumentRepositoryClass : AMDocumentRepository, IAMDocumentRepository11
+  public partial class AMDocumentRepositoryClass : AMDocumentRepository, IAMDocumentRepository11
   {
     /// <summary>The host's error for an object or name that does not exist.</summary>
     internal const int NotFound = unchecked((int)0x80041002);
