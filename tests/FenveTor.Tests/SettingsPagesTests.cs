@@ -18,7 +18,7 @@ namespace FenveTor.Tests
 {
   /// <summary>Answers the modal dialogs an action opens, one answer a dialog in order, and records
   /// each dialog's message (a message box's text, else the dialog itself).</summary>
-  static class Dialogs
+  static class PageDialogs
   {
     public static List<string> Answer(Action action, params Func<Form, DialogResult>[] answers)
     {
@@ -100,15 +100,22 @@ namespace FenveTor.Tests
 
   public class AMMRegisterTests
   {
+    /// <summary>A vault the five extensions register in (the where-used one asks the script function AMMUseMainTag).</summary>
+    internal static string Vault(Action<FenveTor.InnoCielo.Meridian.Vault> fill = null) => ModelsVault.Create(v =>
+    {
+      v.ScriptFunctions.Add(new FenveTor.InnoCielo.Meridian.VaultScriptFunction { Name = "AMMUseMainTag", Value = "false" });
+      fill?.Invoke(v);
+    }).Path();
+
     static readonly string[] Five = { "GeneralSettingsUIExtension", "TagsUIExtension", "TagsSmartSearchUIExtension", "Tags4TagUIExtension", "WhereUsedUIExtension" };
 
     [Fact]
     public void RegistersReportsAndUnregistersTheFiveExtensions()
     {
-      using (var session = new ExtensionSession(ModelsVault.Create().Path(), "AMMRegister"))
+      using (var session = new ExtensionSession(Vault(), "AMMRegister"))
       {
         Assert.Equal(0, session.Status());
-        Assert.Empty(Dialogs.Answer(session.Register));
+        Assert.Empty(PageDialogs.Answer(session.Register));
         Assert.Equal(Five, session.Repository.Vault.UIExtensions.Select(x => x.Name));
         Assert.Equal(2, session.Status());
         session.Unregister();
@@ -120,7 +127,7 @@ namespace FenveTor.Tests
     [Fact]
     public void SomeRegisteredIsDangling()
     {
-      var file = ModelsVault.Create().Path();
+      var file = Vault();
       using (var settings = new ExtensionSession(file, "GeneralSettingsUIExtension"))
       {
         settings.Register();
@@ -137,13 +144,13 @@ namespace FenveTor.Tests
     internal static ExtensionSession Open(string file)
     {
       var session = new ExtensionSession(file, "GeneralSettingsUIExtension");
-      var m = Dialogs.Answer(() => session.Open(session.Repository.Environment)); Assert.True(m.Count == 0, string.Join("|", m));
+      var m = PageDialogs.Answer(() => session.Open(session.Repository.Environment)); Assert.True(m.Count == 0, string.Join("|", m));
       return session;
     }
 
-    static string SavedVault(Action<FenveTor.InnoCielo.Meridian.Vault> fill = null)
+    internal static string SavedVault(Action<FenveTor.InnoCielo.Meridian.Vault> fill = null)
     {
-      var repository = ModelsVault.Create(fill);
+      var repository = BCRepository.Open(AMMRegisterTests.Vault(fill));
       using (IEnvironmentSetEditor editor = new EnvironmentEditor(repository))
       {
         editor.Set = ModelsVault.Settings();
@@ -159,7 +166,7 @@ namespace FenveTor.Tests
       var file = SavedVault();
       using (var registrar = new ExtensionSession(file, "AMMRegister"))
       {
-        Assert.Empty(Dialogs.Answer(registrar.Register));
+        Assert.Empty(PageDialogs.Answer(registrar.Register));
       }
       using (var session = Open(file))
       {
@@ -177,7 +184,7 @@ namespace FenveTor.Tests
 
         Pages.Set(status, "Tags.TagType");
         Pages.Get<TextBox>(page, "textsearchRegularExpressionTextBox").Text = @"\d+";
-        Assert.Empty(Dialogs.Answer(() => Assert.True(session.Validate())));
+        Assert.Empty(PageDialogs.Answer(() => Assert.True(session.Validate())));
         Assert.Equal((int)DocRefTypeFlags.DocRefTypeAMM, session.Repository.Vault.RefTypes.Single().Flags);
         Assert.NotEmpty(tags.AttachedTo);
       }
@@ -197,7 +204,7 @@ namespace FenveTor.Tests
       {
         var page = session.Pages.OfType<GeneralSettingsForm>().Single();
         Pages.Set(Pages.Get<ComboBox>(page, "tagIdPropertyComboBox"), null);
-        var messages = Dialogs.Answer(() => Assert.False(session.Validate()), Dialogs.Press(DialogResult.Cancel));
+        var messages = PageDialogs.Answer(() => Assert.False(session.Validate()), PageDialogs.Press(DialogResult.Cancel));
         Assert.StartsWith("The settings contain errors:", Assert.Single(messages));
       }
       using (var session = Open(file))
@@ -218,7 +225,7 @@ namespace FenveTor.Tests
         Assert.Equal("Default", Pages.Id(tagView.SelectedItem));
         Pages.Set(tagView, "Tag list");
         Pages.Set(Pages.Get<ComboBox>(page, "tagSyncReportsDocTypeComboBox"), "Drawing");
-        Assert.Empty(Dialogs.Answer(() => Assert.True(session.Validate())));
+        Assert.Empty(PageDialogs.Answer(() => Assert.True(session.Validate())));
       }
       using (var session = Open(file))
       {
@@ -236,17 +243,7 @@ namespace FenveTor.Tests
 
     static ApplicationLinkForm Page(ExtensionSession session) => session.Pages.OfType<ApplicationLinkForm>().Single();
 
-    static ExtensionSession OpenNew()
-    {
-      var repository = ModelsVault.Create();
-      using (IEnvironmentSetEditor editor = new EnvironmentEditor(repository))
-      {
-        editor.Set = ModelsVault.Settings();
-        editor.Write(false);
-      }
-      repository.Save();
-      return SettingsPageTests.Open(repository.Path());
-    }
+    static ExtensionSession OpenNew() => SettingsPageTests.Open(SettingsPageTests.SavedVault());
 
     [Fact]
     public void EditsConfigurationsAndSavesThemOnOk()
@@ -258,20 +255,20 @@ namespace FenveTor.Tests
         var page = Page(session);
         var names = Pages.Get<ComboBox>(page, "configurationNameComboBox");
         Assert.Equal(new object[] { "Default" }, names.Items.Cast<object>());
-        Dialogs.Answer(() => Pages.Click(page, "newConfigurationButton"), Dialogs.Fill("nameTextBox", "Temp"));
-        Dialogs.Answer(() => Pages.Click(page, "newConfigurationButton"), Dialogs.Fill("nameTextBox", "Plant"));
-        Dialogs.Answer(() => Pages.Click(page, "renameConfigurationButton"), Dialogs.Fill("nameTextBox", "PlantB"));
+        PageDialogs.Answer(() => Pages.Click(page, "newConfigurationButton"), PageDialogs.Fill("nameTextBox", "Temp"));
+        PageDialogs.Answer(() => Pages.Click(page, "newConfigurationButton"), PageDialogs.Fill("nameTextBox", "Plant"));
+        PageDialogs.Answer(() => Pages.Click(page, "renameConfigurationButton"), PageDialogs.Fill("nameTextBox", "PlantB"));
         names.SelectedItem = "Temp";
-        Dialogs.Answer(() => Pages.Click(page, "removeConfigurationButton"), Dialogs.Press(DialogResult.OK));
+        PageDialogs.Answer(() => Pages.Click(page, "removeConfigurationButton"), PageDialogs.Press(DialogResult.OK));
         names.SelectedItem = "PlantB";
 
         Pages.Get<ComboBox>(page, "applicationNameComboBox").SelectedValue = "Maximo";
         Pages.Get<TextBox>(page, "dbConnectionStringTextBox").Text = Db;
         Pages.Get<TextBox>(page, "dbPasswordTextBox").Text = "fenvetor";
-        Assert.Equal(new[] { "The database connection succeeded." }, Dialogs.Answer(() => Pages.Click(page, "testConnectionButton")));
-        Dialogs.Answer(() => Pages.Click(page, "editOpenUrlButton"), f =>
+        Assert.Equal(new[] { "The database connection succeeded." }, PageDialogs.Answer(() => Pages.Click(page, "testConnectionButton")));
+        PageDialogs.Answer(() => Pages.Click(page, "editOpenUrlButton"), f =>
         {
-          Dialogs.Fill("urlTextBox", "http://srv/[TAG]?site=[SITEID]", "tagTextBox", "P-101", "siteIdTextBox", "S1")(f);
+          PageDialogs.Fill("urlTextBox", "http://srv/[TAG]?site=[SITEID]", "tagTextBox", "P-101", "siteIdTextBox", "S1")(f);
           Assert.Equal("http://srv/P-101?site=S1", Pages.Get<TextBox>(f, "realUrlTextBox").Text);
           return DialogResult.OK;
         });
@@ -279,16 +276,16 @@ namespace FenveTor.Tests
         Pages.Set(Pages.Get<ComboBox>(page, "importDocumentTypeComboBox"), "Drawing");
         Pages.Get<ListView>(page, "referencesListView").Items.Cast<ListViewItem>().Single(i => i.Text == "TagRef").Checked = true;
 
-        Dialogs.Answer(() => Pages.Click(page, "newFilterButton"), Dialogs.Fill("propertyComboBox", "Tags.TagId", "criteriaComboBox", "Equals", "argumentTextBox", "eqnum"));
-        Dialogs.Answer(() => Pages.Click(page, "newOutputDeviceButton"), Dialogs.Fill("deviceTextBox", "LPT1", "nameTextBox", "Plotter"));
-        Dialogs.Answer(() => Pages.Click(page, "newOutputDeviceButton"), Dialogs.Fill("deviceTextBox", "LPT2", "nameTextBox", "Printer"));
-        Dialogs.Answer(() => Pages.Click(page, "editOutputDeviceButton"), Dialogs.Fill("nameTextBox", "Laser"));
+        PageDialogs.Answer(() => Pages.Click(page, "newFilterButton"), PageDialogs.Fill("propertyComboBox", "Tags.TagId", "criteriaComboBox", "Equals", "argumentTextBox", "eqnum"));
+        PageDialogs.Answer(() => Pages.Click(page, "newOutputDeviceButton"), PageDialogs.Fill("deviceTextBox", "LPT1", "nameTextBox", "Plotter"));
+        PageDialogs.Answer(() => Pages.Click(page, "newOutputDeviceButton"), PageDialogs.Fill("deviceTextBox", "LPT2", "nameTextBox", "Printer"));
+        PageDialogs.Answer(() => Pages.Click(page, "editOutputDeviceButton"), PageDialogs.Fill("nameTextBox", "Laser"));
         Pages.SelectRow(Pages.Get<DataGridView>(page, "outputDevicesGridView"), 0);
-        Dialogs.Answer(() => Pages.Click(page, "removeOutputDeviceButton"), Dialogs.Press(DialogResult.OK));
-        Dialogs.Answer(() => Pages.Click(page, "newOutputDriverButton"), Dialogs.Fill("fileExtensionsTextBox", "dwg", "programIdTextBox", "Plot.Driver"));
-        Dialogs.Answer(() => Pages.Click(page, "newRwoColumnButton"), Dialogs.Fill("nameTextBox", "wonum", "headerTextBox", "Work order", "widthTextBox", "80"));
-        Dialogs.Answer(() => Pages.Click(page, "newAccountMappingButton"), Dialogs.Fill("meridianUserComboBox", "guest", "userTextBox", "maxuser"));
-        Assert.Empty(Dialogs.Answer(() => Assert.True(session.Validate())));
+        PageDialogs.Answer(() => Pages.Click(page, "removeOutputDeviceButton"), PageDialogs.Press(DialogResult.OK));
+        PageDialogs.Answer(() => Pages.Click(page, "newOutputDriverButton"), PageDialogs.Fill("fileExtensionsTextBox", "dwg", "programIdTextBox", "Plot.Driver"));
+        PageDialogs.Answer(() => Pages.Click(page, "newRwoColumnButton"), PageDialogs.Fill("nameTextBox", "wonum", "headerTextBox", "Work order", "widthTextBox", "80"));
+        PageDialogs.Answer(() => Pages.Click(page, "newAccountMappingButton"), PageDialogs.Fill("meridianUserComboBox", "guest", "userTextBox", "maxuser"));
+        Assert.Empty(PageDialogs.Answer(() => Assert.True(session.Validate())));
       }
       using (var session = SettingsPageTests.Open(file))
       {
@@ -319,7 +316,7 @@ namespace FenveTor.Tests
         var page = Page(session);
         Pages.Get<TextBox>(page, "dbConnectionStringTextBox").Text = Db;
         Pages.Get<TextBox>(page, "dbPasswordTextBox").Text = "wrong";
-        var message = Assert.Single(Dialogs.Answer(() => Pages.Click(page, "testConnectionButton")));
+        var message = Assert.Single(PageDialogs.Answer(() => Pages.Click(page, "testConnectionButton")));
         Assert.StartsWith("The database connection failed: ", message);
         Assert.Contains("password authentication failed", message);
       }
@@ -331,8 +328,8 @@ namespace FenveTor.Tests
       using (var session = OpenNew())
       {
         var page = Page(session);
-        var seen = Dialogs.Answer(() => Pages.Click(page, "newConfigurationButton"),
-          Dialogs.Fill("nameTextBox", "Default"), Dialogs.Press(DialogResult.OK), Dialogs.Fill("nameTextBox", "9lives"), Dialogs.Press(DialogResult.OK), Dialogs.Press(DialogResult.Cancel));
+        var seen = PageDialogs.Answer(() => Pages.Click(page, "newConfigurationButton"),
+          PageDialogs.Fill("nameTextBox", "Default"), PageDialogs.Press(DialogResult.OK), PageDialogs.Fill("nameTextBox", "9lives"), PageDialogs.Press(DialogResult.OK), PageDialogs.Press(DialogResult.Cancel));
         Assert.Contains("A configuration named 'Default' already exists.", seen[1]);
         Assert.Contains("The name '9lives' must start with a letter", seen[3]);
         Assert.Equal(5, seen.Count);
