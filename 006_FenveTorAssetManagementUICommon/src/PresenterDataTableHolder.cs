@@ -87,6 +87,7 @@ namespace FenveTor.AssetManagement.UICommon
             // Columns are built before the CollectionChanged subscription. The handler uses
             // columnCollectionShadow, which exists only once SyncColumns finishes.
             this.dataTable = dataTable;
+            PropertyDefs = propertyDefs;
 
             // The collection is now set up for notification
             SyncColumns(propertyDefs);   // first we should do this manually, because
