@@ -23,10 +23,10 @@ public partial class CTagObject
 		m_psTypeDispName = new string(pTagEntry->m_pwcTypeDispName);
 	}
 
-	// The plug-in's version of the tag object has no zoom.
+	// Zooming is the CAD program's own call, asked for the object's handle.
 	public virtual void Zoom()
 	{
-		throw new NotImplementedException();
+		CadCalls.Record("Zoom " + m_i64ObjID.ToString("X"));
 	}
 }
 

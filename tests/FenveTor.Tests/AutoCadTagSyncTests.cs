@@ -195,6 +195,7 @@ namespace FenveTor.Tests
       {
         rows = Rows(form);
         Dialogs.Find<Button>(form, "Hotspots").PerformClick();
+        Click(form, "Zoom", "P-101");
         cad.Close();
       }))
       {
@@ -203,6 +204,7 @@ namespace FenveTor.Tests
 
       Assert.Equal(new[] { "P-101|Ok|Pump|True", "V-7|Not Linked|Valve|False" }, rows);
       Assert.Contains("AmCMD_UpdateHotspots", InnoCielo.Interop.ICTagExtractor.CadCalls.Recorded);
+      Assert.Contains("Zoom 1A0", InnoCielo.Interop.ICTagExtractor.CadCalls.Recorded);
     }
 
     [Fact]
