@@ -87,7 +87,13 @@ namespace MeridianClient
           Visible = command.Visible,
           Enabled = (command as BCExtensionCommand)?.Enabled ?? true,
         };
-        item.Click += (s, e) => session.Composer.RaiseCommandExecute(command);
+        // The host runs a command over the selection as a batch; here the selection is the current object.
+        item.Click += (s, e) =>
+        {
+          session.Host.BatchOperation = new FenveTor.InnoCielo.Meridian.Scripting.BCSBatchOperation();
+          try { session.Composer.RaiseCommandExecute(command); }
+          finally { session.Host.BatchOperation = null; }
+        };
         commandsMenu.DropDownItems.Add(item);
       }
     }
