@@ -1,4 +1,5 @@
 using System;
+using System.Data;
 using System.Collections.Generic;
 using System.Linq;
 using System.Reflection;
@@ -263,6 +264,7 @@ namespace FenveTor.Tests
         names.SelectedItem = "PlantB";
 
         Pages.Get<ComboBox>(page, "applicationNameComboBox").SelectedValue = "Maximo";
+        Pages.Get<ComboBox>(page, "applicationVersionComboBox").SelectedValue = "5.2";
         Pages.Get<TextBox>(page, "dbConnectionStringTextBox").Text = Db;
         Pages.Get<TextBox>(page, "dbPasswordTextBox").Text = "fenvetor";
         Assert.Equal(new[] { "The database connection succeeded." }, PageDialogs.Answer(() => Pages.Click(page, "testConnectionButton")));
@@ -294,6 +296,8 @@ namespace FenveTor.Tests
         Assert.Equal(new object[] { "Default", "PlantB" }, names.Items.Cast<object>());
         names.SelectedItem = "PlantB";
         Assert.Equal("Maximo", Pages.Get<ComboBox>(page, "applicationNameComboBox").SelectedValue);
+        Assert.Equal(new[] { "4.1.1", "5.1", "5.2", "6" }, Pages.Get<ComboBox>(page, "applicationVersionComboBox").Items.Cast<DataRowView>().Select(v => (string)v["version"]));
+        Assert.Equal("5.2", Pages.Get<ComboBox>(page, "applicationVersionComboBox").SelectedValue);
         Assert.Equal(Db, Pages.Get<TextBox>(page, "dbConnectionStringTextBox").Text);
         Assert.Equal("http://srv/[TAG]?site=[SITEID]", Pages.Get<TextBox>(page, "connectionRootUrlTextBox").Text);
         Assert.Equal(@"\\files\import", Pages.Get<TextBox>(page, "importPathTextBox").Text);
