@@ -13,7 +13,7 @@ namespace MeridianClient
   public class ClientForm : Form
   {
     readonly ExtensionSession session;
-    readonly ComboBox objects = new ComboBox { Dock = DockStyle.Top, DropDownStyle = ComboBoxStyle.DropDownList };
+    readonly ComboBox objects = new ComboBox { Dock = DockStyle.Top, DropDownStyle = ComboBoxStyle.DropDownList, FormattingEnabled = true };
     readonly TabControl tabs = new TabControl { Dock = DockStyle.Fill };
     readonly ToolStripMenuItem commandsMenu = new ToolStripMenuItem("&Commands");
 
