@@ -195,7 +195,7 @@ namespace FenveTor.Tests
     }
 
     [Fact]
-    public void Export_ImportsTheCheckedItemsWithPropertiesAndLinksAndEmptiesTheFolder()
+    public void Export_ImportsAndReleasesTheCheckedItemsWithPropertiesAndLinksShowsTheSummaryAndEmptiesTheFolder()
     {
       var run = new LotusManagerRun().Connected().Eml("a.eml", "Pump report", "report.txt=worn", "photo.txt=img").Eml("b.eml", "Valve note");
       run.Do(f =>
@@ -212,6 +212,8 @@ namespace FenveTor.Tests
       Assert.Equal("a.eml@example.com", message.GetProperty("Custom.MessageID"));
       var link = vault.References.Single();
       Assert.Equal(new[] { "Attachment", message.Id, vault.Documents.Single(d => d.Name == "report.txt").Id }, new[] { link.Type, link.Source, link.Destination });
+      Assert.All(vault.Documents, d => Assert.Equal((int)DocumentWorkflowFlags.dwfReleased, d.WorkflowState));
+      Assert.Equal(new[] { "Main.Summary" }, run.Boxes);
       Assert.Empty(Directory.GetFiles(run.Mail));
     }
 
@@ -225,6 +227,7 @@ namespace FenveTor.Tests
       run.Main(run.Mail);
 
       Assert.False(run.FormShown);
+      Assert.Empty(run.Boxes);
       Assert.Equal(new[] { @"\Projects\a\Pump report.eml:E-mail:1", @"\Projects\a\report.txt:Attachment:1" }, Documents(run));
       Assert.Single(run.Vault.References);
       Assert.Empty(Directory.GetFiles(run.Mail));

@@ -15,7 +15,7 @@ namespace LotusManager
     /// (Items[0], with its properties) and its attachments saved as files (Items[1..]), in a folder of its own
     /// below the temp folder, laid out as the target vault folder. BatchImport brings the valid items into the
     /// vault through AmmFacade as documents of their types, sets the message properties, links the attachments
-    /// to their message and commits.
+    /// to their message, releases the documents and commits.
     /// </summary>
     public class MailProcessor : IDisposable
     {
@@ -153,8 +153,8 @@ namespace LotusManager
 
         /// <summary>
         /// Imports the valid items into the vault: the files, then the message properties, then the links from
-        /// each message to its attachments; the whole is committed at the end, or revoked on a failure. The
-        /// counts are logged.
+        /// each message to its attachments, then their release; the whole is committed at the end, or revoked on
+        /// a failure. The counts are logged, and shown to the user when there is a parentWindow.
         /// </summary>
         public void BatchImport(List<EmailMessage> emailList)
         {
@@ -179,6 +179,7 @@ namespace LotusManager
                 facade.Batch_ImportFiles(storage.TempFolder, emailList);
                 facade.Batch_SetProperties(emailList);
                 facade.Batch_CreateReferences(emailList, refType);
+                facade.Batch_Release(emailList);
                 facade.ReOpen(true);
             }
             catch (Exception e)
@@ -200,10 +201,16 @@ namespace LotusManager
                     Count(documents, item);
                 }
             }
-            log.InfoFormat("{0}: {1} {2}, {3} {4}, {5} {6}, {7} {8}", Resources.Main_SummaryEmailsHeader, Resources.Main_SummaryEmailsTotal, messages.Total,
+            string messageLine = String.Format("{0}: {1} {2}, {3} {4}, {5} {6}, {7} {8}", Resources.Main_SummaryEmailsHeader, Resources.Main_SummaryEmailsTotal, messages.Total,
                 Resources.Main_SummaryEmailsExported, messages.Succeeded, Resources.Main_SummaryEmailsFailed, messages.Failed, Resources.Main_SummaryEmailsSkipped, messages.Skipped);
-            log.InfoFormat("{0}: {1} {2}, {3} {4}, {5} {6}, {7} {8}", Resources.Main_SummaryDocHeader, Resources.Main_SummaryDocTotal, documents.Total,
+            string documentLine = String.Format("{0}: {1} {2}, {3} {4}, {5} {6}, {7} {8}", Resources.Main_SummaryDocHeader, Resources.Main_SummaryDocTotal, documents.Total,
                 Resources.Main_SummaryDocExported, documents.Succeeded, Resources.Main_SummaryDocFailed, documents.Failed, Resources.Main_SummaryDocSkipped, documents.Skipped);
+            log.Info(messageLine);
+            log.Info(documentLine);
+            if (parentWindow != null)
+            {
+                MessageBox.Show(parentWindow, messageLine + Environment.NewLine + documentLine, Resources.Main_Summary);
+            }
             log.Info(Resources.MailProcessor_ProcessMessagesEndMsg);
         }
 

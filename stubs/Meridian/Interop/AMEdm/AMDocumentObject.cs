@@ -1,14 +1,15 @@
 // Stand-in for the host's COM object model (not the real product): a document of the stand-in vault, with
-// its properties (kept as Set.Name) and its outgoing references.
+// its properties (kept as Set.Name), its outgoing references and its workflow state.
 using System;
 using System.Globalization;
 using System.Linq;
 using System.Runtime.InteropServices;
 using FenveTor.InnoCielo.Meridian;
+using FenveTor.InnoCielo.Meridian.Server;
 
 namespace FenveTor.InnoCielo.Interop.AMEdm
 {
-  class AMDocumentObject : AMDocument
+  class AMDocumentObject : AMDocument, IAMDocumentWorkFlow
   {
     /// <summary>The host's error for a name that another object of the folder has.</summary>
     internal const int DuplicateName = unchecked((int)0x8004201F);
@@ -101,6 +102,33 @@ namespace FenveTor.InnoCielo.Interop.AMEdm
       var reference = new VaultReference { Id = Vault.NewId("R"), Type = ((AMTypeObject)refType).Name, Source = Data.Id, Destination = ((AMDocumentObject)target).ID };
       Vault.References.Add(reference);
       return new AMDocRefObject(Vault, reference);
+    }
+
+    /// <summary>The document in the .NET API stand-in's one workflow (new → released → retired).</summary>
+    BCDocumentWorkflow Workflow
+    {
+      get { return new BCDocument(new BCRepository(Vault), Data).Workflow; }
+    }
+
+    /// <summary>New (state 0), released, or in work for any other state of the workflow.</summary>
+    public DWF_STATES Status
+    {
+      get
+      {
+        var state = Workflow.Status;
+        return state == 0 ? DWF_STATES.DWF_STATE_ATTRIBUTE_NEW
+          : state == DocumentWorkflowFlags.dwfReleased ? DWF_STATES.DWF_STATE_ATTRIBUTE_RELEASED : DWF_STATES.DWF_STATE_ATTRIBUTE_INWORK;
+      }
+    }
+
+    /// <summary>The extenders' change of state: the workflow takes the document to released only.</summary>
+    internal void ChangeState(DWF_STATES state, string comment, string user)
+    {
+      if (state != DWF_STATES.DWF_STATE_ATTRIBUTE_RELEASED)
+      {
+        throw new NotSupportedException("The stand-in's workflow goes to released only.");
+      }
+      Workflow.ChangeState(DocumentWorkflowFlags.dwfReleased, comment, user);
     }
   }
 }

@@ -1,4 +1,4 @@
-// Stand-in for the host's COM object model (not the real product): a document's workflow state (not in the stand-in).
+// Stand-in for the host's COM object model (not the real product): a document's workflow state.
 namespace FenveTor.InnoCielo.Interop.AMEdm
 {
   public interface IAMDocumentWorkFlow

@@ -1,17 +1,12 @@
-// Stand-in for the host's COM object model (not the real product): changes workflow states. The stand-in vault has no
-// workflow or naming rules, so this does nothing but report that.
-using System;
-
+// Stand-in for the host's COM object model (not the real product): changes the workflow state of the document given
+// to Init, in the stand-in's one workflow (new → released).
 namespace FenveTor.InnoCielo.Interop.AMEdmUI
 {
   public class AMSDWFExtenderClass : IAMSDWFExtender
   {
-    public void Init(object document, int parentWindow, object services) { }
-    public void ChangeState(AMEdm.DWF_STATES state, string comment, object user) { throw NotInStandIn(); }
+    AMEdm.AMDocumentObject document;
 
-    static Exception NotInStandIn()
-    {
-      return new NotSupportedException("Not in the stand-in: changes workflow states.");
-    }
+    public void Init(object document, int parentWindow, object services) { this.document = document as AMEdm.AMDocumentObject; }
+    public void ChangeState(AMEdm.DWF_STATES state, string comment, object user) { document.ChangeState(state, comment, user as string); }
   }
 }

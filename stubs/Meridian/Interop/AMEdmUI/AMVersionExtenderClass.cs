@@ -1,17 +1,14 @@
-// Stand-in for the host's COM object model (not the real product): submits working copies. The stand-in vault has no
-// workflow or naming rules, so this does nothing but report that.
-using System;
+// Stand-in for the host's COM object model (not the real product): submits working copies. The stand-in vault keeps
+// no working copies, so submitting one releases the document given to Init in the stand-in's workflow.
+using FenveTor.InnoCielo.Interop.AMEdm;
 
 namespace FenveTor.InnoCielo.Interop.AMEdmUI
 {
   public class AMVersionExtenderClass : IAMVersionExtender
   {
-    public void Init(object document, int parentWindow, object services) { }
-    public void SubmitWorkingCopy(bool silent) { throw NotInStandIn(); }
+    AMDocumentObject document;
 
-    static Exception NotInStandIn()
-    {
-      return new NotSupportedException("Not in the stand-in: submits working copies.");
-    }
+    public void Init(object document, int parentWindow, object services) { this.document = document as AMDocumentObject; }
+    public void SubmitWorkingCopy(bool silent) { document.ChangeState(DWF_STATES.DWF_STATE_ATTRIBUTE_RELEASED, "", document.Repository.User); }
   }
 }

@@ -1,4 +1,4 @@
-// Stand-in for the host's COM object model (not the real product): changes workflow states (not in the stand-in).
+// Stand-in for the host's COM object model (not the real product): changes workflow states.
 using FenveTor.InnoCielo.Interop.AMEdm;
 namespace FenveTor.InnoCielo.Interop.AMEdmUI
 {

@@ -1,4 +1,4 @@
-// Stand-in for the host's COM object model (not the real product): submits working copies (not in the stand-in).
+// Stand-in for the host's COM object model (not the real product): submits working copies.
 namespace FenveTor.InnoCielo.Interop.AMEdmUI
 {
   public interface IAMVersionExtender
