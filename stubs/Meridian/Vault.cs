@@ -34,21 +34,28 @@ namespace FenveTor.InnoCielo.Meridian
 
     public static Vault Load(string path)
     {
-      using (var stream = File.OpenRead(path))
-      {
-        var vault = (Vault)serializer.Deserialize(stream);
-        vault.FilePath = Path.GetFullPath(path);
-        return vault;
-      }
+      var text = File.ReadAllText(path);
+      var vault = (Vault)serializer.Deserialize(new StringReader(text));
+      vault.FilePath = Path.GetFullPath(path);
+      vault.KeepTables(vault, text);
+      return vault;
     }
 
+    /// <summary>Writes the vault to its file (or another); the vault tables take in first what other programs
+    /// wrote to the same file (MergeTables).</summary>
     public void Save(string path = null)
     {
-      FilePath = Path.GetFullPath(path ?? FilePath);
+      var target = Path.GetFullPath(path ?? FilePath);
+      if (target == FilePath)
+      {
+        MergeTables();
+      }
+      FilePath = target;
       using (var stream = File.Create(FilePath))
       {
         serializer.Serialize(stream, this);
       }
+      KeepTables(this, File.ReadAllText(FilePath));
     }
 
     /// <summary>The folder that holds the vault files a data store name is looked up in: the setting

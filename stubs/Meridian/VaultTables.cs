@@ -22,8 +22,57 @@ namespace FenveTor.InnoCielo.Meridian
     /// <summary>The table; a table the vault lacks raises ArgumentException, as the host does.</summary>
     public VaultTable Table(string name)
     {
+      MergeTables();
       return Tables.FirstOrDefault(t => string.Equals(t.Name, name, StringComparison.OrdinalIgnoreCase))
         ?? throw new ArgumentException("Table not found: " + name, nameof(name));
+    }
+
+    /// <summary>The rows of the file's tables as this vault last read or wrote them; a transaction's rollback
+    /// sets them back, and the file is then read again.</summary>
+    internal Dictionary<string, List<string>> TablesOnFile
+    {
+      get { return tablesOnFile; }
+      set { tablesOnFile = value; textOnFile = null; }
+    }
+
+    Dictionary<string, List<string>> tablesOnFile = new Dictionary<string, List<string>>(StringComparer.OrdinalIgnoreCase);
+    string textOnFile;
+
+    void KeepTables(Vault onFile, string text)
+    {
+      tablesOnFile = onFile.Tables.ToDictionary(t => t.Name, t => t.Rows.Select(Key).ToList(), StringComparer.OrdinalIgnoreCase);
+      textOnFile = text;
+    }
+
+    static string Key(VaultRow row) => string.Join("\u0001", row.Values.Select(v => v ?? "\u0002")).TrimEnd('\u0001', '\u0002');
+
+    /// <summary>The vault tables are the vault database's, shared by every program that has the vault open: the
+    /// rows another program added to the file since this vault last read or wrote it are added here, those it
+    /// removed are removed, and this vault's own changes stay.</summary>
+    void MergeTables()
+    {
+      var text = FilePath != null && System.IO.File.Exists(FilePath) ? System.IO.File.ReadAllText(FilePath) : null;
+      if (text == null || text == textOnFile)
+      {
+        return;
+      }
+      var onFile = (Vault)serializer.Deserialize(new System.IO.StringReader(text));
+      foreach (var theirs in onFile.Tables)
+      {
+        var mine = Tables.FirstOrDefault(t => string.Equals(t.Name, theirs.Name, StringComparison.OrdinalIgnoreCase));
+        if (mine == null)
+        {
+          Tables.Add(theirs);
+          continue;
+        }
+        var known = tablesOnFile.TryGetValue(theirs.Name, out var rows) ? rows.ToList() : new List<string>();
+        mine.Rows.AddRange(theirs.Rows.Where(r => !known.Remove(Key(r))));
+        foreach (var removed in known)
+        {
+          mine.Rows.Remove(mine.Rows.FirstOrDefault(r => Key(r) == removed));
+        }
+      }
+      KeepTables(onFile, text);
     }
   }
 

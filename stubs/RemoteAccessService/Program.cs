@@ -1,4 +1,4 @@
-// Stand-in for the ALLALIO remote-access web service of another site (not the real product): the command that starts it.
+// Stand-in for the ALLALIO remote-access web service of a site (not the real product): the command that starts it.
 using System;
 using System.Reflection;
 

@@ -1,4 +1,4 @@
-// Stand-in for the ALLALIO remote-access web service of another site (not the real product): SOAP 1.1
+// Stand-in for the ALLALIO remote-access web service of a site (not the real product): SOAP 1.1
 // (document/literal, wrapped) over HTTP on this machine. The project-portal start folders are rows of the
 // site's WebProjects table; CallWithStringArray runs the ALLALIO function on the site's own stand-in vault
 // (its vault scripts, for the document with the global ID given) or answers the service's own functions

@@ -12,6 +12,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
   public partial class BCRepository
   {
     string snapshot;
+    Dictionary<string, List<string>> tablesOnFile;
 
     /// <summary>A transaction of its own over the same vault (Commit keeps, Rollback drops its changes).</summary>
     public BCRepository NewTransaction() => Clone();
@@ -38,6 +39,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
         {
           field.SetValue(Vault, field.GetValue(old));
         }
+        Vault.TablesOnFile = tablesOnFile;
         snapshot = null;
       }
     }

@@ -26,7 +26,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
     /// <summary>Another connection to the same vault.</summary>
     public BCRepository Clone()
     {
-      return new BCRepository(Vault) { Moment = Moment, snapshot = Snapshot(Vault) };
+      return new BCRepository(Vault) { Moment = Moment, snapshot = Snapshot(Vault), tablesOnFile = Vault.TablesOnFile };
     }
 
     /// <summary>The stand-in changes the vault at once; a commit writes it to its file.</summary>
@@ -53,7 +53,7 @@ namespace FenveTor.InnoCielo.Meridian.Server
 
     public BCFSObject GetFSObject(string id)
     {
-      if (id == Vault.RootId)
+      if (id == Vault.RootId || id == "\\")
       {
         return new BCFolder(this, new VaultObject { Id = Vault.RootId, Name = string.Empty });
       }
@@ -62,14 +62,14 @@ namespace FenveTor.InnoCielo.Meridian.Server
       return Vault.Folders.Contains(data) ? (data.IsProject ? new BCProject(this, data) : new BCFolder(this, data)) : (BCFSObject)new BCDocument(this, data);
     }
 
-    /// <summary>Whether a folder or document has this path (\Folder\Name, case ignored).</summary>
+    /// <summary>Whether a folder or document has this path (\Folder\Name, case ignored; the root's is \).</summary>
     public bool FSObjectExists(string path)
     {
       while (path.Contains("\\\\"))
       {
         path = path.Replace("\\\\", "\\");
       }
-      return Vault.Folders.Concat(Vault.Documents).Any(o => string.Equals(new BCFolder(this, o).Path, path, StringComparison.OrdinalIgnoreCase));
+      return path == "\\" || Vault.Folders.Concat(Vault.Documents).Any(o => string.Equals(new BCFolder(this, o).Path, path, StringComparison.OrdinalIgnoreCase));
     }
 
     /// <summary>Whether the user holds the privilege; the stand-in's privileges are vault-wide.</summary>
