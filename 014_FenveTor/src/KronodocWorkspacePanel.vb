@@ -461,7 +461,7 @@ Public Class KronodocWorkspacePanel
         Dim FolderName As String = StrReverse(Split(StrReverse(path), "\", , CompareMethod.Text)(0))
         Dim ParentPath As New System.Text.StringBuilder(Strings.Left(path, Len(path) - Len(FolderName) - 1))
         If Not ParentPath.ToString.StartsWith("\") Then
-            ParentPath = ParentPath.Insert(1, "\")
+            ParentPath = ParentPath.Insert(0, "\")
         End If
 
         Dim ParentfolderPath As String = ParentPath.ToString

@@ -16,21 +16,20 @@ Public Class PortalTests
     Private ReadOnly site As String = "S6a" & Guid.NewGuid().ToString("N").Substring(0, 6)
     Private ReadOnly portal As String = "S6p" & Guid.NewGuid().ToString("N").Substring(0, 6)
 
+    ''' <summary>The site's portal share is served by the site's own remote-access service.</summary>
     Public Sub New()
         Dim kport = Host.FreePort(), rport = Host.FreePort()
         kronodoc = New KronodocServer(String.Format("http://127.0.0.1:{0}/", kport), Nothing)
-        Sites.Create(portal, {site}, fill:=Sub(v)
-                                               v.SetProperty("KronodocUser", "kduser")
-                                               v.SetProperty("KronodocPassword", "kdpass")
-                                           End Sub)
-        remote = New RemoteAccessServer(String.Format("http://127.0.0.1:{0}/ALLALIORemoteAccess/", rport), IO.Path.Combine(Sites.Folder, portal & ".xml"))
         Sites.Create(site, {portal}, fill:=Sub(v)
                                                Dim t = v.Table("ALLALIOShares")
                                                Dim row = t.Rows(0)
                                                t.Set(row, t.ColumnIndex("RootURL"), String.Format("http://127.0.0.1:{0}/ALLALIORemoteAccess/ALLALIORemoteAccess.asmx", rport))
                                                t.Set(row, t.ColumnIndex("VaultName"), String.Format("http://127.0.0.1:{0}", kport))
                                                t.Set(row, t.ColumnIndex("Type"), 4)
+                                               v.SetProperty("KronodocUser", "kduser")
+                                               v.SetProperty("KronodocPassword", "kdpass")
                                            End Sub)
+        remote = New RemoteAccessServer(String.Format("http://127.0.0.1:{0}/ALLALIORemoteAccess/", rport), IO.Path.Combine(Sites.Folder, site & ".xml"))
     End Sub
 
     Private Function Panel(ByVal h As Extensions.ExtensionHost) As KronodocWorkspacePanel
@@ -43,9 +42,9 @@ Public Class PortalTests
         Return Vault.Load(IO.Path.Combine(Sites.Folder, site & ".xml")).Folders.Single(Function(f) f.Id = "F1")
     End Function
 
-    <Fact>
-    Public Sub SelectWorkspaceFolderLinksTheFolderAtThePortal()
-        Dim h = Host.Open(site, "F1")
+    ''' <summary>Links the folder as the user does on its page, to a folder of workspace 12 (Capex); the page of the client that linked it.</summary>
+    Private Function Link(ByVal folderName As String) As KronodocWorkspacePanel
+        Dim p = Panel(Host.Open(site, "F1"))
         Using d As New Dialogs
             d.Answer(Of frmSelectKronodocWorkspaceFolder)(
                 Sub(f)
@@ -55,21 +54,31 @@ Public Class PortalTests
                     Assert.Equal({"Engineering"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
                     Dialogs.Raise(tree, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(tree.Nodes(0), MouseButtons.Left, 1, 0, 0))
                     Dialogs.Find(Of Button)(f, "btnShowFolderStructure").PerformClick()
-                    Dim process = tree.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Process")
-                    tree.SelectedNode = process
-                    Dialogs.Raise(tree, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(process, MouseButtons.Left, 1, 0, 0))
+                    Dim node = tree.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = folderName)
+                    tree.SelectedNode = node
+                    Dialogs.Raise(tree, "OnNodeMouseClick", New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0))
                     Dialogs.Find(Of RadioButton)(f, "rbCapex").Checked = True
                     Dialogs.Find(Of Button)(f, "btnOK").PerformClick()
                 End Sub)
-            Dialogs.Find(Of Button)(Panel(h), "btnSelectWorkspaceFolder").PerformClick()
+            Dialogs.Find(Of Button)(p, "btnSelectWorkspaceFolder").PerformClick()
             Assert.Empty(d.Messages)
         End Using
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub SelectWorkspaceFolderLinksTheFolderAtThePortal()
+        Dim p = Link("Process")
         Assert.Equal("Plant-12-101", Folder().GetProperty("ALLALIOFolderPropertySet.WebProject"))
         Assert.Equal(portal, Folder().GetProperty("ALLALIOFolderPropertySet.WebProjectSharename"))
-        Dim row = Sites.Rows(portal, "WebProjects").Single()
+        Dim row = Sites.Rows(site, "WebProjects").Single()
         Assert.Equal("\Plant", row("ProjectPath"))
-        Assert.Equal("12", row("WorkspaceID"))
         Assert.Equal(1, row("Active"))
+        ' The page and the folder's queued transfer read the project back.
+        Assert.Equal("Plant 12 : P12 (12)", Dialogs.Find(Of Label)(p, "lbWorkSpace").Text)
+        Assert.Equal("Synchronization enabled", Dialogs.Find(Of Label)(p, "lbSyncStatus").Text)
+        Dim transfers = p.ExtensionHost.Repository.Vault.Table("Transfers")
+        Assert.EndsWith("#12#101""", CStr(transfers.Get(transfers.Rows.Single(), transfers.ColumnIndex("Options"))))
     End Sub
 
     <Fact>
@@ -94,32 +103,10 @@ Public Class PortalTests
         Assert.Equal("Plant-12-" & CStr(made.Attribute("id")), Folder().GetProperty("ALLALIOFolderPropertySet.WebProject"))
     End Sub
 
-    ''' <summary>The folder as linked to workspace 12, folder 101 (Process), with the project row copied from the portal.</summary>
-    Private Sub Link()
-        For Each name In {site, portal}
-            Dim v = Vault.Load(IO.Path.Combine(Sites.Folder, name & ".xml"))
-            Dim t = v.Table("WebProjects")
-            Dim row = t.AddRow()
-            For Each cell In {"Project=Plant-12-101", "ProjectPath=\Plant", "WorkspaceID=12", "FolderID=101", "Info=Plant 12 : P12", "Active=1", "ShareName=" & site}
-                t.Set(row, t.ColumnIndex(cell.Split("="c)(0)), cell.Split("="c)(1))
-            Next
-            If name = site Then
-                Dim f = v.Folders.Single(Function(x) x.Id = "F1")
-                f.SetProperty("ALLALIOFolderPropertySet.WebProject", "Plant-12-101")
-                f.SetProperty("ALLALIOFolderPropertySet.WebProjectSharename", portal)
-                f.SetProperty("ALLALIOFolderPropertySet.ALLALIOCollaboratingShares", portal & ";" & site & ";")
-            End If
-            v.Save()
-        Next
-    End Sub
-
     <Fact>
     Public Sub SyncCreatesTheWorkspaceFoldersUnderTheProject()
-        Link()
-        Dim h = Host.Open(site, "F1")
+        Dim p = Link("Process")
         Using d As New Dialogs
-            Dim p = Panel(h)
-            Assert.Equal("Synchronization enabled", Dialogs.Find(Of Label)(p, "lbSyncStatus").Text)
             Dialogs.Find(Of Button)(p, "btnSyncFolderStructureFromWorkspace").PerformClick()
             Assert.Empty(d.Messages)
         End Using
@@ -129,36 +116,47 @@ Public Class PortalTests
     End Sub
 
     <Fact>
-    Public Sub DisableSyncSwitchesTheStartFolderOffAtThePortal()
-        Link()
-        Using d As New Dialogs With {.MessageAnswer = "Yes"}
-            Dialogs.Find(Of Button)(Panel(Host.Open(site, "F1")), "btnDisableEnableSync").PerformClick()
+    Public Sub SyncOfAStartFolderWithoutSubfoldersKeepsTheProjectFolder()
+        Dim p = Link("Civil")
+        Using d As New Dialogs
+            Dialogs.Find(Of Button)(p, "btnSyncFolderStructureFromWorkspace").PerformClick()
+            Assert.Empty(d.Messages)
         End Using
-        Assert.Equal(0, Sites.Rows(portal, "WebProjects").Single()("Active"))
+        Assert.NotNull(Folder().GetProperty("ALLALIOFolderPropertySet.WebProjectSyncDate"))
+    End Sub
+
+    <Fact>
+    Public Sub DisableAndEnableSyncSwitchTheStartFolderAtThePortal()
+        Dim p = Link("Process")
+        Using d As New Dialogs With {.MessageAnswer = "Yes"}
+            Dialogs.Find(Of Button)(p, "btnDisableEnableSync").PerformClick()
+            Assert.Equal(0, Sites.Rows(site, "WebProjects").Single()("Active"))
+            Assert.Equal("Synchronization disabled", Dialogs.Find(Of Label)(p, "lbSyncStatus").Text)
+            Dialogs.Find(Of Button)(p, "btnDisableEnableSync").PerformClick()
+        End Using
+        Assert.Equal(1, Sites.Rows(site, "WebProjects").Single()("Active"))
     End Sub
 
     <Fact>
     Public Sub CleanUnlinksTheFolderAndRemovesTheStartFolder()
-        Link()
+        Dim p = Link("Process")
         Using d As New Dialogs With {.MessageAnswer = "Yes"}
-            Dialogs.Find(Of Button)(Panel(Host.Open(site, "F1")), "btnClean").PerformClick()
+            Dialogs.Find(Of Button)(p, "btnClean").PerformClick()
             Assert.Single(d.Messages)
         End Using
-        Assert.Empty(Sites.Rows(portal, "WebProjects"))
+        Assert.Empty(Sites.Rows(site, "WebProjects"))
         Assert.Equal("", If(Folder().GetProperty("ALLALIOFolderPropertySet.WebProject"), ""))
     End Sub
 
     <Fact>
     Public Sub CleanIsRefusedWhileDocumentsAreSharedWithThePortal()
-        Link()
-        Dim v = Vault.Load(IO.Path.Combine(Sites.Folder, site & ".xml"))
-        v.Documents(0).SetProperty("Custom.ALLALIOCollaboratingShares", portal & ";" & site & ";")
-        v.Save()
+        Dim p = Link("Process")
+        p.ExtensionHost.Repository.Vault.Documents(0).SetProperty("Custom.ALLALIOCollaboratingShares", portal & ";" & site & ";")
         Using d As New Dialogs With {.MessageAnswer = "Yes"}
-            Dialogs.Find(Of Button)(Panel(Host.Open(site, "F1")), "btnClean").PerformClick()
+            Dialogs.Find(Of Button)(p, "btnClean").PerformClick()
             Assert.Contains("included in the project portal", d.Messages.Single())
         End Using
-        Assert.Single(Sites.Rows(portal, "WebProjects"))
+        Assert.Single(Sites.Rows(site, "WebProjects"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
