@@ -47,8 +47,7 @@ namespace FenveTor.Publisher.MeridianUI
                 return new List<Type>
                            {
                                typeof(PublishDocumentExtension),
-                               typeof(SettingsExtension),
-                               typeof(MasterManagement.MasterManagementExtension)
+                               typeof(SettingsExtension)
                            };
             }
         }

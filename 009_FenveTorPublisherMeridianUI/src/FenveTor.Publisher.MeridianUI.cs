@@ -880,7 +880,7 @@ namespace FenveTor.Publisher.MeridianUI.MasterManagement
 
   #region MasterManagementExtension
 
-  internal class MasterManagementExtension : MeridianExtension
+  internal class MasterManagementExtension : BCExtensionSink
   {
     public MasterManagementExtension()
       : base(new MasterManagementExtensionComposer())

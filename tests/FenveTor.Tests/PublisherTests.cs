@@ -47,7 +47,7 @@ namespace FenveTor.Tests
     static void Run(ExtensionSession session, int command) => session.Composer.RaiseCommandExecute(session.Composer.Commands[command]);
 
     [Fact]
-    public void RegistersThePublishSettingsMasterManagementAndPackageExtensions()
+    public void RegistersThePublishSettingsAndPackageExtensionsButNotMasterManagement()
     {
       var w = new PublisherWorld();
       foreach (var registrar in new[] { "BehaviorRegister", "PackagesBehaviorRegister" })
@@ -63,7 +63,7 @@ namespace FenveTor.Tests
       Assert.Equal(1, publish.Flags & 1);
       Assert.Contains(publish.AttachedTo, a => a.Kind == "DocumentType" && a.Target == "Drawing");
       Assert.Contains(vault.UIExtensions.Single(x => x.Name == "SettingsExtension").AttachedTo, a => a.Target == ((int)ObjectKind.RootAMMetaStore).ToString());
-      Assert.Contains(vault.UIExtensions.Single(x => x.Name == "MasterManagementExtension").AttachedTo, a => a.Target == ((int)ObjectKind.Management).ToString());
+      Assert.DoesNotContain(vault.UIExtensions, x => x.Name == "MasterManagementExtension");
       Assert.Contains(vault.UIExtensions, x => x.Name == "DocPackagesExt");
       Assert.Contains(vault.UIExtensions.Single(x => x.Name == "VaultPackagesExt").AttachedTo, a => a.Target == ((int)ObjectKind.OK_TEMPLATE).ToString());
       Assert.Equal("BC Publisher", vault.PrivilegeDefs.Single(p => p.Name == "PublishDocument").Category);
