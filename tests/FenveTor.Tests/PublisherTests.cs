@@ -365,6 +365,8 @@ namespace FenveTor.Tests
       Assert.True(packages.GetCollectionByID(package.ID).IsDocumentInPackage("{g1}"));
       package.Send();
       Assert.Equal(_BcEsCollectionStatus.Exported, packages.GetPackageByName("handover").Status);
+      package.Reopen();
+      Assert.Equal(_BcEsCollectionStatus.Open, packages.GetPackageByName("handover").Status);
       Assert.False(package.IsDocumentOutdatedInPackage("{G1}"));
       System.Threading.Thread.Sleep(20);
       package.AddDocument("{G1}");

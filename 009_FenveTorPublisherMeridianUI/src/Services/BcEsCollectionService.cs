@@ -334,7 +334,7 @@ namespace FenveTor.Publisher.MeridianUI.Services
 
         public void Reopen()
         {
-            _services.ExportPackageService.UpdatePackageState(_repositoryName, _bc.ID, StaticCollectionStatus.Aborted);
+            _services.ExportPackageService.UpdatePackageState(_repositoryName, _bc.ID, StaticCollectionStatus.Open);
         }
 
         public DateTime Created
