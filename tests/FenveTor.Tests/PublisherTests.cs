@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using FenveTor.EnterpriseService.Client;
 using FenveTor.EnterpriseService.Client.Services;
@@ -322,7 +323,10 @@ namespace FenveTor.Tests
         form.Show();
         var grids = session.Pages.Select(p => ModalWindows.Find<DataGridView>(p, "dataGridView1")).ToList();
         Assert.Equal("Handover", ((BceCollection)grids[0].Rows.Cast<DataGridViewRow>().Single().DataBoundItem).Name);
-        Assert.Equal("From vendor", grids[1].Rows[0].Cells["clName"].Value);
+        Assert.Equal("From vendor/Vendor", grids[1].Rows[0].Cells["clName"].Value + "/" + grids[1].Rows[0].Cells["clCreatedBy"].Value);
+        var cell = grids[1].GetCellDisplayRectangle(0, 0, false);
+        typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(grids[1], new object[] { new MouseEventArgs(MouseButtons.Right, 1, cell.X + 2, cell.Y + 2, 0) });
+        Assert.Contains(w.Url + "/Administration?MOD=IMPORT&HOME=NO&ID=3", Assert.Single(ModalWindows.Answer(() => grids[1].ContextMenuStrip.Items[0].PerformClick())));
       }
       using (var session = new ExtensionSession(w.VaultFile, "VaultPackagesExt", new Form()))
       {

@@ -40,6 +40,14 @@ namespace FenveTor.Publisher.MeridianUI.Forms
 			InitializeComponent();
 		}
 
+		/// <summary>
+		/// A grid row: the package (the context menu reads it) with its creator's name.
+		/// </summary>
+		private class ImportPackageRow : ImportPackage
+		{
+			public string CreatedBy { get; set; }
+		}
+
 		private void DocImportPackagesPage_DataInitialize(object sender, InitializeEventArgs e)
 		{
 		}
@@ -80,7 +88,7 @@ namespace FenveTor.Publisher.MeridianUI.Forms
 				var meridianDocumentID = (ExtensionHost.CurrentObject as BCDocument).GlobalID;
 				IList<ImportPackage> ips = serviceHelper.ImportPackageService.GetImportPackagesForMeridianID(meridianDocumentID);
 
-				// Columns bind by DataPropertyName to the anonymous row's property names, so
+				// Columns bind by DataPropertyName to the row's property names, so
 				// renaming one of those properties leaves its column empty.
 				dataGridView1.AutoGenerateColumns = false;
 				// A failed earlier load leaves only the single generated Message column, so fewer
@@ -93,7 +101,7 @@ namespace FenveTor.Publisher.MeridianUI.Forms
 				var values = new List<object>();
 				// Each package costs one user lookup call for CreatedBy. ReceivedDate is converted
 				// to local time for display.
-				ips.ToList().ForEach(ip => values.Add(new {ip.Name, ip.Description, CreatedBy = serviceHelper.UserManagementService.GetUserByID(ip.CreatedByUserID), ip.Status, ReceivedDate = ip.ReceivedDate.ToLocalTime(), ip.StatusMessage}));
+				ips.ToList().ForEach(ip => values.Add(new ImportPackageRow {ID = ip.ID, Name = ip.Name, Description = ip.Description, CreatedBy = serviceHelper.UserManagementService.GetUserByID(ip.CreatedByUserID)?.Name, Status = ip.Status, ReceivedDate = ip.ReceivedDate.ToLocalTime(), StatusMessage = ip.StatusMessage}));
 				dataGridView1.DataSource = values;
 			}
 			catch (Exception ex)
@@ -169,6 +177,16 @@ namespace FenveTor.Publisher.MeridianUI.Forms
 			e.ContextMenuStrip = contextMenuStrip1;
 		}
 
+		private void dataGridView1_CellMouseDown(object sender, DataGridViewCellMouseEventArgs e)
+		{
+			// Mono's grid never raises CellContextMenuStripNeeded: a right click asks the same handler
+			// and the grid shows the menu it gives (none on message rows).
+			if (e.Button != MouseButtons.Right) return;
+			var needed = new DataGridViewCellContextMenuStripNeededEventArgs(e.ColumnIndex, e.RowIndex);
+			dataGridView1_CellContextMenuStripNeeded(sender, needed);
+			dataGridView1.ContextMenuStrip = needed.ContextMenuStrip;
+		}
+
 		protected override void Dispose(bool disposing)
 		{
 			if (disposing && components != null)
@@ -209,6 +227,7 @@ namespace FenveTor.Publisher.MeridianUI.Forms
 			this.dataGridView1.Size = new Size(420, 297);
 			this.dataGridView1.TabIndex = 0;
 			this.dataGridView1.CellContextMenuStripNeeded += new DataGridViewCellContextMenuStripNeededEventHandler(this.dataGridView1_CellContextMenuStripNeeded);
+			this.dataGridView1.CellMouseDown += new DataGridViewCellMouseEventHandler(this.dataGridView1_CellMouseDown);
 			// 
 			// contextMenuStrip1
 			// 
