@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using FenveTor.EnterpriseService.Client;
 using FenveTor.EnterpriseService.Client.Services;
@@ -47,7 +48,7 @@ namespace FenveTor.Tests
     static void Run(ExtensionSession session, int command) => session.Composer.RaiseCommandExecute(session.Composer.Commands[command]);
 
     [Fact]
-    public void RegistersThePublishSettingsMasterManagementAndPackageExtensions()
+    public void RegistersThePublishSettingsAndPackageExtensionsButNotMasterManagement()
     {
       var w = new PublisherWorld();
       foreach (var registrar in new[] { "BehaviorRegister", "PackagesBehaviorRegister" })
@@ -63,7 +64,7 @@ namespace FenveTor.Tests
       Assert.Equal(1, publish.Flags & 1);
       Assert.Contains(publish.AttachedTo, a => a.Kind == "DocumentType" && a.Target == "Drawing");
       Assert.Contains(vault.UIExtensions.Single(x => x.Name == "SettingsExtension").AttachedTo, a => a.Target == ((int)ObjectKind.RootAMMetaStore).ToString());
-      Assert.Contains(vault.UIExtensions.Single(x => x.Name == "MasterManagementExtension").AttachedTo, a => a.Target == ((int)ObjectKind.Management).ToString());
+      Assert.DoesNotContain(vault.UIExtensions, x => x.Name == "MasterManagementExtension");
       Assert.Contains(vault.UIExtensions, x => x.Name == "DocPackagesExt");
       Assert.Contains(vault.UIExtensions.Single(x => x.Name == "VaultPackagesExt").AttachedTo, a => a.Target == ((int)ObjectKind.OK_TEMPLATE).ToString());
       Assert.Equal("BC Publisher", vault.PrivilegeDefs.Single(p => p.Name == "PublishDocument").Category);
@@ -322,7 +323,10 @@ namespace FenveTor.Tests
         form.Show();
         var grids = session.Pages.Select(p => ModalWindows.Find<DataGridView>(p, "dataGridView1")).ToList();
         Assert.Equal("Handover", ((BceCollection)grids[0].Rows.Cast<DataGridViewRow>().Single().DataBoundItem).Name);
-        Assert.Equal("From vendor", grids[1].Rows[0].Cells["clName"].Value);
+        Assert.Equal("From vendor/Vendor", grids[1].Rows[0].Cells["clName"].Value + "/" + grids[1].Rows[0].Cells["clCreatedBy"].Value);
+        var cell = grids[1].GetCellDisplayRectangle(0, 0, false);
+        typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(grids[1], new object[] { new MouseEventArgs(MouseButtons.Right, 1, cell.X + 2, cell.Y + 2, 0) });
+        Assert.Contains(w.Url + "/Administration?MOD=IMPORT&HOME=NO&ID=3", Assert.Single(ModalWindows.Answer(() => grids[1].ContextMenuStrip.Items[0].PerformClick())));
       }
       using (var session = new ExtensionSession(w.VaultFile, "VaultPackagesExt", new Form()))
       {
@@ -365,6 +369,8 @@ namespace FenveTor.Tests
       Assert.True(packages.GetCollectionByID(package.ID).IsDocumentInPackage("{g1}"));
       package.Send();
       Assert.Equal(_BcEsCollectionStatus.Exported, packages.GetPackageByName("handover").Status);
+      package.Reopen();
+      Assert.Equal(_BcEsCollectionStatus.Open, packages.GetPackageByName("handover").Status);
       Assert.False(package.IsDocumentOutdatedInPackage("{G1}"));
       System.Threading.Thread.Sleep(20);
       package.AddDocument("{G1}");
