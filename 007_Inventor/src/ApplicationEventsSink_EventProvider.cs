@@ -1206,6 +1206,26 @@ namespace Inventor {
         }
         
         /// <summary>
+        /// Disconnects every helper still advised, releases the connection point and clears the list.
+        /// </summary>
+        ~ApplicationEventsSink_EventProvider() {
+            try {
+                System.Threading.Monitor.Enter(this);
+                if ((this.m_ConnectionPoint != null)) {
+                    foreach (ApplicationEventsSink_SinkHelper oSinkHelper in this.m_aEventSinkHelpers) {
+                        this.m_ConnectionPoint.Unadvise(oSinkHelper.m_dwCookie);
+                    }
+                    if (System.Runtime.InteropServices.Marshal.IsComObject(this.m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(this.m_ConnectionPoint);
+                    this.m_ConnectionPoint = null;
+                    this.m_aEventSinkHelpers = null;
+                }
+            }
+            finally {
+                System.Threading.Monitor.Exit(this);
+            }
+        }
+        
+        /// <summary>
         /// Runs the Finalize declared on this class directly, by reflection, because C# code cannot
         /// call a finalizer by name. DeclaredOnly keeps the lookup to this class rather than
         /// Object.Finalize. SuppressFinalize then stops the garbage collector from running it a

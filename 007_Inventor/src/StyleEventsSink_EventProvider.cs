@@ -310,9 +310,31 @@ namespace Inventor
             this.m_wkConnectionPointContainer = new System.WeakReference((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)underlyingObject, false);
         }
 
+        /// <summary>
+        /// Disconnects every helper still advised, releases the connection point and clears the list.
+        /// </summary>
+        ~StyleEventsSink_EventProvider()
+        {
+            lock (this)
+            {
+                if (this.m_ConnectionPoint != null)
+                {
+                    foreach (StyleEventsSink_SinkHelper sh in m_aEventSinkHelpers)
+                    {
+                        m_ConnectionPoint.Unadvise(sh.m_dwCookie);
+                    }
+                    if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                    m_ConnectionPoint = null;
+                    m_aEventSinkHelpers = null;
+                }
+            }
+        }
+
         public void Dispose() 
         {
-            // Finalize cannot be called directly in C#; this class declares no finalizer, so there is nothing to run.
+            // Dispose runs the finalizer logic directly, then suppresses it so the cleanup does
+            // not run a second time from the finalizer thread.
+            typeof(StyleEventsSink_EventProvider).GetMethod("Finalize", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.DeclaredOnly).Invoke(this, null);
             System.GC.SuppressFinalize(this);
         }
 

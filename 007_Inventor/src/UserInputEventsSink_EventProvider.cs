@@ -1159,9 +1159,40 @@ namespace Inventor
 			m_wkConnectionPointContainer = new System.WeakReference((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer) container);
 		}
 		
+		/// <summary>
+		/// Disconnects every helper still advised, releases the connection point and clears the list.
+		/// </summary>
+		~UserInputEventsSink_EventProvider()
+		{
+			bool lockTaken = false;
+			try
+			{
+				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				if ( m_ConnectionPoint != null )
+				{
+					foreach ( UserInputEventsSink_SinkHelper sinkHelper in m_aEventSinkHelpers )
+					{
+						m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
+					}
+					if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject ( m_ConnectionPoint );
+					m_ConnectionPoint = null;
+					m_aEventSinkHelpers = null;
+				}
+			}
+			finally
+			{
+				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+			}
+		}
+
+		/// <summary>
+		/// Dispose calls Finalize directly so that disposal and finalization go through one
+		/// teardown path. SuppressFinalize then prevents that teardown from running a second time
+		/// on the finalizer thread.
+		/// </summary>
 		public void Dispose()
 		{
-			// Finalize cannot be called directly in C#; this class declares no finalizer, so there is nothing to run.
+			typeof(UserInputEventsSink_EventProvider).GetMethod("Finalize", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.DeclaredOnly).Invoke(this, null);
 			System.GC.SuppressFinalize(this);
 
 		}

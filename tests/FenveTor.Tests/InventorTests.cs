@@ -66,6 +66,28 @@ namespace FenveTor.Tests
             Assert.Empty(userInput.Sinks<UserInputEventsSink>());
         }
 
+        [Fact]
+        public void Dispose_DisconnectsEveryHandler()
+        {
+            var source = new StandInEventSource();
+            var application = new ApplicationEventsSink_EventProvider(source);
+            var styles = new StyleEventsSink_EventProvider(source);
+            var userInput = new UserInputEventsSink_EventProvider(source);
+            int calls = 0;
+            application.OnQuit += args => calls++;
+            application.OnReady += args => calls++;
+            styles.add_OnNewStyle(args => calls++);
+            userInput.add_OnStartCommand(args => calls++);
+
+            application.Dispose();
+            styles.Dispose();
+            userInput.Dispose();
+            source.Raise<ApplicationEventsSink>(sink => { sink.OnQuit(); sink.OnReady(); });
+            source.Raise<StyleEventsSink>(sink => sink.OnNewStyle("Default"));
+            source.Raise<UserInputEventsSink>(sink => sink.OnStartCommand());
+            Assert.Equal(0, calls);
+        }
+
         /// <summary>
         /// 007 has no provider for representation events, only the sink helper, so the test
         /// advises and unadvises the helper itself as a provider would.
