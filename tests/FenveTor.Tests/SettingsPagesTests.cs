@@ -313,6 +313,19 @@ namespace FenveTor.Tests
     }
 
     [Fact]
+    public void NewConfigurationWithoutSystemOffersAndSavesNoVersion()
+    {
+      using (var session = OpenNew())
+      {
+        var page = Page(session);
+        PageDialogs.Answer(() => Pages.Click(page, "newConfigurationButton"), PageDialogs.Fill("nameTextBox", "Plant"));
+        Assert.Empty(Pages.Get<ComboBox>(page, "applicationVersionComboBox").Items);
+        Assert.Empty(PageDialogs.Answer(() => Assert.True(session.Validate())));
+        Assert.DoesNotContain("4.1.1", session.Repository.Vault.GetProperty("psMaximoLinkSettings.SettingsXML_MEMO"));
+      }
+    }
+
+    [Fact]
     public void TestConnectionReportsTheServersMessage()
     {
       using (var session = OpenNew())

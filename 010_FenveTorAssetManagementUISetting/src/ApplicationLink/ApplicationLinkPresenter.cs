@@ -665,15 +665,15 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 
 			// The version list is limited to the rows of the system currently chosen in nameSelector.
 			// Mono's BindingSource does not follow the VersionByName relation, so a view of the versions
-			// is filtered on the chosen name whenever it changes.
+			// is filtered on the chosen name whenever it changes (after binding, which clears the filter).
 			BindingSource nameBinding = (BindingSource)nameSelector.DataSource;
 			DataView versionView = new DataView(systemSelectionDataSet.SystemVersion);
 			EventHandler followName = (sender, e) => versionView.RowFilter = nameBinding.Current is DataRowView current && !(current.Row[systemSelectionDataSet.SystemName.nameColumn] is DBNull)
 				? string.Format("{0} = '{1}'", systemSelectionDataSet.SystemVersion.nameColumn.ColumnName, ((string)current.Row[systemSelectionDataSet.SystemName.nameColumn]).Replace("'", "''"))
 				: "false";
-			followName(null, EventArgs.Empty);
 			nameBinding.CurrentChanged += followName;
 			versionSelector.DataSource = new BindingSource(versionView, null);
+			followName(null, EventArgs.Empty);
 			versionSelector.ValueMember = systemSelectionDataSet.SystemVersion.versionColumn.ColumnName;
 			versionSelector.DisplayMember = systemSelectionDataSet.SystemVersion.descriptionColumn.ColumnName;
 
