@@ -137,6 +137,20 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 UICommon.Utilities.GoToSelectedObject(this.ExtensionHost, this.documentsDataGridView);
         }
 
+        /// <summary>
+        /// A bound column takes its header from the data column's caption and is hidden when the
+        /// data column is marked hidden.
+        /// </summary>
+        private void documentsDataGridView_ColumnAdded(object sender, DataGridViewColumnEventArgs e)
+        {
+            if (e.Column.IsDataBound)
+            {
+                DataColumn column = ((DataTable)this.bindingSource.DataSource).Columns[e.Column.DataPropertyName];
+                e.Column.HeaderText = column.Caption;
+                e.Column.Visible = !column.ExtendedProperties.Contains("Hidden") || !(bool)column.ExtendedProperties["Hidden"];
+            }
+        }
+
         private void showAllLabel_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
         {
             this.folderPath = null;
@@ -423,6 +437,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             this.documentsDataGridView.TabIndex = 0;
             this.documentsDataGridView.CellMouseDoubleClick += new System.Windows.Forms.DataGridViewCellMouseEventHandler(this.documentsDataGridView_CellMouseDoubleClick);
             this.documentsDataGridView.SelectionChanged += new System.EventHandler(this.documentsDataGridView_SelectionChanged);
+            this.documentsDataGridView.ColumnAdded += new System.Windows.Forms.DataGridViewColumnEventHandler(this.documentsDataGridView_ColumnAdded);
             // 
             // buttonsPanel
             // 
@@ -484,7 +499,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             // 
             this.showAllLabel.AutoSize = true;
             this.showAllLabel.Name = "showAllLabel";
-            this.showAllLabel.Text = "Show all";
+            this.showAllLabel.Text = new System.ComponentModel.ComponentResourceManager(typeof(ManageWhereUsedForm)).GetString("showAllFoundLabel.Text");
             this.showAllLabel.Visible = false;
             this.showAllLabel.LinkClicked += new System.Windows.Forms.LinkLabelLinkClickedEventHandler(this.showAllLabel_LinkClicked);
             // 
