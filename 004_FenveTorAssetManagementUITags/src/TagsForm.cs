@@ -132,6 +132,18 @@ namespace FenveTor.AssetManagement.UI.Tags
             e.Column.HeaderCell = new DataGridViewAutoFilter.DataGridViewAutoFilterColumnHeaderCell(e.Column.HeaderCell);
         }
 
+        /// <summary>
+        /// The status cell is handed its image here; Mono ignores the column's Image and NullValue
+        /// for a cell that is not bound.
+        /// </summary>
+        private void tagsDataGridView_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
+        {
+            if (e.ColumnIndex == this.statusImageColumn.Index)
+            {
+                e.Value = this.statusImageColumn.Image;
+            }
+        }
+
         private void tagsDataGridView_CellMouseDoubleClick(object sender, DataGridViewCellMouseEventArgs e)
         {
             if (e.RowIndex >= 0)
@@ -320,6 +332,7 @@ namespace FenveTor.AssetManagement.UI.Tags
             this.tagsDataGridView.RowHeadersVisible = false;
             this.tagsDataGridView.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
             this.tagsDataGridView.ColumnAdded += new DataGridViewColumnEventHandler(this.tagsDataGridView_ColumnAdded);
+            this.tagsDataGridView.CellFormatting += new DataGridViewCellFormattingEventHandler(this.tagsDataGridView_CellFormatting);
             this.tagsDataGridView.CellMouseDoubleClick += new DataGridViewCellMouseEventHandler(this.tagsDataGridView_CellMouseDoubleClick);
             this.tagsDataGridView.SelectionChanged += new EventHandler(this.tagsDataGridView_SelectionChanged);
             //
