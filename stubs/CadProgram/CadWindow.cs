@@ -24,6 +24,7 @@ namespace CadProgram
     {
       this.drawingPath = Path.GetFullPath(drawingPath);
       Text = "CAD - " + Path.GetFileName(drawingPath);
+      Size = new System.Drawing.Size(1024, 768);
     }
 
     protected override void OnShown(EventArgs e)
@@ -103,9 +104,17 @@ namespace CadProgram
         Application.Run(new CadWindow(args[0]));
         return;
       }
-      using (IDisposable synchronizer = new FenveTor.AssetManagement.UI.AutoCadTagSync.StandaloneAutoCadTagSynchronizer(Path.GetFullPath(args[1]), null))
+      try
       {
-        ((FenveTor.AssetManagement.UI.AutoCadTagSync.StandaloneAutoCadTagSynchronizer)synchronizer).ShowDialog(null);
+        using (IDisposable synchronizer = new FenveTor.AssetManagement.UI.AutoCadTagSync.StandaloneAutoCadTagSynchronizer(Path.GetFullPath(args[1]), null))
+        {
+          ((FenveTor.AssetManagement.UI.AutoCadTagSync.StandaloneAutoCadTagSynchronizer)synchronizer).ShowDialog(null);
+        }
+      }
+      catch (FenveTor.AssetManagement.Common.AssetManagementException ex)
+      {
+        // As the plug-in reports an error (AssetDialogModule.cg): the message and its inner ones.
+        MessageBox.Show(FenveTor.AssetManagement.Common.ExceptionMessageBuilder.GetMessageWithInner(ex), "CAD", MessageBoxButtons.OK, MessageBoxIcon.Error);
       }
     }
   }
