@@ -1242,7 +1242,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         }
         catch (Exception e)
         {
-          throw new AssetManagementException("AutoCadTagSyncPresenter_ErrorMessage_LoadingOfCustomColumnHeadersFailed", e);
+          throw new AssetManagementException(Resources.AssetManagement_UI_AutoCadTagSync.AutoCadTagSyncPresenter_ErrorMessage_LoadingOfCustomColumnHeadersFailed, e);
         }
 
         try
@@ -1269,7 +1269,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         }
         catch (Exception e)
         {
-          throw new AssetManagementException("AutoCadTagSyncPresenter_ErrorMessage_LoadingOfPropertiesToBeRequestedFailed", e);
+          throw new AssetManagementException(Resources.AssetManagement_UI_AutoCadTagSync.AutoCadTagSyncPresenter_ErrorMessage_LoadingOfPropertiesToBeRequestedFailed, e);
         }
       }
     }

@@ -39,7 +39,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
     }
 
     /// <summary>
-    /// Disposing releases the presenter; calling it again does nothing.
+    /// Disposing releases the presenter and the form; calling it again does nothing.
     /// </summary>
     private void Dispose(bool disposing)
     {
@@ -48,6 +48,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         if (disposing)
         {
           ((IDisposable)this.formPresenter).Dispose();
+          this.form.Dispose();
         }
 
         Disposed = true;
