@@ -68,10 +68,12 @@ namespace FenveTor.Tests
       var drawing = TagSyncVault.Drawing(repository, "D1",
         "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A1 | VALVES | Valve | 30 | 20 | TAG=V-7", "1A2 | EQUIPMENT | Tank | 5 | 5 | TAG=TK-3");
       List<string> rows = null;
+      Form shown = null;
 
-      Show(drawing, form => rows = Rows(form));
+      Show(drawing, form => rows = Rows(shown = form));
 
       Assert.Equal(new[] { "P-101|Ok|Pump|True", "TK-3|Only in File|Tank|False", "V-7|Not Linked|Valve|False", "X-1|Only in Vault||True" }, rows);
+      Assert.True(shown.IsDisposed);
     }
 
     [Fact]
@@ -189,11 +191,13 @@ namespace FenveTor.Tests
       var repository = TagSyncVault.Create(v => v.References.Add(new VaultReference { Id = "R1", Type = "RT1", Source = "T1", Destination = "D1" }));
       var drawing = TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A1 | VALVES | Valve | 30 | 20 | TAG=V-7");
       List<string> rows = null;
+      var onScreen = false;
 
       using (var cad = new CadProgram.CadWindow(drawing))
       using (new Dialogs().Answer<AutoCadTagSyncForm>(form =>
       {
         rows = Rows(form);
+        onScreen = Screen.PrimaryScreen.Bounds.Contains(form.Bounds);
         Dialogs.Find<Button>(form, "Hotspots").PerformClick();
         Click(form, "Zoom", "P-101");
         cad.Close();
@@ -203,21 +207,26 @@ namespace FenveTor.Tests
       }
 
       Assert.Equal(new[] { "P-101|Ok|Pump|True", "V-7|Not Linked|Valve|False" }, rows);
+      Assert.True(onScreen);
       Assert.Contains("AmCMD_UpdateHotspots", InnoCielo.Interop.ICTagExtractor.CadCalls.Recorded);
       Assert.Contains("Zoom 1A0", InnoCielo.Interop.ICTagExtractor.CadCalls.Recorded);
     }
 
     [Fact]
-    public void ADrawingOutsideTheVaultOrUnreadableGivesNoDialog()
+    public void ADrawingOutsideTheVaultIsReportedAndAnUnreadableOneGivesNoDialog()
     {
       var repository = TagSyncVault.Create();
       var outside = Path.Combine(Path.GetTempPath(), "FenveTor.Tests", Path.GetRandomFileName() + ".dwg");
       File.WriteAllText(outside, "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101");
       var unreadable = TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump");
+      var dialogs = new Dialogs();
 
-      var error = Assert.Throws<AssetManagementException>(() => new StandaloneAutoCadTagSynchronizer(outside, null));
-      Assert.StartsWith("Cannot access the vault document '" + outside + "' in the vault ''", error.Message);
-      error = Assert.Throws<AssetManagementException>(() => new StandaloneAutoCadTagSynchronizer(unreadable, null));
+      using (dialogs)
+      {
+        typeof(CadProgram.CadWindow).Assembly.EntryPoint.Invoke(null, new object[] { new[] { "--standalone", outside } });
+      }
+      Assert.Contains("Cannot access the vault document '" + outside + "' in the vault ''", Assert.Single(dialogs.Messages));
+      var error = Assert.Throws<AssetManagementException>(() => new StandaloneAutoCadTagSynchronizer(unreadable, null));
       Assert.Equal("Not AM document.", error.InnerException.Message);
     }
 
