@@ -25,6 +25,7 @@ namespace CadProgram
       this.drawingPath = Path.GetFullPath(drawingPath);
       Text = "CAD - " + Path.GetFileName(drawingPath);
       Size = new System.Drawing.Size(1024, 768);
+      StartPosition = FormStartPosition.CenterScreen;
     }
 
     protected override void OnShown(EventArgs e)
