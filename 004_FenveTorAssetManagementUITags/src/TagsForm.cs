@@ -254,10 +254,11 @@ namespace FenveTor.AssetManagement.UI.Tags
         private void TuneButtons()
         {
             this.showAllLabel.Visible = !string.IsNullOrEmpty(DataGridViewAutoFilter.DataGridViewAutoFilterColumnHeaderCell.GetFilterStatus(this.tagsDataGridView));
-            bool oneSelected = this.tagsDataGridView.SelectedRows.Count == 1;
+            // As on the Tags4Tag page: go to, properties, report and manage links while the page is read-only.
+            bool oneSelected = this.ReadOnly && this.tagsDataGridView.SelectedRows.Count == 1;
             this.goToObjectButton.Enabled = this.propertiesButton.Enabled = oneSelected;
-            this.reportButton.Enabled = this.tagsDataGridView.RowCount > 0;
-            this.manageLinksButton.Enabled = this.presenter != null && !this.ReadOnly;
+            this.reportButton.Enabled = this.ReadOnly && this.tagsDataGridView.RowCount > 0;
+            this.manageLinksButton.Enabled = this.presenter != null && this.ReadOnly;
             this.autoCadSyncButton.Visible = this.presenter != null && (this.presenter.IsAutoCadTagSynchronizationSupported || this.presenter.IsTextTagsSupported);
             this.autoCadSyncButton.Enabled = !this.ReadOnly;
         }

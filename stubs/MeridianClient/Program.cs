@@ -1,7 +1,8 @@
 // Stand-in for the host's client program (not the real product): a window over one stand-in vault
-// and one extension. Pick the current object in the list; the extension's pages show in tabs, its
-// commands in the Commands menu. OK validates the pages; closing the window releases them and saves
-// the vault.
+// and one extension. Pick the current object in the list; where the extension is attached its pages
+// show in tabs, read-only until Edit, and its commands in the Commands menu. OK validates the pages,
+// OK and Cancel end the edit; an error the extension throws is shown in a message box; closing the
+// window releases the pages and saves the vault.
 using System;
 using System.Linq;
 using System.Windows.Forms;
@@ -26,21 +27,24 @@ namespace MeridianClient
       session.Register();
 
       var extensionMenu = new ToolStripMenuItem("&Extension");
-      extensionMenu.DropDownItems.Add("&Register", null, (s, e) => { session.Register(); ShowStatus(); });
-      extensionMenu.DropDownItems.Add("&Unregister", null, (s, e) => { session.Unregister(); ShowStatus(); });
+      extensionMenu.DropDownItems.Add("&Register", null, (s, e) => { Run(session.Register); ShowStatus(); });
+      extensionMenu.DropDownItems.Add("&Unregister", null, (s, e) => { Run(session.Unregister); ShowStatus(); });
       extensionMenu.DropDownItems.Add("&Status", null, (s, e) => ShowStatus());
+      extensionMenu.DropDownItems.Add("&New Document...", null, (s, e) => NewDocument());
       extensionMenu.DropDownItems.Add("E&xit", null, (s, e) => Close());
       commandsMenu.DropDownOpening += (s, e) => LoadCommands();
       LoadCommands();
       var menu = new MenuStrip();
       menu.Items.AddRange(new ToolStripItem[] { extensionMenu, commandsMenu });
 
+      var edit = new Button { Text = "Edit", Dock = DockStyle.Left };
+      edit.Click += (s, e) => Run(session.Edit);
       var ok = new Button { Text = "OK", Dock = DockStyle.Right };
-      ok.Click += (s, e) => session.Validate();
+      ok.Click += (s, e) => Run(() => session.Validate());
       var cancel = new Button { Text = "Cancel", Dock = DockStyle.Right };
       cancel.Click += (s, e) => OpenCurrent();
       var buttons = new Panel { Dock = DockStyle.Bottom, Height = 30 };
-      buttons.Controls.AddRange(new Control[] { cancel, ok });
+      buttons.Controls.AddRange(new Control[] { cancel, ok, edit });
 
       objects.Format += (s, e) => e.Value = e.ListItem is BCFSObject ? ((BCFSObject)e.ListItem).Path : "(vault " + session.Repository.Name + ")";
       objects.Items.AddRange(session.Objects.ToArray());
@@ -60,10 +64,41 @@ namespace MeridianClient
       MessageBox.Show(this, "Registration status: " + session.Status(), Text);
     }
 
+    /// <summary>Runs an extension's code as the host does: an error it throws is shown, and the client goes on.</summary>
+    void Run(Action action)
+    {
+      try { action(); }
+      catch (Exception ex)
+      {
+        MessageBox.Show(this, (ex as System.Reflection.TargetInvocationException)?.InnerException?.Message ?? ex.Message, Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
+      }
+    }
+
+    /// <summary>The host's new-document wizard in the current folder (the root on the vault or a document).</summary>
+    void NewDocument()
+    {
+      using (var wizard = new Form { Text = "New Document", Width = 320, Height = 130, FormBorderStyle = FormBorderStyle.FixedDialog })
+      {
+        var type = new ComboBox { Name = "type", Dock = DockStyle.Top, DropDownStyle = ComboBoxStyle.DropDownList };
+        type.Items.AddRange(session.Repository.Vault.DocumentTypes.Select(t => t.Name).ToArray());
+        var name = new TextBox { Name = "name", Dock = DockStyle.Top };
+        var ok = new Button { Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom };
+        wizard.Controls.AddRange(new Control[] { name, type, ok });
+        wizard.AcceptButton = ok;
+        if (wizard.ShowDialog(this) == DialogResult.OK && type.SelectedItem != null)
+        {
+          // The new document (the vault's last object) is listed and opened, also when AfterWizard failed.
+          Run(() => session.NewDocument(objects.SelectedItem as BCFolder ?? session.Repository.Root, (string)type.SelectedItem, name.Text));
+          objects.Items.AddRange(session.Objects.Skip(objects.Items.Count).ToArray());
+          objects.SelectedIndex = objects.Items.Count - 1;
+        }
+      }
+    }
+
     void OpenCurrent()
     {
       tabs.TabPages.Clear();
-      session.Open(objects.SelectedItem);
+      Run(() => session.Open(objects.SelectedItem));
       foreach (var page in session.Pages)
       {
         var tab = new TabPage(page.Caption ?? page.Name);
@@ -77,7 +112,7 @@ namespace MeridianClient
     void LoadCommands()
     {
       commandsMenu.DropDownItems.Clear();
-      foreach (var command in session.Composer?.Commands ?? new System.Collections.Generic.List<BCExtensionCommandItem>())
+      foreach (var command in session.Commands)
       {
         // A command the extension cannot load for the current object stays hidden, as the host keeps it.
         try { session.Composer.RaiseCommandLoad(command); }
@@ -91,8 +126,8 @@ namespace MeridianClient
         item.Click += (s, e) =>
         {
           session.Host.BatchOperation = new FenveTor.InnoCielo.Meridian.Scripting.BCSBatchOperation();
-          try { session.Composer.RaiseCommandExecute(command); }
-          finally { session.Host.BatchOperation = null; }
+          Run(() => session.Composer.RaiseCommandExecute(command));
+          session.Host.BatchOperation = null;
         };
         commandsMenu.DropDownItems.Add(item);
       }

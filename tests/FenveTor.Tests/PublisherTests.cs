@@ -44,6 +44,14 @@ namespace FenveTor.Tests
       return w;
     }
 
+    /// <summary>The client over the world's vault with the extension registered, as it starts.</summary>
+    static ExtensionSession Client(PublisherWorld w, string extension)
+    {
+      var session = new ExtensionSession(w.VaultFile, extension, new Form());
+      session.Register();
+      return session;
+    }
+
     static void Run(ExtensionSession session, int command) => session.Composer.RaiseCommandExecute(session.Composer.Commands[command]);
 
     [Fact]
@@ -74,7 +82,7 @@ namespace FenveTor.Tests
     {
       var w = WithJobs();
       List<string> seen;
-      using (var session = new ExtensionSession(w.VaultFile, "PublishDocumentExtension", new Form()))
+      using (var session = Client(w, "PublishDocumentExtension"))
       {
         var batch = new BCSBatchOperation { BatchSize = 2, IsLastInBatch = false };
         session.Host.BatchOperation = batch;
@@ -102,7 +110,7 @@ namespace FenveTor.Tests
     {
       var w = WithJobs();
       var batch = new BCSBatchOperation { BatchSize = 2, IsLastInBatch = false };
-      using (var session = new ExtensionSession(w.VaultFile, "PublishDocumentExtension", new Form()))
+      using (var session = Client(w, "PublishDocumentExtension"))
       {
         session.Host.BatchOperation = batch;
         session.Open(session.Repository.GetDocument("D1"));
@@ -120,7 +128,7 @@ namespace FenveTor.Tests
         v.Documents.Single(d => d.Id == "D2").WorkflowState = (int)DocumentWorkflowFlags.Released;
         v.Documents.Add(new VaultObject { Id = "D3", Name = "Hybrid", Parent = "F1", Type = "_HybridPartDocument" });
       });
-      using (var session = new ExtensionSession(w.VaultFile, "PublishDocumentExtension", new Form()))
+      using (var session = Client(w, "PublishDocumentExtension"))
       {
         Func<string, bool> offered = id =>
         {
@@ -142,7 +150,7 @@ namespace FenveTor.Tests
       var w = new PublisherWorld();
       w.Server(s => s.Packages.Add(new PackageRecord { Repository = "Explorer-" + w.Name, Package = new BceCollection { ID = 7, Name = "Handover" } }));
       string globalId;
-      using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt", new Form()))
+      using (var session = Client(w, "DocPackagesExt"))
       {
         session.Open(session.Repository.GetDocument("D1"));
         ModalWindows.Answer(() => Run(session, 0), f =>
@@ -161,9 +169,10 @@ namespace FenveTor.Tests
       var w = WithJobs(settings: s => s.RenditionJob = s.UpdateToDocJob = null);
       w.Server(s => s.RenderClusters.Add(new RenderCapability { MachineName = "render1", Engines = { new LookUpListCapability { PageMediaSizeNames = { "A3", "A4" } } } }));
       List<string> seen;
-      using (var session = new ExtensionSession(w.VaultFile, "SettingsExtension", new Form()))
+      using (var session = Client(w, "SettingsExtension"))
       {
         session.Open(session.Repository.Environment);
+        session.Edit();
         var page = session.Pages.Single();
         ModalWindows.Find<ComboBox>(page, "cbRenditionJob").SelectedItem = "Render";
         ModalWindows.Find<ComboBox>(page, "cbSyncTbToDoc").SelectedItem = "TitleTo";
@@ -184,9 +193,10 @@ namespace FenveTor.Tests
     public void SettingsAreNotSavedWhenThePublishingServerCannotBeReached()
     {
       var w = new PublisherWorld(settings: s => { s.ServerAddress = "not a url"; s.RenditionJob = "Old"; }, linked: false);
-      using (var session = new ExtensionSession(w.VaultFile, "SettingsExtension", new Form()))
+      using (var session = Client(w, "SettingsExtension"))
       {
         session.Open(session.Repository.Environment);
+        session.Edit();
         List<string> seen = null;
         Assert.False(RunAndKeep(() => session.Validate(), a => seen = ModalWindows.Answer(a)));
         Assert.Contains("'not a url' is not available", Assert.Single(seen));
@@ -313,7 +323,7 @@ namespace FenveTor.Tests
         s.ImportPackages.Add(new ImportPackage { ID = 3, Name = "From vendor", CreatedByUserID = 9, ReceivedDate = DateTime.UtcNow, MeridianIDs = { "{G1}" } });
         s.Users.Add(new User { ID = 9, Name = "Vendor" });
       });
-      using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt", new Form()))
+      using (var session = Client(w, "DocPackagesExt"))
       using (var form = new Form())
       {
         session.Open(session.Repository.GetDocument("D1"));
@@ -324,7 +334,7 @@ namespace FenveTor.Tests
         Assert.Equal("Handover", ((BceCollection)grids[0].Rows.Cast<DataGridViewRow>().Single().DataBoundItem).Name);
         Assert.Equal("From vendor", grids[1].Rows[0].Cells["clName"].Value);
       }
-      using (var session = new ExtensionSession(w.VaultFile, "VaultPackagesExt", new Form()))
+      using (var session = Client(w, "VaultPackagesExt"))
       {
         session.Open(session.Repository.Environment);
         var seen = ModalWindows.Answer(() => { Run(session, 0); Run(session, 1); });
@@ -337,7 +347,7 @@ namespace FenveTor.Tests
     public void ImportPackagesPageStaysHiddenWhenTheVaultScriptDoesNotAllowIt()
     {
       var w = new PublisherWorld();
-      using (var session = new ExtensionSession(w.VaultFile, "DocPackagesExt", new Form()))
+      using (var session = Client(w, "DocPackagesExt"))
       {
         session.Open(session.Repository.GetDocument("D1"));
         Assert.Equal(new[] { "Export Packages" }, session.Pages.Select(p => p.Caption));

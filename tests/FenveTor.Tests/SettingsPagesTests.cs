@@ -142,10 +142,11 @@ namespace FenveTor.Tests
 
   public class SettingsPageTests
   {
+    /// <summary>The client as it starts (the extension registered) on the vault, its pages made editable with Edit.</summary>
     internal static ExtensionSession Open(string file)
     {
       var session = new ExtensionSession(file, "GeneralSettingsUIExtension");
-      var m = PageDialogs.Answer(() => session.Open(session.Repository.Environment)); Assert.True(m.Count == 0, string.Join("|", m));
+      var m = PageDialogs.Answer(() => { session.Register(); session.Open(session.Repository.Environment); session.Edit(); }); Assert.True(m.Count == 0, string.Join("|", m));
       return session;
     }
 

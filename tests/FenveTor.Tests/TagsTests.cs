@@ -63,9 +63,11 @@ namespace FenveTor.Tests
       {
         var messages = Modal.Run(() =>
         {
+          tags.Register();
+          search.Register();
           tags.Open(tags.Repository.GetDocument("D1"));
-          search.Open(search.Repository.GetDocument("D1"));
-          search.Composer.RaiseCommandExecute(search.Composer.Commands.Single());
+          search.Open(search.Repository.Environment);
+          search.Composer.RaiseCommandExecute(search.Commands.Single());
         }, form => throw new InvalidOperationException("no dialog expected: " + form.Text));
 
         Assert.Empty(tags.Pages);
@@ -87,6 +89,7 @@ namespace FenveTor.Tests
       window.Show();
       visible = page.RaiseVisibilityCheck();
       page.RaiseDataInitialize();
+      page.ReadOnly = true;
       page.RaiseShown();
       return page;
     }
@@ -105,11 +108,18 @@ namespace FenveTor.Tests
       Assert.Equal(new object[] { "P-101", "V-7" }, grid.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["TagId"].Value));
       grid.ClearSelection();
       grid.Rows[1].Selected = true;
+      string[] properties = null;
       Assert.Empty(Modal.Run(() =>
       {
         Modal.Get<Button>(page, "propertiesButton").PerformClick();
         Modal.Get<Button>(page, "reportButton").PerformClick();
+      }, dialog =>
+      {
+        var list = Modal.Get<DataGridView>(dialog, "Properties");
+        properties = list.Rows.Cast<DataGridViewRow>().Select(r => r.Cells[0].Value + "=" + r.Cells[1].Value + (list.ReadOnly ? " (read-only)" : "")).ToArray();
+        dialog.Close();
       }));
+      Assert.Contains("Tags.TagId=V-7 (read-only)", properties);
       using (var book = new XLWorkbook(Directory.GetFiles(dir, "*.xlsx").Single()))
       {
         var sheet = book.Worksheet(1);
@@ -195,7 +205,7 @@ namespace FenveTor.Tests
         Select(referenced, "V-7");
         Modal.Get<Button>(form, "removeLinkButton").PerformClick();
         Modal.Get<Button>(form, "newObjectButton").PerformClick();
-      });
+      }, folderDialog => Modal.Get<Button>(folderDialog, "OK").PerformClick());
 
       Assert.Empty(messages);
       var newTag = repository.Vault.Documents.Last();

@@ -104,10 +104,13 @@ namespace FenveTor.Tests
     [InlineData("Tags4TagUIExtension")]
     public void WithoutTheLicenceTheClientShowsNoPage(string extension)
     {
-      var repository = WhereUsedVault.Create();
+      // Tag-to-tag links shown, so that Tags4Tag too is attached to the tag type.
+      var settings = ModelsVault.Settings();
+      settings.referenceSet.tag2TagReferencesAreVisible = true;
+      var repository = WhereUsedVault.Create(settings);
       using (var session = new ExtensionSession(repository.Vault.FilePath, extension))
       {
-        var messages = Modal.Run(() => session.Open(repository.GetDocument("T1")));
+        var messages = Modal.Run(() => { session.Register(); session.Open(repository.GetDocument("T1")); });
         Assert.Empty(session.Pages);
         Assert.Contains("client seat is not obtained", messages.Single());
       }
@@ -123,6 +126,7 @@ namespace FenveTor.Tests
       {
         var page = new WhereUsedForm();
         var grid = Modal.Get<DataGridView>(page, "documentsDataGridView");
+        string[] folders = null;
         var messages = Modal.Run(() =>
         {
           Assert.True(WhereUsedVault.Show(page, WhereUsedVault.Host(repository, "F2", window), window));
@@ -130,9 +134,16 @@ namespace FenveTor.Tests
           Modal.Get<Button>(page, "folderFilterButton").PerformClick();
           Modal.Get<Button>(page, "reportButton").PerformClick();
           Modal.Get<Button>(page, "viewerButton").PerformClick();
+        }, dialog =>
+        {
+          var list = Modal.Get<ListBox>(dialog, "Folders");
+          folders = list.Items.Cast<string>().ToArray();
+          list.SelectedItem = @"\Plant\Area2";
+          Modal.Get<Button>(dialog, "OK").PerformClick();
         });
 
         Assert.Empty(messages);
+        Assert.Equal(new[] { @"\", @"\Plant", @"\Plant\Area2" }, folders);
         Assert.Equal(new[] { "D2" }, WhereUsedVault.Column(grid, "AMID"));
         using (var book = new XLWorkbook(Directory.GetFiles(excel, "*.xlsx").Single()))
         {

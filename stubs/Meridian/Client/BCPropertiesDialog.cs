@@ -1,6 +1,7 @@
-// Stand-in for the host client API (not the real product): a document's properties dialog. The
-// stand-in shows no window: it closes as if the user changed nothing.
+// Stand-in for the host client API (not the real product): a document's properties dialog. It lists the
+// document's stored properties, read-only when its options say so; OK writes the edited values to the vault.
 using System;
+using System.Linq;
 using System.Windows.Forms;
 
 namespace FenveTor.InnoCielo.Meridian.Client
@@ -18,7 +19,33 @@ namespace FenveTor.InnoCielo.Meridian.Client
 
     public DialogResult ShowDialog(IWin32Window owner)
     {
-      return DialogResult.Cancel;
+      var readOnly = (Options & CommonDialogFlags.ReadOnly) != 0;
+      using (var dialog = new Form { Name = "PropertiesDialog", Text = Document.Name + " - Properties", Width = 420, Height = 300 })
+      using (var grid = new DataGridView { Name = "Properties", Dock = DockStyle.Fill, ReadOnly = readOnly, AllowUserToAddRows = false, AllowUserToDeleteRows = false })
+      using (var ok = new Button { Name = "OK", Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom })
+      using (var cancel = new Button { Name = "Cancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Dock = DockStyle.Bottom })
+      {
+        grid.Columns.Add("Name", "Property");
+        grid.Columns.Add("Value", "Value");
+        grid.Columns[0].ReadOnly = true;
+        foreach (var property in Document.Data.Properties)
+        {
+          grid.Rows.Add(property.Name, property.Value);
+        }
+        dialog.Controls.AddRange(new Control[] { grid, ok, cancel });
+        dialog.AcceptButton = ok;
+        dialog.CancelButton = cancel;
+        var result = dialog.ShowDialog(owner);
+        if (result == DialogResult.OK && !readOnly)
+        {
+          grid.EndEdit();
+          foreach (var row in grid.Rows.Cast<DataGridViewRow>())
+          {
+            Document.Data.SetProperty((string)row.Cells[0].Value, Convert.ToString(row.Cells[1].Value));
+          }
+        }
+        return result;
+      }
     }
 
     public void Dispose() { }
