@@ -76,7 +76,8 @@ namespace MeridianClient
       ((_IAMRegisterExtension)Extension).RegisterExtension(Section, comRef);
     }
 
-    /// <summary>A plain sink: the host raises ExtensionUnregister and removes the entry with its attachments.</summary>
+    /// <summary>A registrar unregisters itself; for a plain sink the host raises ExtensionUnregister and removes the
+    /// entry with its attachments.</summary>
     public void Unregister()
     {
       var registrar = Extension as IAMRegisterBehavior2;

@@ -204,6 +204,22 @@ namespace FenveTor.Tests
       Assert.Equal("Old", Settings.Load(new BCSMetadata(new BCServiceProvider(BCRepository.Open(w.VaultFile)))).RenditionJob);
     }
 
+    [Fact]
+    public void TheClientShowsACommandsErrorAndGoesOn()
+    {
+      var w = new PublisherWorld(settings: s => s.ServerAddress = "");
+      using (var client = new ClientForm(w.VaultFile, "SettingsExtension"))
+      {
+        client.Show();
+        client.Controls.OfType<ComboBox>().Single().SelectedIndex = 0;
+        var commands = ((ToolStripMenuItem)client.MainMenuStrip.Items[1]).DropDownItems;
+        var seen = ModalWindows.Answer(() => commands[0].PerformClick());
+        Assert.StartsWith("MeridianClient - SettingsExtension: ", Assert.Single(seen));
+        Assert.True(client.Visible);
+        client.Close();
+      }
+    }
+
     static T RunAndKeep<T>(Func<T> f, Action<Action> runner)
     {
       var result = default(T);

@@ -5,7 +5,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
 
 ''' <summary>
 ''' Job 4: the vault events — delete, revoke and type change are sent to the other sites as commands;
-''' the export and import hooks of the briefcase; a document imported into a shared folder is enlisted.
+''' the export and import hooks of the briefcase; a document made in a shared folder (the client's wizard) is enlisted.
 ''' </summary>
 <Collection("UI")>
 Public Class EventTests
@@ -117,12 +117,12 @@ Public Class EventTests
                                                v.Folders(0).SetProperty("ALLALIOFolderPropertySet.ALLALIOCollaboratingShares", "S7q;S7r;")
                                                v.Folders(0).SetProperty("ALLALIOFolderPropertySet.EnlistProjectSharesForProjectCopies", "True")
                                            End Sub)
-        Dim h = Host.Open("S7q", "D1")
-        h.ImportType = SImportFlags.Document
-        Dim composer = Host.Composer(New AllalioEvents, h)
-        composer.RaiseDataInitialize(New InitializeEventArgs With {.Host = h})
-        composer.RaiseEvent("AfterWizard", New CurrentObjectEventArgs With {.CurrentObject = h.CurrentObject})
-        Dim doc = Vault.Load(IO.Path.Combine(Sites.Folder, "S7q.xml")).Documents.Single()
+        ' The host client's new-document wizard raises AfterWizard with the import details.
+        Using session As New MeridianClient.ExtensionSession(IO.Path.Combine(Sites.Folder, "S7q.xml"), "AllalioEvents")
+            session.Register()
+            session.NewDocument(session.Repository.GetFSObject("F1"), "Drawing", "P-201.dwg")
+        End Using
+        Dim doc = Vault.Load(IO.Path.Combine(Sites.Folder, "S7q.xml")).Documents.Single(Function(x) x.Name = "P-201.dwg")
         Assert.Equal("S7q;S7r;", doc.GetProperty("Custom.ALLALIOCollaboratingShares"))
         Assert.Equal("S7r", Sites.Rows("S7q", "Transfers").Single()("TargetShare"))
     End Sub
