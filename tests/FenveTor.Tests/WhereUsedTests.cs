@@ -136,7 +136,7 @@ namespace FenveTor.Tests
           Modal.Get<Button>(page, "viewerButton").PerformClick();
         }, dialog =>
         {
-          var list = Modal.Get<ListBox>(dialog, "Folders");
+          var list = Modal.Get<ListBox>(dialog, "Items");
           folders = list.Items.Cast<string>().ToArray();
           list.SelectedItem = @"\Plant\Area2";
           Modal.Get<Button>(dialog, "OK").PerformClick();

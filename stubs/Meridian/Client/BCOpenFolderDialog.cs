@@ -25,23 +25,14 @@ namespace FenveTor.InnoCielo.Meridian.Client
     {
       var folders = new[] { repository.Root }.Concat(repository.Vault.Folders.Select(f => new Server.BCFolder(repository, f)))
         .OrderBy(f => f.Path, StringComparer.OrdinalIgnoreCase).ToList();
-      using (var dialog = new Form { Name = "OpenFolderDialog", Text = Description ?? "Select Folder", Width = 420, Height = 320 })
-      using (var list = new ListBox { Name = "Folders", Dock = DockStyle.Fill })
-      using (var ok = new Button { Name = "OK", Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom })
-      using (var cancel = new Button { Name = "Cancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Dock = DockStyle.Bottom })
+      var index = Interop.AMOmlUI.StandInPicker.Pick(Description ?? "Select Folder", folders.Select(f => f.Path).ToArray(),
+        Math.Max(0, folders.FindIndex(f => f.ID == ObjectID)), "OpenFolderDialog", owner);
+      if (index < 0)
       {
-        list.Items.AddRange(folders.Select(f => f.Path).ToArray());
-        list.SelectedIndex = Math.Max(0, folders.FindIndex(f => f.ID == ObjectID));
-        dialog.Controls.AddRange(new Control[] { list, ok, cancel });
-        dialog.AcceptButton = ok;
-        dialog.CancelButton = cancel;
-        if (dialog.ShowDialog(owner) != DialogResult.OK || list.SelectedIndex < 0)
-        {
-          return false;
-        }
-        ObjectID = folders[list.SelectedIndex].ID;
-        return true;
+        return false;
       }
+      ObjectID = folders[index].ID;
+      return true;
     }
 
     public void Dispose() { }

@@ -19,8 +19,13 @@ namespace FenveTor.InnoCielo.Meridian.Client
 
     public DialogResult ShowDialog(IWin32Window owner)
     {
-      var readOnly = (Options & CommonDialogFlags.ReadOnly) != 0;
-      using (var dialog = new Form { Name = "PropertiesDialog", Text = Document.Name + " - Properties", Width = 420, Height = 300 })
+      return Show(Document, "PropertiesDialog", (Options & CommonDialogFlags.ReadOnly) != 0, owner);
+    }
+
+    /// <summary>The properties dialog of the stand-in's client and of its asset-link component.</summary>
+    internal static DialogResult Show(Server.BCDocument document, string name, bool readOnly, IWin32Window owner)
+    {
+      using (var dialog = new Form { Name = name, Text = document.Name + " - Properties", Width = 420, Height = 300 })
       using (var grid = new DataGridView { Name = "Properties", Dock = DockStyle.Fill, ReadOnly = readOnly, AllowUserToAddRows = false, AllowUserToDeleteRows = false })
       using (var ok = new Button { Name = "OK", Text = "OK", DialogResult = DialogResult.OK, Dock = DockStyle.Bottom })
       using (var cancel = new Button { Name = "Cancel", Text = "Cancel", DialogResult = DialogResult.Cancel, Dock = DockStyle.Bottom })
@@ -28,7 +33,7 @@ namespace FenveTor.InnoCielo.Meridian.Client
         grid.Columns.Add("Name", "Property");
         grid.Columns.Add("Value", "Value");
         grid.Columns[0].ReadOnly = true;
-        foreach (var property in Document.Data.Properties)
+        foreach (var property in document.Data.Properties)
         {
           grid.Rows.Add(property.Name, property.Value);
         }
@@ -41,7 +46,7 @@ namespace FenveTor.InnoCielo.Meridian.Client
           grid.EndEdit();
           foreach (var row in grid.Rows.Cast<DataGridViewRow>())
           {
-            Document.Data.SetProperty((string)row.Cells[0].Value, Convert.ToString(row.Cells[1].Value));
+            document.Data.SetProperty((string)row.Cells[0].Value, Convert.ToString(row.Cells[1].Value));
           }
         }
         return result;
