@@ -552,6 +552,8 @@ namespace FenveTor.AssetManagement.UI.Tags
 
       private void referencedDataGridView_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
       {
+         // Mono ignores the column's Image for a cell left without a value, so the cell is handed it here.
+         if (e.ColumnIndex == referencedStatusImageColumn.Index && e.Value == null) e.Value = referencedStatusImageColumn.Image;
          var rowIndex = e.RowIndex;
 
          if ((rowIndex < 0) || (rowIndex >= referencedBindingSource.Count)) { return; }
@@ -645,6 +647,8 @@ namespace FenveTor.AssetManagement.UI.Tags
 
       private void foundDataGridView_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
       {
+         // Mono ignores the column's Image for a cell left without a value, so the cell is handed it here.
+         if (e.ColumnIndex == foundStatusImageColumn.Index && e.Value == null) e.Value = foundStatusImageColumn.Image;
          var rowIndex = e.RowIndex;
 
          if ((rowIndex < 0) || (rowIndex >= foundBindingSource.Count)) { return; }

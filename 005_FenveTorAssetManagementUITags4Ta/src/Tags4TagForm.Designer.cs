@@ -158,6 +158,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
         	this.referencedDataGridView.VirtualMode = true;
         	this.referencedDataGridView.CellMouseDoubleClick += new DataGridViewCellMouseEventHandler(this.referencedDataGridView_CellMouseDoubleClick);
         	this.referencedDataGridView.CellValueNeeded += new DataGridViewCellValueEventHandler(this.referencedDataGridView_CellValueNeeded);
+        	this.referencedDataGridView.CellFormatting += new DataGridViewCellFormattingEventHandler(this.referencedDataGridView_CellFormatting);
         	this.referencedDataGridView.ColumnAdded += new DataGridViewColumnEventHandler(this.referencedDataGridView_ColumnAdded);
         	this.referencedDataGridView.DataBindingComplete += new DataGridViewBindingCompleteEventHandler(this.referencedDataGridView_DataBindingComplete);
         	this.referencedDataGridView.SelectionChanged += new System.EventHandler(this.referencedDataGridView_SelectionChanged);

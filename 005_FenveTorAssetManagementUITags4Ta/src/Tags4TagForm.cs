@@ -144,6 +144,13 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
             }
         }
 
+        private void referencedDataGridView_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
+        {
+            // Mono ignores the column's Image for a cell left without a value, so the cell is handed it here.
+            if (e.ColumnIndex == referencedStatusImageColumn.Index) e.Value = referencedStatusImageColumn.Image;
+            if (e.ColumnIndex == referencedDirectionIconColumn.Index && e.Value == null) e.Value = referencedDirectionIconColumn.Image;
+        }
+
         private void referencedDataGridView_SelectionChanged(object sender, EventArgs e)
         {
             this.TuneButtons();

@@ -304,6 +304,9 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
 
         private void referencedDataGridView_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
         {
+            // Mono ignores the column's Image for a cell left without a value, so the cell is handed it here.
+            if (e.ColumnIndex == referencedStatusImageColumn.Index && e.Value == null) e.Value = referencedStatusImageColumn.Image;
+            if (e.ColumnIndex == referencedDirectionIconColumn.Index && e.Value == null) e.Value = referencedDirectionIconColumn.Image;
             int rowIndex = e.RowIndex;
             if (rowIndex < 0 || rowIndex >= referencedBindingSource.Count)
                 return;
@@ -409,6 +412,10 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
 
         private void foundDataGridView_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
         {
+            // Mono ignores the column's Image for a cell left without a value, so the cell is handed it here.
+            if (e.ColumnIndex == foundStatusImageColumn.Index && e.Value == null) e.Value = foundStatusImageColumn.Image;
+            if (e.ColumnIndex == foundIncomingLinkingStateColumn.Index && e.Value == null) e.Value = foundIncomingLinkingStateColumn.Image;
+            if (e.ColumnIndex == foundOutgoingLinkingStateColumn.Index && e.Value == null) e.Value = foundOutgoingLinkingStateColumn.Image;
             int rowIndex = e.RowIndex;
             if (rowIndex < 0 || rowIndex >= foundBindingSource.Count)
                 return;

@@ -553,6 +553,8 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
 
         private void referencedDataGridView_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
         {
+            // Mono ignores the column's Image for a cell left without a value, so the cell is handed it here.
+            if (e.ColumnIndex == referencedStatusImageColumn.Index && e.Value == null) e.Value = referencedStatusImageColumn.Image;
             int index = e.RowIndex;
             if (index < 0 || index >= referencedBindingSource.Count)
             {
@@ -676,6 +678,8 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
 
         private void foundDataGridView_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
         {
+            // Mono ignores the column's Image for a cell left without a value, so the cell is handed it here.
+            if (e.ColumnIndex == foundStatusImageColumn.Index && e.Value == null) e.Value = foundStatusImageColumn.Image;
             int index = e.RowIndex;
             if (index < 0 || index >= foundBindingSource.Count)
             {

@@ -350,8 +350,12 @@ namespace FenveTor.Tests
         var grids = session.Pages.Select(p => ModalWindows.Find<DataGridView>(p, "dataGridView1")).ToList();
         Assert.Equal("Handover", ((BceCollection)grids[0].Rows.Cast<DataGridViewRow>().Single().DataBoundItem).Name);
         Assert.Equal("From vendor/Vendor", grids[1].Rows[0].Cells["clName"].Value + "/" + grids[1].Rows[0].Cells["clCreatedBy"].Value);
-        var cell = grids[1].GetCellDisplayRectangle(0, 0, false);
-        typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(grids[1], new object[] { new MouseEventArgs(MouseButtons.Right, 1, cell.X + 2, cell.Y + 2, 0) });
+        foreach (var grid in grids)
+        {
+          var cell = grid.GetCellDisplayRectangle(0, 0, false);
+          typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(grid, new object[] { new MouseEventArgs(MouseButtons.Right, 1, cell.X + 2, cell.Y + 2, 0) });
+        }
+        Assert.Contains(w.Url + "/Explorer?RN=Explorer-" + w.Name + "&ViewCat=Package&PackageID=7", Assert.Single(ModalWindows.Answer(() => grids[0].ContextMenuStrip.Items[0].PerformClick())));
         Assert.Contains(w.Url + "/Administration?MOD=IMPORT&HOME=NO&ID=3", Assert.Single(ModalWindows.Answer(() => grids[1].ContextMenuStrip.Items[0].PerformClick())));
       }
       using (var session = Client(w, "VaultPackagesExt"))

@@ -314,6 +314,26 @@ namespace FenveTor.Tests
     }
 
     [Fact]
+    public void RemoveAllIsOfferedAfterEditAndEmptiesItsGrid()
+    {
+      using (var session = OpenNew())
+      {
+        var page = Page(session);
+        PageDialogs.Answer(() => Pages.Click(page, "newOutputDeviceButton"), PageDialogs.Fill("deviceTextBox", "LPT1", "nameTextBox", "Plotter"));
+        PageDialogs.Answer(() => Pages.Click(page, "newOutputDriverButton"), PageDialogs.Fill("fileExtensionsTextBox", "dwg", "programIdTextBox", "Plot.Driver"));
+        PageDialogs.Answer(() => Pages.Click(page, "newRwoColumnButton"), PageDialogs.Fill("nameTextBox", "wonum", "headerTextBox", "Work order", "widthTextBox", "80"));
+        PageDialogs.Answer(() => Pages.Click(page, "newAccountMappingButton"), PageDialogs.Fill("meridianUserComboBox", "guest", "userTextBox", "maxuser"));
+        foreach (var (grid, removeAll) in new[] { ("outputDevicesGridView", "removeAllOutputDevicesButton"), ("outputDriversGridView", "removeAllOutputDriversButton"),
+          ("rwoColumnsGridView", "removeAllRwoColumnsButton"), ("accountMappingsGridView", "removeAllAccountMappingsButton") })
+        {
+          Assert.True(Pages.Get<Button>(page, removeAll).Enabled, removeAll);
+          PageDialogs.Answer(() => Pages.Click(page, removeAll), PageDialogs.Press(DialogResult.OK));
+          Assert.Empty(Pages.Get<DataGridView>(page, grid).Rows);
+        }
+      }
+    }
+
+    [Fact]
     public void NewConfigurationWithoutSystemOffersAndSavesNoVersion()
     {
       using (var session = OpenNew())

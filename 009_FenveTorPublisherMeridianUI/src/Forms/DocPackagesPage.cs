@@ -208,6 +208,16 @@ namespace FenveTor.Publisher.MeridianUI.Forms
             e.ContextMenuStrip = contextMenuStrip1;
         }
 
+        private void dataGridView1_CellMouseDown(object sender, DataGridViewCellMouseEventArgs e){
+
+            // Mono's grid never raises CellContextMenuStripNeeded: a right click asks the same handler
+            // and the grid shows the menu it gives (none on message rows).
+            if (e.Button != MouseButtons.Right) return;
+            var needed = new DataGridViewCellContextMenuStripNeededEventArgs(e.ColumnIndex, e.RowIndex);
+            dataGridView1_CellContextMenuStripNeeded(sender, needed);
+            this.dataGridView1.ContextMenuStrip = needed.ContextMenuStrip;
+        }
+
         private void dataGridView1_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e){
 
             // A DateTime whose Kind is Unspecified is treated as UTC by ToLocalTime.

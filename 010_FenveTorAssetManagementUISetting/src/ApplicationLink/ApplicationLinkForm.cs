@@ -826,6 +826,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 			this.editOutputDeviceButton.Enabled =
 			this.removeOutputDeviceButton.Enabled =
 				(!this.ReadOnly && (0 != this.outputDevicesGridView.SelectedRows.Count));
+			this.removeAllOutputDevicesButton.Enabled = (!this.ReadOnly && (0 < this.outputDevicesGridView.Rows.Count));
 		}
 		private void CreateNewOutputDevice()
 		{
@@ -919,6 +920,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 			this.editOutputDriverButton.Enabled =
 			this.removeOutputDriverButton.Enabled =
 				(!this.ReadOnly && (0 != this.outputDriversGridView.SelectedRows.Count));
+			this.removeAllOutputDriversButton.Enabled = (!this.ReadOnly && (0 < this.outputDriversGridView.Rows.Count));
 		}
 		private void CreateNewOutputDriver()
 		{
@@ -1010,6 +1012,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 			this.editRwoColumnButton.Enabled =
 			this.removeRwoColumnButton.Enabled =
 				(!this.ReadOnly && (0 != this.rwoColumnsGridView.SelectedRows.Count));
+			this.removeAllRwoColumnsButton.Enabled = (!this.ReadOnly && (0 < this.rwoColumnsGridView.Rows.Count));
 		}
 		private void CreateNewRwoColumn()
 		{
@@ -1101,6 +1104,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 			this.editAccountMappingButton.Enabled =
 			this.removeAccountMappingButton.Enabled =
 					(!this.ReadOnly && (0 != this.accountMappingsGridView.SelectedRows.Count));
+			this.removeAllAccountMappingsButton.Enabled = (!this.ReadOnly && (0 < this.accountMappingsGridView.Rows.Count));
 		}
 		private void CreateNewAccountMapping()
 		{
