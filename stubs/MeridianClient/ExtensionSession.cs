@@ -166,10 +166,10 @@ namespace MeridianClient
     }
 
     /// <summary>OK: every page's DataValidating, then, when none cancels, DataValidated, and the pages are read-only
-    /// again.</summary>
+    /// again. While the pages are read-only (no edit begun) OK does nothing.</summary>
     public bool Validate()
     {
-      if (!Pages.All(p => p.RaiseDataValidating()))
+      if (Pages.All(p => p.ReadOnly) || !Pages.All(p => p.RaiseDataValidating()))
       {
         return false;
       }
@@ -178,12 +178,21 @@ namespace MeridianClient
       return true;
     }
 
-    /// <summary>The new-document wizard: a document of the type named in the folder, which the client opens; then
+    /// <summary>The new-document wizard: a document of the type named in the folder, with the properties the wizard
+    /// asks (Cancel throws and leaves no document), which the client opens; then
     /// the composer's AfterWizard, with how the document came in (a new document, no link).</summary>
     public BCDocument NewDocument(BCFolder folder, string typeName, string name)
     {
       var document = folder.NewDocument(Repository.Environment.DocumentTypes[typeName]);
-      new FenveTor.InnoCielo.Meridian.Client.BCObjectExtender(document, Host.Services, Host.Owner).RunNewWizard(name, folder, 0);
+      try
+      {
+        new FenveTor.InnoCielo.Meridian.Client.BCObjectExtender(document, Host.Services, Host.Owner).RunNewWizard(name, folder, 0);
+      }
+      catch (FenveTor.InnoCielo.Meridian.MeridianException)
+      {
+        folder.DeleteFSObjectWithID(document.ID); // the wizard was cancelled: no new document
+        throw;
+      }
       Open(document);
       if (Host.CurrentObject != null)
       {

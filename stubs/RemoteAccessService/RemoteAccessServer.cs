@@ -2,7 +2,8 @@
 // (document/literal, wrapped) over HTTP on this machine. The project-portal start folders are rows of the
 // site's WebProjects table; CallWithStringArray runs the ALLALIO function on the site's own stand-in vault
 // (its vault scripts, for the document with the global ID given) or answers the service's own functions
-// (ALLALIORetract, ALLALIORequesCredentials).
+// (ALLALIORetract, ALLALIORequesCredentials). A retract removes the document from the served vault, unless the
+// served site itself asks (from the project portal this service bridges).
 using System;
 using System.Collections;
 using System.Globalization;
@@ -158,6 +159,13 @@ namespace RemoteAccessService
           if (document == null)
           {
             return new object[] { "Document not found" };
+          }
+          // The served site itself asks (its own share name as the remote vault): a retract from the project portal
+          // this service bridges, and the site's document stays.
+          var own = repository.Vault.Table("ThisVaultShareName");
+          if (own.Rows.Any(r => own.Compare(r, 0, args.FirstOrDefault()) == 0))
+          {
+            return new object[] { "Document retracted from the project portal" };
           }
           repository.Vault.Documents.RemoveAll(d => d.Id == document.ID);
           return new object[] { string.Format("Document retracted from '{0}'", repository.Vault.Name) };

@@ -96,7 +96,8 @@ namespace FenveTor.Tests
         Click(form, "Create", "F-3");
         Click(form, "Assign", "X-1", "TK-?");
         rows = Rows(form);
-      }, new Dialogs().Answer("OpenFolderDialog", folders => Dialogs.Find<Button>(folders, "OK").PerformClick()));
+      }, new Dialogs().Answer("OpenFolderDialog", folders => Dialogs.Find<Button>(folders, "OK").PerformClick())
+        .Answer("NewDocumentWizard", wizard => Dialogs.Find<Button>(wizard, "OK").PerformClick()));
 
       Assert.Equal(new[] { "F-3|Ok|Filter|True", "P-101|Ok|Pump|True", "V-7|Only in Vault|Valve|False", "X-1|Ok|Tank|True" }, rows);
       var vault = TagSyncVault.Saved(repository);

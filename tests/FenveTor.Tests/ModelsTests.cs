@@ -104,6 +104,9 @@ namespace FenveTor.Tests
       public IntPtr Handle => IntPtr.Zero;
     }
 
+    /// <summary>Answers the host's new-document wizard with OK.</summary>
+    static Dialogs Wizard() => new Dialogs().Answer("NewDocumentWizard", f => Dialogs.Find<Button>(f, "OK").PerformClick());
+
     static ITagFactory Factory(BCRepository repository, EnvironmentSet settings = null)
     {
       ITagFactory factory = new TagFactory(repository, new Owner(), settings ?? ModelsVault.Settings(), repository.GetDocument("D1"));
@@ -117,7 +120,12 @@ namespace FenveTor.Tests
       var repository = ModelsVault.Create(v => v.Documents.Add(new VaultObject { Id = "X1", Name = "tag.tag", Parent = "F1", Type = "Tag" }));
       var factory = Factory(repository);
 
-      var tags = factory.CreateTags(new[] { new TagInfo { Id = "P-102", Type = "Pump" }, new TagInfo { Id = "P-103" } }, out var failures).ToList();
+      List<BCDocument> tags;
+      IEnumerable<AssetManagementException> failures;
+      using (Wizard())
+      {
+        tags = factory.CreateTags(new[] { new TagInfo { Id = "P-102", Type = "Pump" }, new TagInfo { Id = "P-103" } }, out failures).ToList();
+      }
 
       Assert.Equal(new AssetManagementException[] { null, null }, failures);
       Assert.Equal(new[] { @"\Plant\tag (1).tag", @"\Plant\tag (2).tag" }, tags.Select(t => t.Path));
@@ -135,7 +143,11 @@ namespace FenveTor.Tests
       settings.tagSet.newTagsFolderIsSelectable = false;
       var factory = Factory(repository, settings);
 
-      Assert.Equal(@"\tag.tag", factory.CreateTag(new TagInfo { Id = "P-102" }, out var failure).Path);
+      AssetManagementException failure;
+      using (Wizard())
+      {
+        Assert.Equal(@"\tag.tag", factory.CreateTag(new TagInfo { Id = "P-102" }, out failure).Path);
+      }
       Assert.Null(failure);
     }
 
@@ -147,7 +159,11 @@ namespace FenveTor.Tests
       Assert.Equal("User has not privilege to create new objects.", error.Message);
 
       repository.Vault.Users[0].Privileges = new List<string> { "CreateTags" };
-      Assert.Null(Factory(repository).CreateTag(new TagInfo { Id = "P-102" }, out var failure));
+      AssetManagementException failure;
+      using (Wizard())
+      {
+        Assert.Null(Factory(repository).CreateTag(new TagInfo { Id = "P-102" }, out failure));
+      }
       Assert.Equal("User has not privilege to manage the link between source and target.", failure.Message);
       Assert.Equal(new[] { "D1", "T1", "T2" }, repository.Vault.Documents.Select(d => d.Id));
     }

@@ -206,6 +206,17 @@ namespace FenveTor.Tests
     }
 
     [Fact]
+    public void OkOnTheViewedPageDoesNothing()
+    {
+      var w = new PublisherWorld(settings: s => s.ServerAddress = "not a url", linked: false);
+      using (var session = Client(w, "SettingsExtension"))
+      {
+        session.Open(session.Repository.Environment);
+        Assert.Empty(ModalWindows.Answer(() => Assert.False(session.Validate())));
+      }
+    }
+
+    [Fact]
     public void TheClientShowsACommandsErrorAndGoesOn()
     {
       var w = new PublisherWorld(settings: s => s.ServerAddress = "");

@@ -205,13 +205,35 @@ namespace FenveTor.Tests
         Select(referenced, "V-7");
         Modal.Get<Button>(form, "removeLinkButton").PerformClick();
         Modal.Get<Button>(form, "newObjectButton").PerformClick();
-      }, folderDialog => Modal.Get<Button>(folderDialog, "OK").PerformClick());
+      }, dialog =>
+      {
+        if (dialog.Name == "NewDocumentWizard")
+        {
+          Modal.Get<DataGridView>(dialog, "Properties").Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells[0].Value == "Tags.TagId").Cells[1].Value = "X-900";
+        }
+        Modal.Get<Button>(dialog, "OK").PerformClick();
+      });
 
       Assert.Empty(messages);
       var newTag = repository.Vault.Documents.Last();
+      Assert.Equal("X-900", newTag.GetProperty("Tags.TagId"));
       Assert.Equal(new[] { newTag.Id, "T1", "X7" }.OrderBy(s => s), Linked(repository));
       Assert.Equal("Tag", newTag.Type);
       Assert.Equal(3, referenced.RowCount);
+      form.Close();
+    }
+
+    [Fact]
+    public void NewObjectWizardCancelledLeavesNoTag()
+    {
+      var repository = TagsVault.Create();
+      var form = Show(repository);
+
+      var messages = Modal.Run(() => Modal.Get<Button>(form, "newObjectButton").PerformClick(),
+        dialog => Modal.Get<Button>(dialog, dialog.Name == "NewDocumentWizard" ? "Cancel" : "OK").PerformClick());
+
+      Assert.EndsWith("The new document wizard was cancelled.", Assert.Single(messages));
+      Assert.Equal(new[] { "D1", "T1", "T2", "D2" }, repository.Vault.Documents.Select(d => d.Id));
       form.Close();
     }
 

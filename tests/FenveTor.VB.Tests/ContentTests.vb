@@ -96,4 +96,24 @@ Public Class ContentTests
         Assert.Empty(Vault.Load(IO.Path.Combine(Sites.Folder, "S4p.xml")).Documents)
     End Sub
 
+    <Fact>
+    Public Sub RetractFromTheProjectPortalKeepsTheSitesDocument()
+        Dim port = Host.FreePort()
+        Sites.Create("S4k", {"S4q"}, "S4k;S4q;", fill:=Sub(v)
+                                                          Dim t = v.Table("ALLALIOShares")
+                                                          t.Set(t.Rows(0), t.ColumnIndex("RootURL"), String.Format("http://127.0.0.1:{0}/ALLALIORemoteAccess/ALLALIORemoteAccess.asmx", port))
+                                                          t.Set(t.Rows(0), t.ColumnIndex("Type"), 4)
+                                                      End Sub)
+        Using remote As New RemoteAccessServer(String.Format("http://127.0.0.1:{0}/ALLALIORemoteAccess/", port), IO.Path.Combine(Sites.Folder, "S4k.xml"))
+            Dim composer = Host.Composer(New CollaborationStatusExtension, Host.Open("S4k", "D1"))
+            Dim retract = Command(composer, "RetractfromSharePointSite")
+            composer.RaiseCommandLoad(retract)
+            Using d As New Dialogs
+                composer.RaiseCommandExecute(retract)
+                Assert.Contains("retracted from the project portal", d.Messages.Single())
+            End Using
+        End Using
+        Assert.Single(Vault.Load(IO.Path.Combine(Sites.Folder, "S4k.xml")).Documents)
+    End Sub
+
 End Class

@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports FenveTor.InnoCielo.Meridian
 Imports FenveTor.InnoCielo.Meridian.Design
 Imports FenveTor.InnoCielo.Meridian.Scripting
@@ -118,8 +119,9 @@ Public Class EventTests
                                                v.Folders(0).SetProperty("ALLALIOFolderPropertySet.EnlistProjectSharesForProjectCopies", "True")
                                            End Sub)
         ' The host client's new-document wizard raises AfterWizard with the import details.
-        Using session As New MeridianClient.ExtensionSession(IO.Path.Combine(Sites.Folder, "S7q.xml"), "AllalioEvents")
+        Using d As New Dialogs, session As New MeridianClient.ExtensionSession(IO.Path.Combine(Sites.Folder, "S7q.xml"), "AllalioEvents")
             session.Register()
+            d.Answer(Of Form)(Sub(f) Dialogs.Find(Of Button)(f, "OK").PerformClick())
             session.NewDocument(session.Repository.GetFSObject("F1"), "Drawing", "P-201.dwg")
         End Using
         Dim doc = Vault.Load(IO.Path.Combine(Sites.Folder, "S7q.xml")).Documents.Single(Function(x) x.Name = "P-201.dwg")

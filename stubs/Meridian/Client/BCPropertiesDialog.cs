@@ -1,5 +1,6 @@
 // Stand-in for the host client API (not the real product): a document's properties dialog. It lists the
-// document's stored properties, read-only when its options say so; OK writes the edited values to the vault.
+// document's stored properties and the vault's other defined ones, read-only when its options say so; OK writes
+// the changed values to the vault.
 using System;
 using System.Linq;
 using System.Windows.Forms;
@@ -33,9 +34,9 @@ namespace FenveTor.InnoCielo.Meridian.Client
         grid.Columns.Add("Name", "Property");
         grid.Columns.Add("Value", "Value");
         grid.Columns[0].ReadOnly = true;
-        foreach (var property in document.Data.Properties)
+        foreach (var property in document.Data.Properties.Select(p => p.Name).Union(document.Repository.Vault.PropertySets.SelectMany(s => s.PropertyDefs.Select(d => s.Name + "." + d.Name))))
         {
-          grid.Rows.Add(property.Name, property.Value);
+          grid.Rows.Add(property, document.Data.GetProperty(property));
         }
         dialog.Controls.AddRange(new Control[] { grid, ok, cancel });
         dialog.AcceptButton = ok;
@@ -44,7 +45,7 @@ namespace FenveTor.InnoCielo.Meridian.Client
         if (result == DialogResult.OK && !readOnly)
         {
           grid.EndEdit();
-          foreach (var row in grid.Rows.Cast<DataGridViewRow>())
+          foreach (var row in grid.Rows.Cast<DataGridViewRow>().Where(r => Convert.ToString(r.Cells[1].Value) != (document.Data.GetProperty((string)r.Cells[0].Value) ?? "")))
           {
             document.Data.SetProperty((string)row.Cells[0].Value, Convert.ToString(row.Cells[1].Value));
           }
