@@ -10,6 +10,7 @@ using FenveTor.AssetManagement.Models;
 using FenveTor.AssetManagement.Settings.Common;
 using FenveTor.AssetManagement.Settings.Environment;
 using FenveTor.AssetManagement.UICommon;
+using FenveTor.AssetManagement.UI.WhereUsed;
 using FenveTor.InnoCielo.Meridian;
 using FenveTor.InnoCielo.Meridian.Server;
 using Utilities = FenveTor.AssetManagement.Models.Utilities;
