@@ -43,7 +43,7 @@ namespace FenveTor.AssetManagement.Common
 
     ~AuditTrailer()
     {
-      ((IDisposable)this).Dispose();
+      Dispose(false);
     }
 
     protected bool Disposed
