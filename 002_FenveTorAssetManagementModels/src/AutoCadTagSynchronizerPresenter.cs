@@ -1301,9 +1301,9 @@ namespace FenveTor.AssetManagement.Models
             {
                 IList<AutoCadTagSynchronizerDataSet.TagRow> rows = tableRowsByTagType.Value;
 
-                if (rows.Count > 1 && !rows.First().IsObjectIdNull() && !String.IsNullOrEmpty(rows.First().ObjectId))
+                if (rows.Count > 0 && !rows.First().IsObjectIdNull() && !String.IsNullOrEmpty(rows.First().ObjectId))
                 {
-                    objectId = rows.First().ObjectId;
+                    objectId = tableRowsByTagType.Key;
                     objectsFoundCount++;
 
                     // Counting stops at two, because the branches below only tell zero, one and
@@ -1313,7 +1313,7 @@ namespace FenveTor.AssetManagement.Models
                 }
 
             }
-            // No group counted, so every row, records included, shows OnlyInDocument.
+            // No group counted, so every row shows OnlyInDocument.
             if (objectsFoundCount == 0)
             {
                 RecalculateStatusMultiDocumentTagTypeObjectNotExists(tagIdRowsByTagType);
