@@ -329,8 +329,10 @@ namespace FenveTor.AssetManagement.Models
 						dataColumn.DataType = typeof(short);
 						break;
 					case PropertyValueKind.bmPropValLong:
-					case PropertyValueKind.bmPropValLongLong:
 						dataColumn.DataType = typeof(int);
+						break;
+					case PropertyValueKind.bmPropValLongLong:
+						dataColumn.DataType = typeof(long);
 						break;
 					case PropertyValueKind.bmPropValBool:
 						dataColumn.DataType = typeof(bool);
