@@ -33,7 +33,7 @@ namespace FenveTor.AssetManagement.Models
                 // The mode is only switched on when workflow is enabled and references are
                 // incoming; otherwise it stays false and ModifyReferencedDocumentsSet does
                 // nothing.
-                if (settings.referenceSet.refenceIsIncomingForDocument == true)
+                if (settings.referenceSet?.refenceIsIncomingForDocument == true)
                 {
                     // set welvarel-mode
                     WelvarelMode = IniSettingsHelper.IsWelvarelApwf(repository);
@@ -191,6 +191,8 @@ namespace FenveTor.AssetManagement.Models
                 iterativeDoc = iterativeDoc.MasterCopy;
                 using (var tags = GetDirectTagReferences(iterativeDoc, requestedPropertyDefinitions))
                 {
+                    if (tags == null)
+                        continue;
                     foreach (object[] objects in tags.GetMultipleRowColumns(0, -1).OfType<object>())
                     {
                         string tagID = (string)objects[0];
