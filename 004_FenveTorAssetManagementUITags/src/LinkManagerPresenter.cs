@@ -263,7 +263,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
         }
 
         List<string> ILinkManagerPresenter.GetObjectIndicationPropertyValues() {
-            var resultList = new List<string>(objectIndicationPropertyValues);
+            var resultList = new List<string>(objectIndicationPropertyValues ?? new HashSet<string>());
             // "*" is always the first entry and appears only once, even when it is also a real
             // property value. For {"valve", "*", "Pump"} the result is ["*", "Pump", "valve"].
             if(resultList.Contains(AllObjectTypesMark)) {
