@@ -674,7 +674,7 @@ namespace FenveTor.AssetManagement.UI.Tags
       private void foundDataGridView_CellMouseDoubleClick(object sender, DataGridViewCellMouseEventArgs e)
       {
          // A negative row index is the header row; double-clicking it must not link anything.
-         if (e.RowIndex >= 0)
+         if ((e.RowIndex >= 0) && createLinkButton.Enabled)
          {
             LinkSelectedObjects();
          }
