@@ -97,6 +97,8 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
                         remove = false;
                     };
 
+            this.referencedDocumentSetPresenter.DelayedRowProcessor = this.DelayedReferencedRowProcessor;
+
             ((IDocumentSetPresenter)this.referencedDocumentSetPresenter).RefreshData();
 
             #endregion Referenced document set presenter setup
@@ -234,7 +236,9 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
             // Works on a copy, so the field is unchanged. "*" is taken out, the rest sorted
             // case-insensitively, and "*" put first. For example, {"Valve", "*", "pump"} gives
             // ["*", "pump", "Valve"].
-            List<string> clone = new List<string>(this.objectIndicationPropertyValues);
+            List<string> clone = this.objectIndicationPropertyValues != null
+                    ? new List<string>(this.objectIndicationPropertyValues)
+                    : new List<string>();
 
             if (clone.Contains(LinkManagerPresenter.AllObjectTypesMark))
                 clone.Remove(LinkManagerPresenter.AllObjectTypesMark);
