@@ -21,9 +21,15 @@ namespace FenveTor.Publisher.MeridianUI.Forms
 
         /// <summary>
         /// Kept in the same order as the items of cbRenditionJob, so a combo index is also an index
-        /// into this array. It stays null until DataValidating loads it.
+        /// into this array. It stays null until DataValidating loads it, and is null again after a
+        /// failed load.
         /// </summary>
         private PublishingConfiguration[] _renditionJobs;
+
+        /// <summary>
+        /// True only after DataValidating has loaded the update content jobs.
+        /// </summary>
+        private bool _updateJobsLoaded;
 
         #endregion
 
@@ -134,6 +140,7 @@ namespace FenveTor.Publisher.MeridianUI.Forms
                 cbRenditionJob.Visible = false;
                 tbRenditionJob.Visible = false;
                 chbSyncRenditionLookups.Visible = false;
+                _renditionJobs = null;
                 label2.Text = ex.Message;
             }
 
@@ -148,6 +155,7 @@ namespace FenveTor.Publisher.MeridianUI.Forms
             cbSyncTbToDoc.Visible = false;
             cbSyncTbToDoc.Items.Clear();
             tbSyncTbToDoc.Visible = false;
+            _updateJobsLoaded = false;
 
             try
             {
@@ -187,6 +195,7 @@ namespace FenveTor.Publisher.MeridianUI.Forms
                 cbSyncRefs.Visible = true;
                 cbSyncTbFromDoc.Visible = true;
                 cbSyncTbToDoc.Visible = true;
+                _updateJobsLoaded = true;
             }
             catch (Exception ex)
             {
@@ -209,12 +218,16 @@ namespace FenveTor.Publisher.MeridianUI.Forms
             settings.PreventDuplicate = chbPreventDuplicate.Checked;
             // Convert.ToString turns a null SelectedItem into an empty string, so no selection is
             // stored as an empty job name.
-            settings.RenditionJob = Convert.ToString(cbRenditionJob.SelectedItem);
+            if (_renditionJobs != null)
+                settings.RenditionJob = Convert.ToString(cbRenditionJob.SelectedItem);
             settings.SyncRenditionLookups = chbSyncRenditionLookups.Checked;
             settings.FailOnDuplicate = chbFailOnDuplicate.Checked;
-            settings.UpdateToDocJob = Convert.ToString(cbSyncTbToDoc.SelectedItem);
-            settings.UpdateRefsJob = Convert.ToString(cbSyncRefs.SelectedItem);
-            settings.UpdateFromDocJob = Convert.ToString(cbSyncTbFromDoc.SelectedItem);
+            if (_updateJobsLoaded)
+            {
+                settings.UpdateToDocJob = Convert.ToString(cbSyncTbToDoc.SelectedItem);
+                settings.UpdateRefsJob = Convert.ToString(cbSyncRefs.SelectedItem);
+                settings.UpdateFromDocJob = Convert.ToString(cbSyncTbFromDoc.SelectedItem);
+            }
             
             // With no job selected, the cluster name is null. The index is valid because the combo
             // items were built from _renditionJobs in the same order.
