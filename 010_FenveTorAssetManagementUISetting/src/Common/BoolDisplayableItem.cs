@@ -121,7 +121,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Common
             {
                 // String.CompareTo is culture-sensitive, so the text order follows the current
                 // culture.
-                return p1.Text.CompareTo(p2.Text);
+                return String.Compare(p1.Text, p2.Text);
             }
         }
     }
