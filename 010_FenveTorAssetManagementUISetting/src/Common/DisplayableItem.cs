@@ -117,7 +117,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Common
             else
             {
                 // Display texts use the same culture-sensitive comparison.
-                return p1.Text.CompareTo(p2.Text);
+                return String.Compare(p1.Text, p2.Text);
             }
         }
     }
@@ -443,7 +443,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Common
             else
             {
                 // Within one state, ids compare by their string form, culture-sensitively.
-                return p1.Id.ToString().CompareTo(p2.Id.ToString());
+                return String.Compare(p1.Id == null ? null : p1.Id.ToString(), p2.Id == null ? null : p2.Id.ToString());
             }
         }
 
@@ -461,7 +461,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Common
             else
             {
                 // Within one state, display texts compare culture-sensitively.
-                return p1.Text.CompareTo(p2.Text);
+                return String.Compare(p1.Text, p2.Text);
             }
         }
     }
