@@ -84,6 +84,7 @@ namespace FenveTor.AssetManagement.Settings.Common
 						if (!notExistsIsValid)
 						{
 							message = AssetManagement_Settings.Common_ASFMELoader_ErrMsg_PropertyIsNotExistsOrPropertyValueIsNotSet;
+							throw new InvalidOperationException(message);
 						}
 					}
 					else
@@ -101,6 +102,7 @@ namespace FenveTor.AssetManagement.Settings.Common
 							if (!notExistsIsValid)
 							{
 								message = AssetManagement_Settings.Common_ASFMELoader_ErrMsg_PropertyIsNotExistsOrPropertyValueIsNotSet;
+								throw new InvalidOperationException(message);
 							}
 						}
 						else
