@@ -129,7 +129,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
 
             // Save information about all the document types in this Document Library.
             // Filter out internal and system's document types ( technical document, object document ).
-            foreach (BCDocumentType documentType in repository.Environment.DocumentTypes)
+            foreach (BCDocumentType documentType in this.repository.Environment.DocumentTypes)
             {
                 // Leaves out types whose names start with the two internal prefixes, and the tag
                 // document type itself.
