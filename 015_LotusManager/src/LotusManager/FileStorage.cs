@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Threading;
 
 namespace LotusManager
 {
@@ -9,20 +10,23 @@ namespace LotusManager
 
         UserSettings Settings = new UserSettings();
 
+        static int liveInstances;
+
         public FileStorage()
         {
             // Fixed name under the user's temp path, so every FileStorage instance shares one
             // folder.
             TempFolder = Path.Combine(Path.GetTempPath(), "LotusManagerUI");
+            Interlocked.Increment(ref liveInstances);
         }
 
         /// <summary>
         /// Runs on the finalizer thread at garbage collection time and removes the shared folder
-        /// for all instances, unless the Debug setting keeps it.
+        /// once the last instance is collected, unless the Debug setting keeps it.
         /// </summary>
         ~FileStorage()
         {
-            if (!Settings.Debug)
+            if (Interlocked.Decrement(ref liveInstances) == 0 && !Settings.Debug)
             {
                 DeleteFolder(TempFolder);
             }
