@@ -55,8 +55,8 @@ namespace LotusManager
                 // Hashtable.Add throws on a null key.
                 string sSectionName = null;
                 // Lines are trimmed, and blank lines and lines starting with ; are skipped. A pair
-                // line must split into exactly two parts on =, so "a=b=c" is ignored without
-                // error.
+                // line is split on its first =, so "a=b=c" gives key "a" and value "b=c", and a
+                // line without = is ignored without error.
                 string sLine
                     ;
 
@@ -85,7 +85,7 @@ namespace LotusManager
                         else//not a new section name so this should be a name/value pair with = between them
                         {
                             //Split the name/value pair based on position of =
-                            string[] arrNameValue = sLine.Split('=');
+                            string[] arrNameValue = sLine.Split(new char[] { '=' }, 2);
 
                             //If we have a name/value pair (array with two items) then save it in the hashtable.
                             if (arrNameValue.Length == 2)
