@@ -273,7 +273,8 @@ namespace LotusManagerUI
                 if ((Boolean)treeGridView.Nodes[parent].Cells[col_CHECKBOX].Value)
                 {
                     emailList[parent].Items[0].IsValid = true;
-                    emailList[parent].Items[0].DocTypeName = treeGridView.Nodes[parent].Cells[col_DOCTYPE].Value.ToString();
+                    object msgDocType = treeGridView.Nodes[parent].Cells[col_DOCTYPE].Value;
+                    emailList[parent].Items[0].DocTypeName = (msgDocType != null) ? msgDocType.ToString() : null;
                     
                     msgCounter.Seleted++;
                     // docCounter counts the message itself as a document, matching Total, which
@@ -291,7 +292,8 @@ namespace LotusManagerUI
                     if ((Boolean)treeGridView.Nodes[parent].Nodes[child].Cells[col_CHECKBOX].Value)
                     {
                         emailList[parent].Items[child + 1].IsValid = true;
-                        emailList[parent].Items[child + 1].DocTypeName = treeGridView.Nodes[parent].Nodes[child].Cells[col_DOCTYPE].Value.ToString();
+                        object itemDocType = treeGridView.Nodes[parent].Nodes[child].Cells[col_DOCTYPE].Value;
+                        emailList[parent].Items[child + 1].DocTypeName = (itemDocType != null) ? itemDocType.ToString() : null;
 
                         docCounter.Seleted++;
                     }
