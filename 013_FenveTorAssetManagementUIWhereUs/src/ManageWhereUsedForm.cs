@@ -708,7 +708,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             object sender, DataGridViewCellMouseEventArgs e)
         {
             // A RowIndex of -1 is a header double-click, which must not link anything.
-            if (e.RowIndex >= 0)
+            if (e.RowIndex >= 0 && createLinkButton.Enabled)
             {
                 LinkSelectedObjects();
             }
