@@ -191,6 +191,24 @@ namespace FenveTor.Tests
     }
 
     [Fact]
+    public void SettingsPageKeepsTheStoredJobsWhenItsJobListsCouldNotBeLoaded()
+    {
+      var w = WithJobs();
+      var store = ServerStore.FileOf(w.Url);
+      var kept = File.ReadAllText(store);
+      File.WriteAllText(store, ""); // the server gives no readable answer while the page opens
+      using (var session = Client(w, "SettingsExtension"))
+      {
+        session.Open(session.Repository.Environment);
+        File.WriteAllText(store, kept);
+        session.Edit();
+        Assert.True(session.Validate());
+      }
+      var settings = Settings.Load(new BCSMetadata(new BCServiceProvider(BCRepository.Open(w.VaultFile))));
+      Assert.Equal("Render/TitleTo", settings.RenditionJob + "/" + settings.UpdateToDocJob);
+    }
+
+    [Fact]
     public void SettingsAreNotSavedWhenThePublishingServerCannotBeReached()
     {
       var w = new PublisherWorld(settings: s => { s.ServerAddress = "not a url"; s.RenditionJob = "Old"; }, linked: false);
