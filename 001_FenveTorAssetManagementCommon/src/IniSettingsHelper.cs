@@ -172,7 +172,7 @@ namespace FenveTor.AssetManagement.Common
                         if (!_AdditionalFilteringInIni)
                             _UseAdditionalFiltering = RegistryHelper.GetUseAdditionalFilteringValue();
                         else
-                            _UseAdditionalFiltering = strVal == "Y" || strVal == "1";			// PRs 208247, 207139
+                            _UseAdditionalFiltering = strVal == "Y" || strVal == "1";
                         _iIniSettingsFlags |= 2;
                     }
                 }
@@ -217,7 +217,6 @@ namespace FenveTor.AssetManagement.Common
                     CheckRepository(repository);
                 }
 
-                // PRs 227692, 212280
                 var v = GetApwfValue(repository);
                 _welvarelMode = v;
                 // Force filtering is loaded only when the mode is on; otherwise it keeps whatever
