@@ -149,7 +149,7 @@ namespace FenveTor.AssetManagement.Common
                                 //
                                 // Write report body
                                 //
-                                Range tableFirstCell = worksheet.Range[worksheet.Cells[initialBodyRow, INITIAL_COLUMN], worksheet.Cells[finalBodyRow, finalColumn]];
+                                Range tableBodyCells = worksheet.Range[worksheet.Cells[initialBodyRow, INITIAL_COLUMN], worksheet.Cells[finalBodyRow, finalColumn]];
 
                                 for (int i = 0; i < dataTable.Rows.Count; i++)
                                 {
@@ -165,20 +165,20 @@ namespace FenveTor.AssetManagement.Common
                                 // Covers header plus body, so AutoFit sizes columns to headers and
                                 // values alike, and the outer medium border frames the whole
                                 // table.
-                                Range tableLastCell = worksheet.Range[worksheet.Cells[initialTableRow, INITIAL_COLUMN], worksheet.Cells[finalBodyRow, finalColumn]];
-                                tableLastCell.EntireColumn.AutoFit();
+                                Range tableCells = worksheet.Range[worksheet.Cells[initialTableRow, INITIAL_COLUMN], worksheet.Cells[finalBodyRow, finalColumn]];
+                                tableCells.EntireColumn.AutoFit();
 
                                 tableHeaderCells.Borders[XlBordersIndex.xlInsideVertical].Weight = (int)XlBorderWeight.xlThin;
                                 // The header gets its own medium frame, which separates it from
                                 // the body.
                                 tableHeaderCells.BorderAround((int)XlLineStyle.xlContinuous, XlBorderWeight.xlMedium, XlColorIndex.xlColorIndexAutomatic, null);
 
-                                tableFirstCell.Borders[XlBordersIndex.xlInsideVertical].Weight = (int)XlBorderWeight.xlThin;
-                                tableFirstCell.Borders[XlBordersIndex.xlInsideHorizontal].Weight = (int)XlBorderWeight.xlThin;
+                                tableBodyCells.Borders[XlBordersIndex.xlInsideVertical].Weight = (int)XlBorderWeight.xlThin;
+                                tableBodyCells.Borders[XlBordersIndex.xlInsideHorizontal].Weight = (int)XlBorderWeight.xlThin;
 
-                                tableLastCell.BorderAround((int)XlLineStyle.xlContinuous, XlBorderWeight.xlMedium, XlColorIndex.xlColorIndexAutomatic, null);
+                                tableCells.BorderAround((int)XlLineStyle.xlContinuous, XlBorderWeight.xlMedium, XlColorIndex.xlColorIndexAutomatic, null);
 
-                                ((Range)tableFirstCell[1, 1]).Select();
+                                ((Range)tableBodyCells[1, 1]).Select();
 
                                 // Leaves the instance to the user; with UserControl true, Excel
                                 // stays open after the COM references below are released.
