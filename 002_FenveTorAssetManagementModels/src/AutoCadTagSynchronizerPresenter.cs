@@ -1296,14 +1296,14 @@ namespace FenveTor.AssetManagement.Models
         private void RecalculateStatusMultiDocumentTagType(string tagId, HashSet<string> documentTagTypesForTagId, Dictionary<string, IList<AutoCadTagSynchronizerDataSet.TagRow>> tagIdRowsByTagType)
         {
             var objectsFoundCount = 0;
-            string objectId = null;
+            string objectTagType = null;
             foreach (var tableRowsByTagType in tagIdRowsByTagType)
             {
                 IList<AutoCadTagSynchronizerDataSet.TagRow> rows = tableRowsByTagType.Value;
 
                 if (rows.Count > 0 && !rows.First().IsObjectIdNull() && !String.IsNullOrEmpty(rows.First().ObjectId))
                 {
-                    objectId = tableRowsByTagType.Key;
+                    objectTagType = tableRowsByTagType.Key;
                     objectsFoundCount++;
 
                     // Counting stops at two, because the branches below only tell zero, one and
@@ -1320,7 +1320,7 @@ namespace FenveTor.AssetManagement.Models
             }
             else if (objectsFoundCount == 1)
             {
-                RecalculateStatusMultiDocumentTagTypeSingleObjectTagType(documentTagTypesForTagId, objectId, tagIdRowsByTagType);
+                RecalculateStatusMultiDocumentTagTypeSingleObjectTagType(documentTagTypesForTagId, objectTagType, tagIdRowsByTagType);
             }
             else
             {
