@@ -731,7 +731,7 @@ namespace FenveTor.AssetManagement.Models
                 {
                     foreach (var values in referencedDocuments.GetMultipleRowColumns(0, -1))
                     {
-                        var objectId = values[0].ToString();
+                        var objectId = values[(int)AutoProperties.ObjectId].ToString();
                         var row = table.NewTagRow();
                         row.ObjectId = objectId;
                         tableRowByObjectId[objectId] = row;
@@ -796,7 +796,7 @@ namespace FenveTor.AssetManagement.Models
             if (tagIds.Count() > 0)
                 foreach (var values in GetObjectsByTagIds(tagIds, propertyCollection.PropertyDefinitions).GetMultipleRowColumns(0, -1))
                 {
-                    var objectId = (string)values[0];
+                    var objectId = (string)values[(int)AutoProperties.ObjectId];
 
                     // Records already loaded as linked are skipped, so each object id yields one
                     // row.
