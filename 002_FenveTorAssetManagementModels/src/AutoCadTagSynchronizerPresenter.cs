@@ -802,7 +802,7 @@ namespace FenveTor.AssetManagement.Models
                     // row.
                     if (!tableRowByObjectId.ContainsKey(objectId))
                     {
-                        var row = table.NewTagRow() as AutoCadTagSynchronizerDataSet.TagRow;
+                        var row = table.NewTagRow();
                         row.ObjectId = objectId;
                         tableRowByObjectId.Add(row.ObjectId, row);
                         row.ObjectName = values[(int)AutoProperties.DisplayName].ToString();
@@ -878,7 +878,7 @@ namespace FenveTor.AssetManagement.Models
                 // repeated drawing tag finds that row and adds no second one.
                 if (tagGroupMembers.Count <= 0)
                 {
-                    tagGroupMembers.Add(table.NewTagRow() as AutoCadTagSynchronizerDataSet.TagRow);
+                    tagGroupMembers.Add(table.NewTagRow());
                 }
 
                 // Every row in the group, whether linked record, found record or placeholder, is
@@ -954,11 +954,11 @@ namespace FenveTor.AssetManagement.Models
 
                     if (!string.IsNullOrEmpty(tagId))
                     {
-                        repository.SavePropertyValue(result, (string)(MeridianObjectId)settings.tagSet.idProperty, tagId);
+                        repository.SavePropertyValue(result, (string)settings.tagSet.idProperty, tagId);
                     }
                     if (!string.IsNullOrEmpty(tagType))
                     {
-                        repository.SavePropertyValue(result, (string)(MeridianObjectId)settings.tagSet.objectIndicationProperty, tagType);
+                        repository.SavePropertyValue(result, (string)settings.tagSet.objectIndicationProperty, tagType);
                     }
 
                     using (var ServiceProvider = new MeridianAdClient.BCServiceProvider(repository, _services, hostWindow))
@@ -1044,9 +1044,9 @@ namespace FenveTor.AssetManagement.Models
 
             row.ObjectId = objectDocument.ID;
             row.ObjectName = objectDocument.DisplayName;
-            var value = repository.LoadPropertyValue(objectDocument, (string)(MeridianObjectId)settings.tagSet.idProperty, MeridianAdServer.PropertyDefFlags.NameAsLabel);
+            var value = repository.LoadPropertyValue(objectDocument, (string)settings.tagSet.idProperty, MeridianAdServer.PropertyDefFlags.NameAsLabel);
             var id = (string)(value is DBNull ? null : value);
-            value = repository.LoadPropertyValue(objectDocument, (string)(MeridianObjectId)settings.tagSet.objectIndicationProperty, MeridianAdServer.PropertyDefFlags.NameAsLabel);
+            value = repository.LoadPropertyValue(objectDocument, (string)settings.tagSet.objectIndicationProperty, MeridianAdServer.PropertyDefFlags.NameAsLabel);
             var indication = (string)(value is DBNull ? null : value);
             if (id != row.Id || indication != row.Type)
             {
@@ -1073,7 +1073,7 @@ namespace FenveTor.AssetManagement.Models
             {
                 // When the last record of this id and type leaves the group, a plain row for the
                 // drawing's tag is added to the table.
-                var fileTag = table.NewTagRow() as AutoCadTagSynchronizerDataSet.TagRow;
+                var fileTag = table.NewTagRow();
                 fileTag.Id = row.Id;
                 fileTag.Type = row.Type;
                 fileTag.ExistsInFile = true;
@@ -1725,7 +1725,7 @@ namespace FenveTor.AssetManagement.Models
 
                 // The tag document type and the tag id property must both be configured before the
                 // search runs.
-                if (settings.tagSet == null || MeridianObjectId.IsNullOrEmpty((MeridianObjectId)settings.tagSet.documentType))
+                if (settings.tagSet == null || MeridianObjectId.IsNullOrEmpty(settings.tagSet.documentType))
                 {
                     throw new AssetManagementException(AssetManagement_Models.AutoCadTagSynchronizerPresenter_ErrorMsg_ObjectDocumentTypeIsNotSelected);
                 }
@@ -1733,7 +1733,7 @@ namespace FenveTor.AssetManagement.Models
                 searchQueryDefinition.DocumentTypeFilters.Add(tagDocumentType);
 
                 // Property "tag id" must be filled
-                if (settings.tagSet == null || MeridianObjectId.IsNullOrEmpty((MeridianObjectId)settings.tagSet.idProperty))
+                if (settings.tagSet == null || MeridianObjectId.IsNullOrEmpty(settings.tagSet.idProperty))
                 {
                     throw new AssetManagementException(AssetManagement_Models.AutoCadTagSynchronizerPresenter_ErrorMsg_TagIdPropertyIsNotSelected);
                 }
@@ -1744,7 +1744,7 @@ namespace FenveTor.AssetManagement.Models
                     throw new AssetManagementException(
                                             String.Format(
                                                 AssetManagement_Models.AutoCadTagSynchronizerPresenter_ErrorMsg_CannotGetTagIdPropertyDefinition,
-                                                (string)((MeridianObjectId)settings.tagSet.idProperty)
+                                                (string)settings.tagSet.idProperty
                                                 )
                                             );
                 }
