@@ -28,7 +28,7 @@ namespace FenveTor.AssetManagement.Models
         {
             // Returns null rather than an empty string when the settings, the tag set or the type
             // id is missing or empty, so callers only need to test for null.
-            return settings == null || settings.tagSet == null || (FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.tagSet.documentType == (FenveTor.AssetManagement.Settings.Common.MeridianObjectId)null || string.IsNullOrEmpty(((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.tagSet.documentType).ToString()) ? null : ((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.tagSet.documentType).ToString();
+            return settings == null || settings.tagSet == null || settings.tagSet.documentType == null || string.IsNullOrEmpty(settings.tagSet.documentType.ToString()) ? null : settings.tagSet.documentType.ToString();
         }
 
         public static string GetTagDocumentTypeName(FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
@@ -101,7 +101,7 @@ namespace FenveTor.AssetManagement.Models
         {
             // Returns null when the settings, the document set or the placeholder type id is
             // missing or empty, matching the tag type name rule.
-            return settings == null || settings.documentSet == null || (FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.documentSet.refPlaceholderDocumentType == (FenveTor.AssetManagement.Settings.Common.MeridianObjectId)null || string.IsNullOrEmpty(((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.documentSet.refPlaceholderDocumentType).ToString()) ? null : ((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.documentSet.refPlaceholderDocumentType).ToString();
+            return settings == null || settings.documentSet == null || settings.documentSet.refPlaceholderDocumentType == null || string.IsNullOrEmpty(settings.documentSet.refPlaceholderDocumentType.ToString()) ? null : settings.documentSet.refPlaceholderDocumentType.ToString();
         }
 
         public static string GetRefPlaceholderDocumentTypeName(FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
@@ -189,7 +189,7 @@ namespace FenveTor.AssetManagement.Models
                 // is returned to the caller, who then owns it.
                 using (FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCDocRefType> docRefTypes = environment.DocRefTypes)
                 {
-                    int num = docRefTypes.IndexOf((string)(FenveTor.AssetManagement.Settings.Common.MeridianObjectId)settings.referenceSet.referenceType);
+                    int num = docRefTypes.IndexOf((string)settings.referenceSet.referenceType);
 
                     if (num >= 0)
                     {
@@ -218,7 +218,7 @@ namespace FenveTor.AssetManagement.Models
                 if (!FenveTor.AssetManagement.Settings.Common.MeridianObjectId.IsNullOrEmpty(storedNavigationViewDisplayName))
                 {
                     FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId displayName = storedNavigationViewDisplayName;
-                    if (!((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)displayName).Equals(defaultNavigationViewDisplayName))
+                    if (!displayName.Equals(defaultNavigationViewDisplayName))
                     {
                         using (FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCNavigationView> collection = environment.NavigationViews)
                         {
@@ -265,7 +265,7 @@ namespace FenveTor.AssetManagement.Models
                 if (!FenveTor.AssetManagement.Settings.Common.MeridianObjectId.IsNullOrEmpty(storedNavigationViewDisplayName))
                 {
                     FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId displayName = storedNavigationViewDisplayName;
-                    if (!((FenveTor.AssetManagement.Settings.Common.MeridianObjectId)displayName).Equals(defaultNavigationViewDisplayName))
+                    if (!displayName.Equals(defaultNavigationViewDisplayName))
                     {
                         using (FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCNavigationView> collection = environment.NavigationViews)
                         {
@@ -315,12 +315,12 @@ namespace FenveTor.AssetManagement.Models
             // Chooses the tag or document view settings; a missing tag or document set is passed
             // on as a null view, which gives the default behaviour. environmentSettings itself
             // must not be null.
-            return !tagNavigationView ? FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyFilters(environmentSettings.documentSet == null ? (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)null : environmentSettings.documentSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.DocViewName, environment) : FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyFilters(environmentSettings.tagSet == null ? (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)null : environmentSettings.tagSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.TagViewName, environment);
+            return !tagNavigationView ? FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyFilters(environmentSettings.documentSet == null ? null : environmentSettings.documentSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.DocViewName, environment) : FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyFilters(environmentSettings.tagSet == null ? null : environmentSettings.tagSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.TagViewName, environment);
         }
 
         public static FenveTor.InnoCielo.Meridian.Server.BCCollection<FenveTor.InnoCielo.Meridian.Server.BCPropertyDef> GetNavigationViewPropertyDefs(FenveTor.AssetManagement.Settings.Environment.EnvironmentSet environmentSettings, bool tagNavigationView, FenveTor.InnoCielo.Meridian.Server.BCEnvironment environment)
         {
-            return !tagNavigationView ? FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyDefs(environmentSettings.documentSet == null ? (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)null : environmentSettings.documentSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.DocViewName, (FenveTor.AssetManagement.Settings.Common.MeridianStoredPropertyCollectionId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultDocumentView, environment) : FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyDefs(environmentSettings.tagSet == null ? (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)null : environmentSettings.tagSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.TagViewName, (FenveTor.AssetManagement.Settings.Common.MeridianStoredPropertyCollectionId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultTagView, environment);
+            return !tagNavigationView ? FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyDefs(environmentSettings.documentSet == null ? null : environmentSettings.documentSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.DocViewName, (FenveTor.AssetManagement.Settings.Common.MeridianStoredPropertyCollectionId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultDocumentView, environment) : FenveTor.AssetManagement.Models.Utilities.GetNavigationViewPropertyDefs(environmentSettings.tagSet == null ? null : environmentSettings.tagSet.templateView, (FenveTor.AssetManagement.Settings.Common.MeridianNavigationViewDisplayId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.TagViewName, (FenveTor.AssetManagement.Settings.Common.MeridianStoredPropertyCollectionId)FenveTor.AssetManagement.Settings.Common.Names.Legacy.NameOfStoredPropertyDefCollectionForDefaultTagView, environment);
         }
 
         public static System.Collections.Generic.HashSet<string> GetDistinctPropertyValues(FenveTor.InnoCielo.Meridian.Server.BCPropertyDef property)
@@ -433,7 +433,7 @@ namespace FenveTor.AssetManagement.Models
             {
                 // RemoveEmptyEntries means ".Prop" yields one piece and is treated as property
                 // "Prop" in the "Custom" set.
-                string[] pieces = ((string)(FenveTor.AssetManagement.Settings.Common.MeridianObjectId)name).Split(new char[] { '.' }, 2, System.StringSplitOptions.RemoveEmptyEntries);
+                string[] pieces = ((string)name).Split(new char[] { '.' }, 2, System.StringSplitOptions.RemoveEmptyEntries);
 
                 if (pieces.Length > 0)
                 {
