@@ -54,7 +54,7 @@ namespace FenveTor.AssetManagement.Settings.ApplicationLink
             return ReferenceEquals( left, right ) || 
                 (
                     ((object)left != null && (object)right != null) &&
-                    ((string)left.MeridianUser == (string)right.MeridianUser) &&
+                    (left.MeridianUser == right.MeridianUser) &&
                     (String.CompareOrdinal( left.User, right.User ) == 0) &&
                     (String.CompareOrdinal( left.Password, right.Password ) == 0)
 

@@ -93,7 +93,7 @@ namespace FenveTor.AssetManagement.Settings.ApplicationLink
             return ReferenceEquals( left, right ) || 
                 (
                     ((object)left != null && (object)right != null) &&
-                    ((MeridianObjectId)left.MeridianProperty == (MeridianObjectId)right.MeridianProperty) &&
+                    (left.MeridianProperty == right.MeridianProperty) &&
                     (String.CompareOrdinal( left.ObjectType, right.ObjectType ) == 0) &&
                     (String.CompareOrdinal( left.Argument, right.Argument ) == 0) &&
                     (left.SignificantCharactersCount == right.SignificantCharactersCount) &&

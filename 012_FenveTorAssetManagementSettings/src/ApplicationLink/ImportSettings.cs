@@ -58,7 +58,7 @@ namespace FenveTor.AssetManagement.Settings.ApplicationLink
                     ((object)left != null && (object)right != null) &&
                     (String.CompareOrdinal( left.UploadHandler, right.UploadHandler ) == 0) &&
                     (String.CompareOrdinal( left.Path, right.Path ) == 0) &&
-                    ((MeridianObjectId)left.DocumentType == (MeridianObjectId)right.DocumentType)
+                    (left.DocumentType == right.DocumentType)
 
                 );
         }
