@@ -100,21 +100,19 @@ namespace FenveTor.AssetManagement.Settings.Environment.Implementation
 				AssetManagement_Settings.Environment_PropertyName_TagSet_idProperty);
             ValidateRequired(set == null || set.tagSet == null ? null : set.tagSet.descriptionProperty,
 				AssetManagement_Settings.Environment_PropertyName_TagSet_descriptionProperty);
-            // The cast to bool? lets a null sub-set and a filled value share the nullable
-            // overload.
-            ValidateRequired(set == null || set.tagSet == null ? null : set.tagSet.globalSearchScope as bool?,
+            ValidateRequired(set == null || set.tagSet == null ? null : set.tagSet.globalSearchScope,
 				AssetManagement_Settings.Environment_PropertyName_TagSet_globalSearchScope);
 
             ValidateRequired(set == null || set.documentSet == null ? null : set.documentSet.idProperty, 
 				AssetManagement_Settings.Environment_PropertyName_DocumentSet_idProperty);
             ValidateRequired(set == null || set.documentSet == null ? null : set.documentSet.descriptionProperty,
 				AssetManagement_Settings.Environment_PropertyName_DocumentSet_descriptionProperty);
-            ValidateRequired(set == null || set.documentSet == null ? null : set.documentSet.globalSearchScope as bool?,
+            ValidateRequired(set == null || set.documentSet == null ? null : set.documentSet.globalSearchScope,
 				AssetManagement_Settings.Environment_PropertyName_DocumentSet_globalSearchScope);
 
             ValidateRequired(set == null || set.referenceSet == null ? null : set.referenceSet.referenceType,
 				AssetManagement_Settings.Environment_PropertyName_ReferenceSet_referenceType);
-            ValidateRequired(set == null || set.referenceSet == null ? null : set.referenceSet.refenceIsIncomingForDocument as bool?,
+            ValidateRequired(set == null || set.referenceSet == null ? null : set.referenceSet.refenceIsIncomingForDocument,
 				AssetManagement_Settings.Environment_PropertyName_ReferenceSet_incomingRefenceForDocument);
 
             ValidateRequired(set == null || set.otherSet == null ? null : set.otherSet.statusMaintenanceProperty,
@@ -125,7 +123,7 @@ namespace FenveTor.AssetManagement.Settings.Environment.Implementation
 		private void ValidateRequired(MeridianObjectId value, string propertyName)
 		{
 			// Both null and an empty id count as not populated.
-			if (value == (MeridianObjectId)null || value == (MeridianObjectId)string.Empty)
+			if (value == null || value == (MeridianObjectId)string.Empty)
 			{
 				errorMessages.Add(string.Format(AssetManagement_Settings.Environment_EnvironmentSetValidator_ErrMsg_requiredValueIsNotPopulated, propertyName));
 				validated = false;
