@@ -253,6 +253,14 @@ namespace FenveTor.Tests
       Assert.False(Modal.Get<Button>(form, "createLinkButton").Enabled);
       Assert.False(Modal.Get<Button>(form, "removeLinkButton").Enabled);
       Assert.False(Modal.Get<Button>(form, "newObjectButton").Enabled);
+
+      // Double-clicking the found row must not try to link it either.
+      var linked = Linked(repository);
+      var row = ((DataRowView)found.SelectedRows[0].DataBoundItem).Row;
+      typeof(DataGridView).GetMethod("OnCellMouseDoubleClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+        .Invoke(found, new object[] { new DataGridViewCellMouseEventArgs(0, found.SelectedRows[0].Index, 2, 2, new MouseEventArgs(MouseButtons.Left, 2, 2, 2, 0)) });
+      Assert.Equal("", row.RowError);
+      Assert.Equal(linked, Linked(repository));
       form.Close();
     }
   }

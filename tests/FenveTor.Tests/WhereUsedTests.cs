@@ -270,6 +270,15 @@ namespace FenveTor.Tests
         Modal.Get<DataGridView>(form, "foundDataGridView").Rows[0].Selected = true;
         Assert.EndsWith("(You have no privilege to edit the links of this object.)", form.Text);
         Assert.False(Modal.Get<Button>(form, "createLinkButton").Enabled);
+
+        // Double-clicking the found row must not try to link it either.
+        var found = Modal.Get<DataGridView>(form, "foundDataGridView");
+        var row = ((DataRowView)found.Rows[0].DataBoundItem).Row;
+        var references = repository.Vault.References.Count;
+        typeof(DataGridView).GetMethod("OnCellMouseDoubleClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+          .Invoke(found, new object[] { new DataGridViewCellMouseEventArgs(0, 0, 2, 2, new MouseEventArgs(MouseButtons.Left, 2, 2, 2, 0)) });
+        Assert.Equal("", row.RowError);
+        Assert.Equal(references, repository.Vault.References.Count);
       }
     }
   }
