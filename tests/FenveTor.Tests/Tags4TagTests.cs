@@ -98,5 +98,39 @@ namespace FenveTor.Tests
         Assert.Contains(repository.Vault.References, r => r.Source == "T4" && r.Destination == "T1");
       }
     }
+
+    [Fact]
+    public void DoesNotOfferToRemoveALinkTheUserMayNoLongerEdit()
+    {
+      var repository = Vault();
+      using (var window = new Form())
+      {
+        var host = WhereUsedVault.Host(repository, "T1", window);
+        BCExtensionPageControl page = null;
+        Modal.Run(() => page = Page(host));
+        Assert.True(WhereUsedVault.Show(page, host, window));
+
+        var removable = true;
+        var messages = Modal.Run(() => Modal.Get<Button>(page, "manageLinksButton").PerformClick(), dialog =>
+        {
+          Modal.Get<TextBox>(dialog, "objectNumberTextBox").Text = "F-*";
+          Modal.Get<Button>(dialog, "findButton").PerformClick();
+          Modal.Get<DataGridView>(dialog, "foundDataGridView").Rows[0].Selected = true;
+          // The right to edit tag links is withdrawn while the dialog is open; the link then fails and the linked tags reload.
+          repository.Vault.Users[0].Privileges.Remove("EditTags");
+          Modal.Get<Button>(dialog, "createIncomingLinksButton").PerformClick();
+          var referenced = Modal.Get<DataGridView>(dialog, "referencedDataGridView");
+          referenced.ClearSelection();
+          referenced.Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells["_DISPLAYNAME"].Value == "Valve.tag").Selected = true;
+          removable = Modal.Get<Button>(dialog, "removeLinkButton").Enabled;
+          Modal.Get<Button>(dialog, "removeLinkButton").PerformClick();
+          dialog.Close();
+        });
+
+        Assert.Empty(messages);
+        Assert.False(removable);
+        Assert.Contains(repository.Vault.References, r => r.Source == "T1" && r.Destination == "T2");
+      }
+    }
   }
 }
