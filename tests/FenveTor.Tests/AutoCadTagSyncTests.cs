@@ -344,11 +344,12 @@ namespace FenveTor.Tests
         v.Documents.Single(d => d.Id == "T1").SetProperty("Tags.TagType", "Pump");
         v.Documents.Single(d => d.Id == "T2").SetProperty("Tags.TagType", "Valve");
       });
-      TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A2 | EQUIPMENT | Tank | 5 | 5 | TAG=TK-3");
+      TagSyncVault.Drawing(repository, "D1", "1A0 | EQUIPMENT | Pump | 10 | 20 | TAG=P-101", "1A2 | EQUIPMENT | Tank | 5 | 5 | TAG=TK-3",
+        "1A3 | EQUIPMENT | Motor | 12 | 20 | TAG=P-101");
       var host = new ExtensionHost(repository) { CurrentObject = repository.GetDocument("D1") };
       var page = new TagsForm { ExtensionHost = host, Dock = DockStyle.Fill };
       List<string> before = null, after = null;
-      string status = null;
+      string status = null, mismatch = null;
       object[] pageTags = null;
 
       using (var window = new Form())
@@ -357,6 +358,7 @@ namespace FenveTor.Tests
         before = Rows(form);
         var grid = Dialogs.Find<DataGridView>(form, "tagsDataGridView");
         status = (string)grid.Rows[0].Cells["Status"].Value;
+        mismatch = (string)grid.Rows[1].Cells["Status"].Value;
         grid.ClearSelection();
         grid.Rows.Cast<DataGridViewRow>().Single(r => (string)r.Cells["Id"].Value == "V-7").Selected = true;
         Dialogs.Find<Button>(form, "unlinkButton").PerformClick();
@@ -373,10 +375,12 @@ namespace FenveTor.Tests
         pageTags = Dialogs.Find<DataGridView>(page, "tagsDataGridView").Rows.Cast<DataGridViewRow>().Select(r => r.Cells["TagId"].Value).ToArray();
       }
 
-      // P-101 linked and in the drawing, V-7 linked but not in it, TK-3 only in it; V-7 unlinked.
-      Assert.Equal(new[] { "P-101|True|True", "V-7|True|", "TK-3||True" }, before);
-      Assert.Equal(new[] { "P-101|True|True", "TK-3||True" }, after);
+      // P-101 linked and in the drawing (also as a Motor, a type the vault has not), V-7 linked but not in it,
+      // TK-3 only in it; V-7 unlinked.
+      Assert.Equal(new[] { "P-101|True|True", "P-101||True", "V-7|True|", "TK-3||True" }, before);
+      Assert.Equal(new[] { "P-101|True|True", "P-101||True", "TK-3||True" }, after);
       Assert.Equal("Linked and synchronized properly.", status);
+      Assert.StartsWith("Found in dwg. Linked to another object with the Description", mismatch);
       Assert.Equal(new object[] { "P-101" }, pageTags);
     }
   }
