@@ -294,8 +294,14 @@ namespace FenveTor.Tests
       var settings = ModelsVault.Settings();
       settings.tagSet.templateView = (MeridianNavigationViewDisplayId)"Tag view";
       var repository = Vault(settings);
+      // A 64-bit property in the view, with a value beyond the 32-bit range.
+      repository.Vault.PropertySets.Single(s => s.Name == "Tags").PropertyDefs.Add(new VaultPropertyDef { Name = "Size", Type = "bmPropValLongLong" });
+      repository.Vault.NavigationViews.Single().Properties.Add("Tags.Size");
+      repository.Vault.Documents.Single(d => d.Id == "T1").SetProperty("Tags.Size", "5000000000");
 
-      Assert.Equal(new[] { "AMID", "Name", "TagId", "TagType" }, new TagsPresenter(repository).TagsOf("D1").Columns.Cast<DataColumn>().Select(c => c.ColumnName).Take(4));
+      var table = new TagsPresenter(repository).TagsOf("D1");
+      Assert.Equal(new[] { "AMID", "Name", "TagId", "TagType", "Size" }, table.Columns.Cast<DataColumn>().Select(c => c.ColumnName).Take(5));
+      Assert.Equal(5000000000L, table.Rows[0]["Size"]);
 
       repository.Vault.NavigationViews.Clear();
       var error = Assert.Throws<AssetManagementException>(() => new TagsPresenter(repository).TagsOf("D1"));
