@@ -57,7 +57,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
             // Repeated Dispose calls are ignored, so the release loop runs at most once.
             if (!Disposed)
             {
-                // Only COM objects are released; a managed implementation such as XXXAcadAssets is
+                // Only COM objects are released; a managed implementation such as FakeAcadAssets is
                 // left alone because ReleaseComObject throws on non-COM objects.
                 if (disposing && this.theObject.GetType().IsCOMObject)
                 {
@@ -107,9 +107,9 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
         /// Fake collection of four fixed tags for testing; enumeration is not implemented, so
         /// callers must use Count and the indexer.
         /// </summary>
-        public class XXXAssetsCollection : IIcAssetsCollection, IEnumerable
+        public class FakeAssetsCollection : IIcAssetsCollection, IEnumerable
         {
-            private struct XXXAsset : IIcTagObject
+            private struct FakeAsset : IIcTagObject
             {
                 public string tagValue;
                 public string tagType;
@@ -184,14 +184,14 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
                 }
             }
 
-            private List<XXXAsset> objects = new List<XXXAsset>();
+            private List<FakeAsset> objects = new List<FakeAsset>();
 
-            public XXXAssetsCollection()
+            public FakeAssetsCollection()
             {
-                objects.Add(new XXXAsset { tagValue = "TestTag0001", tagType = "Equipment.Z", x = "A", y = "1" });
-                objects.Add(new XXXAsset { tagValue = "TestTag0002", tagType = "Equipment.P", x = "B", y = "2" });
-                objects.Add(new XXXAsset { tagValue = "TestTag0003", tagType = "Valve", x = "C", y = "3" });
-                objects.Add(new XXXAsset { tagValue = "TestTag0004", tagType = "Line", x = "D", y = "4" });
+                objects.Add(new FakeAsset { tagValue = "TestTag0001", tagType = "Equipment.Z", x = "A", y = "1" });
+                objects.Add(new FakeAsset { tagValue = "TestTag0002", tagType = "Equipment.P", x = "B", y = "2" });
+                objects.Add(new FakeAsset { tagValue = "TestTag0003", tagType = "Valve", x = "C", y = "3" });
+                objects.Add(new FakeAsset { tagValue = "TestTag0004", tagType = "Line", x = "D", y = "4" });
             }
 
             IEnumerator IEnumerable.GetEnumerator()
@@ -240,7 +240,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
             }
         }
 
-        public class XXXAcadAssets : IIcAcadAssets
+        public class FakeAcadAssets : IIcAcadAssets
         {
             /// <summary>
             /// The fake drawing is always read-only.
@@ -249,7 +249,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 
             IIcAssetsCollection IIcAcadAssets.get_AssetsCollection(ref ictResultCode ResCode)
             {
-                return new XXXAssetsCollection();
+                return new FakeAssetsCollection();
             }
 
             ictResultCode IIcAcadAssets.UpdateHotspots()
