@@ -254,8 +254,8 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
 
             ictResultCode IIcAcadAssets.UpdateHotspots()
             {
-                // Zero is returned as the result code for a hotspot update that does nothing.
-                return (ictResultCode)0;
+                // Success is returned for a hotspot update that does nothing.
+                return ictResultCode.ictSuccess;
             }
         }
     }
