@@ -235,7 +235,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
                     // Indexing is zero-based to match LowBound, so valid indexes are 0 to 3; the
                     // struct is boxed on each read, so changes to the returned tag do not reach
                     // the list.
-                    return (IIcTagObject)objects[index];
+                    return objects[index];
                 }
             }
         }

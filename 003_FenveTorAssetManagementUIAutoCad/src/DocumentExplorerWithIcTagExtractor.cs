@@ -15,7 +15,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
   public class DocumentExplorerWithIcTagExtractor : DocumentExplorer
   {
     public DocumentExplorerWithIcTagExtractor(string filePath)
-      : base(InstantiateTheObject(filePath), (string)null)
+      : base(InstantiateTheObject(filePath), null)
     {
       // Nothing to do.
     }
