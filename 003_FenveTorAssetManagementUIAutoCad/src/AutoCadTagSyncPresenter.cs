@@ -640,7 +640,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
           {
             // Unlinks one object at a time so each result can be attributed to this row.
             var results = this.core.DocumentLinkManager.Unlink(new List<string> { row.ObjectId }, this.referencesIsIncoming, false);
-            long unlinkedCount = 0;
+            long failureCount = 0;
 
             if (results != null)
             {
@@ -651,14 +651,14 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
                 {
                   row.StatusNumber = (byte)TagSyncTagStatus.Error;
                   exceptions.Add(new AssetManagementException(r.Message));
-                  unlinkedCount++;
+                  failureCount++;
                 }
               }
             }
 
             // Referenced is cleared only when no failure was reported. Ok then becomes NotLinked
             // and MismatchReferenced becomes MismatchFound.
-            if (unlinkedCount == 0)
+            if (failureCount == 0)
             {
               row.Referenced = false;
 
@@ -752,7 +752,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
             var exceptionsEnumerator = exceptions.GetEnumerator();
             var rowsEnumerator = rows.GetEnumerator();
             var result = new List<AssetManagementException>(rows.Count());
-            var documentsByTagId = new Dictionary<string, GridDataSet.TagRow>();
+            var rowsByDocumentId = new Dictionary<string, GridDataSet.TagRow>();
             var tagIdsOfCreatedDocuments = new HashSet<string>();
 
             try
@@ -775,7 +775,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
                   // The created document's name becomes the search key for the re-query. Its ID
                   // maps the re-queried data back to the grid row.
                   tagIdsOfCreatedDocuments.Add(documentsEnumerator.Current.Name);
-                  documentsByTagId[documentsEnumerator.Current.ID] = rowsEnumerator.Current;
+                  rowsByDocumentId[documentsEnumerator.Current.ID] = rowsEnumerator.Current;
                 }
 
                 if (moveNextExceptions && exceptionsEnumerator.Current != null)
@@ -803,8 +803,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
                   {
                     var documentId = objectData[(int)AutoProperties.ObjectId].ToString();
                     var tagId = objectData[this.AutoPropertiesCount].ToString();
-                    // Keyed by document ID, despite the variable name.
-                    var tableRow = documentsByTagId[documentId];
+                    var tableRow = rowsByDocumentId[documentId];
 
                     this.PopulateSingleTagTableRow(
                       tableRow,
