@@ -1695,9 +1695,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
       tableRow.Referenced = objectIsReferenced;
 
       // The vault type column follows the tag id column, at AutoPropertiesCount + 1 (5).
-      var typeInVault = vaultObjectData[this.AutoPropertiesCount + 1].ToString();
-
-      tableRow.TypeInVault = typeInVault;
+      tableRow.TypeInVault = vaultObjectData[this.AutoPropertiesCount + 1].ToString();
 
       if (status != TagSyncTagStatus.NotDefined)
       {
@@ -1732,9 +1730,7 @@ namespace FenveTor.AssetManagement.UI.AutoCadTagSync
       this.tableRowsByDrawingObject[drawingObject] = tableRow;
       this.drawingObjectsByTableRow[tableRow] = drawingObject;
 
-      var typeInFile = drawingObject.TagType;
-
-      tableRow.TypeInFile = typeInFile;
+      tableRow.TypeInFile = drawingObject.TagType;
 
       if (status != TagSyncTagStatus.NotDefined)
       {
