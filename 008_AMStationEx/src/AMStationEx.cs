@@ -126,13 +126,13 @@ internal partial class AssetDialogModule
 			try
 			{
 				s->m_pTagStorage = pcTagStorage;
-				cj(s, pwcFileName, pcTagStorage);
+				ShowTagSyncForm(s, pwcFileName, pcTagStorage);
 			}
 			catch (Exception ex)
 			{
 				// Managed exceptions are not allowed to escape back into native callers; they are
-				// handed to cg with the main window handle.
-				cg(s, s->m_hMain, ex);
+				// handed to ReportException with the main window handle.
+				ReportException(s, s->m_hMain, ex);
 			}
 			return;
 		}
@@ -147,7 +147,7 @@ internal partial class AssetDialogModule
 		}
 		catch (Exception ex)
 		{
-			cg(s, s->m_hMain, ex);
+			ReportException(s, s->m_hMain, ex);
 		}
 	}
 
@@ -156,11 +156,11 @@ internal partial class AssetDialogModule
 		RegisterResolver(s);
 		try
 		{
-			ch(s);
+			ReleaseTagSyncForm(s);
 		}
 		catch (Exception ex)
 		{
-			cg(s, s->m_hMain, ex);
+			ReportException(s, s->m_hMain, ex);
 		}
 	}
 
@@ -197,8 +197,8 @@ internal partial class AssetDialogModule
 			// built from the method would not match the subscribed one.
 			AppDomain.CurrentDomain.AssemblyResolve -= resolveEventHandler;
 			CManagStrBase* ptr2 = &s->m_csEMan;
-			bv(ptr2, &s->m_hResHandl);
-			bv(ptr2, &s->m_hResHandlRef);
+			FreeHandleSlot(ptr2, &s->m_hResHandl);
+			FreeHandleSlot(ptr2, &s->m_hResHandlRef);
 		}
 	}
 
@@ -216,7 +216,7 @@ internal partial class AssetDialogModule
 			autoCadTagSyncForm?.Close();
 			// The handle slot is released after Close so a second close call finds zero and does
 			// nothing.
-			bv(&s->m_csEMan, (void**)ptr);
+			FreeHandleSlot(&s->m_csEMan, (void**)ptr);
 		}
 	}
 }

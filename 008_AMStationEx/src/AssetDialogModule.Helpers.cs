@@ -15,7 +15,7 @@ internal partial class AssetDialogModule
 
 	// Shows the tag sync form for the drawing and its tags: the form's GCHandle is kept in the dialog's
 	// state, and its closing is reported back through OnDialogClosed.
-	internal unsafe static void cj(CAssetDialogImpl* s, char* pwcFileName, CTagStorageBase* pcTagStorage)
+	internal unsafe static void ShowTagSyncForm(CAssetDialogImpl* s, char* pwcFileName, CTagStorageBase* pcTagStorage)
 	{
 		CloseTagSyncForm(s);
 		CAssetsRoot assetsRoot = new CAssetsRoot(s, pcTagStorage);
@@ -27,7 +27,7 @@ internal partial class AssetDialogModule
 	}
 
 	// Reports an exception to the user in a message box over the main window.
-	internal unsafe static void cg(CAssetDialogImpl* s, HWND__* hMain, Exception ex)
+	internal unsafe static void ReportException(CAssetDialogImpl* s, HWND__* hMain, Exception ex)
 	{
 		fixed (char* text = ExceptionMessageBuilder.GetMessageWithInner(ex), caption = "AMStationEx")
 		{
@@ -36,13 +36,13 @@ internal partial class AssetDialogModule
 	}
 
 	// The form has closed: its handle is released.
-	internal unsafe static void ch(CAssetDialogImpl* s)
+	internal unsafe static void ReleaseTagSyncForm(CAssetDialogImpl* s)
 	{
-		bv(&s->m_csEMan, &s->m_hForm);
+		FreeHandleSlot(&s->m_csEMan, &s->m_hForm);
 	}
 
 	// Frees the GCHandle kept in the slot, if any, and clears the slot.
-	internal unsafe static void bv(CManagStrBase* p0, void** slot)
+	internal unsafe static void FreeHandleSlot(CManagStrBase* p0, void** slot)
 	{
 		if (*slot != null)
 		{

@@ -114,7 +114,7 @@ namespace CadProgram
       }
       catch (FenveTor.AssetManagement.Common.AssetManagementException ex)
       {
-        // As the plug-in reports an error (AssetDialogModule.cg): the message and its inner ones.
+        // As the plug-in reports an error (AssetDialogModule.ReportException): the message and its inner ones.
         MessageBox.Show(FenveTor.AssetManagement.Common.ExceptionMessageBuilder.GetMessageWithInner(ex), "CAD", MessageBoxButtons.OK, MessageBoxIcon.Error);
       }
     }
