@@ -318,7 +318,7 @@ public partial class CTagObject : IIcTagObject
 				{
 					throw new Exception("The drawing is read only.");
 				}
-				if (m_psTagPropName == (string)null)
+				if (m_psTagPropName == null)
 				{
 					throw new Exception("The tag value is read only.");
 				}
@@ -402,7 +402,7 @@ public partial class CTagObject : IIcTagObject
 	{
 		bool result = false;
 		// The predefined names are compared ordinally ignoring case; a null name never matches.
-		if (psName != (string)null && string.Compare(psName, "_PREDEF_NAME_FOR_LAYER_", StringComparison.OrdinalIgnoreCase) == 0)
+		if (psName != null && string.Compare(psName, "_PREDEF_NAME_FOR_LAYER_", StringComparison.OrdinalIgnoreCase) == 0)
 		{
 			result = true;
 		}
@@ -413,7 +413,7 @@ public partial class CTagObject : IIcTagObject
 	private bool IsDispNameProperty(string psName)
 	{
 		bool result = false;
-		if (psName != (string)null && string.Compare(psName, "_PREDEF_NAME_FOR_TYPE_DISP_NAME_", StringComparison.OrdinalIgnoreCase) == 0)
+		if (psName != null && string.Compare(psName, "_PREDEF_NAME_FOR_TYPE_DISP_NAME_", StringComparison.OrdinalIgnoreCase) == 0)
 		{
 			result = true;
 		}
