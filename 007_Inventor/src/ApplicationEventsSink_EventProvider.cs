@@ -42,7 +42,7 @@ namespace Inventor {
             // on the next line, so it has to be alive when the first handler is added.
             System.Guid IID_ApplicationEventsSink = new System.Guid(new System.Byte[] { ((System.Byte)(237)), ((System.Byte)(71)), ((System.Byte)(76)), ((System.Byte)(205)), ((System.Byte)(3)), ((System.Byte)(196)), ((System.Byte)(66)), ((System.Byte)(79)), ((System.Byte)(179)), ((System.Byte)(191)), ((System.Byte)(10)), ((System.Byte)(144)), ((System.Byte)(243)), ((System.Byte)(232)), ((System.Byte)(157)), ((System.Byte)(129)) });
             ((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(this.m_wkConnectionPointContainer.Target)).FindConnectionPoint(ref IID_ApplicationEventsSink, out oConnectionPoint);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(oConnectionPoint));
+            this.m_ConnectionPoint = oConnectionPoint;
             // A new list is made each time the provider reconnects, and the last remove sets it
             // back to null.
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();

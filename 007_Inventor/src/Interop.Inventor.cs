@@ -92,7 +92,7 @@ namespace Inventor
         [global::System.Runtime.CompilerServices.MethodImplAttribute(global::System.Runtime.CompilerServices.MethodImplOptions.PreserveSig | global::System.Runtime.CompilerServices.MethodImplOptions.InternalCall)]
         void GetReferenceKey(
                     [global::System.Runtime.InteropServices.InAttribute()] [global::System.Runtime.InteropServices.OutAttribute()] [global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.SafeArray, SafeArraySubType=global::System.Runtime.InteropServices.VarEnum.VT_UI1)] ref byte[] ReferenceKey, 
-                    [global::System.Runtime.InteropServices.InAttribute()] int KeyContext = ((int)(0)));
+                    [global::System.Runtime.InteropServices.InAttribute()] int KeyContext = 0);
         
         // Summary:
         //     Deletes this model dimension.

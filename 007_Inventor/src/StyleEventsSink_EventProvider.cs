@@ -24,14 +24,14 @@ namespace Inventor
                 // Advise fills in the cookie; it is stored on the helper because Unadvise needs
                 // exactly this value to detach that one helper later.
                 int cookie = 0;
-                this.m_ConnectionPoint.Advise((object)sh, out cookie);
+                this.m_ConnectionPoint.Advise(sh, out cookie);
                 sh.m_dwCookie = cookie;
                 // The delegate is set after Advise, so a callback arriving in between finds a null
                 // delegate and does nothing.
                 sh.m_OnDeleteDelegate = value;
                 // One helper per added handler: adding the same handler twice gives two helpers
                 // and two advises, each needing its own remove.
-                m_aEventSinkHelpers.Add((object)sh);
+                m_aEventSinkHelpers.Add(sh);
             }
         }
 
@@ -68,7 +68,7 @@ namespace Inventor
                             // with Init.
                             if (size == 1)
                             {
-                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
@@ -95,10 +95,10 @@ namespace Inventor
                 // SinkHelper object that wraps the delegate
                 StyleEventsSink_SinkHelper sh = new StyleEventsSink_SinkHelper();
                 int cookie = 0;
-                this.m_ConnectionPoint.Advise((object)sh, out cookie);
+                this.m_ConnectionPoint.Advise(sh, out cookie);
                 sh.m_dwCookie = cookie;
                 sh.m_OnNewStyleDelegate = value;
-                m_aEventSinkHelpers.Add((object)sh);
+                m_aEventSinkHelpers.Add(sh);
             }
         }
 
@@ -123,7 +123,7 @@ namespace Inventor
                             m_ConnectionPoint.Unadvise(sh.m_dwCookie);
                             if (size == 1)
                             {
-                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
@@ -150,10 +150,10 @@ namespace Inventor
                 // SinkHelper object that wraps the delegate
                 StyleEventsSink_SinkHelper sh = new StyleEventsSink_SinkHelper();
                 int cookie = 0;
-                this.m_ConnectionPoint.Advise((object)sh, out cookie);
+                this.m_ConnectionPoint.Advise(sh, out cookie);
                 sh.m_dwCookie = cookie;
                 sh.m_OnActivateStyleDelegate = value;
-                m_aEventSinkHelpers.Add((object)sh);
+                m_aEventSinkHelpers.Add(sh);
             }
         }
 
@@ -178,7 +178,7 @@ namespace Inventor
                             m_ConnectionPoint.Unadvise(sh.m_dwCookie);
                             if (size == 1)
                             {
-                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
@@ -205,10 +205,10 @@ namespace Inventor
                 // SinkHelper object that wraps the delegate
                 StyleEventsSink_SinkHelper sh = new StyleEventsSink_SinkHelper();
                 int cookie = 0;
-                this.m_ConnectionPoint.Advise((object)sh, out cookie);
+                this.m_ConnectionPoint.Advise(sh, out cookie);
                 sh.m_dwCookie = cookie;
                 sh.m_OnStyleChangeDelegate = value;
-                m_aEventSinkHelpers.Add((object)sh);
+                m_aEventSinkHelpers.Add(sh);
             }
         }
 
@@ -233,7 +233,7 @@ namespace Inventor
                             m_ConnectionPoint.Unadvise(sh.m_dwCookie);
                             if (size == 1)
                             {
-                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
@@ -260,10 +260,10 @@ namespace Inventor
                 // SinkHelper object that wraps the delegate
                 StyleEventsSink_SinkHelper sh = new StyleEventsSink_SinkHelper();
                 int cookie = 0;
-                this.m_ConnectionPoint.Advise((object)sh, out cookie);
+                this.m_ConnectionPoint.Advise(sh, out cookie);
                 sh.m_dwCookie = cookie;
                 sh.m_OnMigrateStyleLibraryDelegate = value;
-                m_aEventSinkHelpers.Add((object)sh);
+                m_aEventSinkHelpers.Add(sh);
             }
         }
 
@@ -288,7 +288,7 @@ namespace Inventor
                             m_ConnectionPoint.Unadvise(sh.m_dwCookie);
                             if (size == 1)
                             {
-                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                                if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
                                 m_ConnectionPoint = null;
                                 m_aEventSinkHelpers = null;
                             }
@@ -323,7 +323,7 @@ namespace Inventor
                     {
                         m_ConnectionPoint.Unadvise(sh.m_dwCookie);
                     }
-                    if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                    if (System.Runtime.InteropServices.Marshal.IsComObject(m_ConnectionPoint)) System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
                     m_ConnectionPoint = null;
                     m_aEventSinkHelpers = null;
                 }

@@ -23,7 +23,7 @@ namespace Inventor
 			// exception. When that happens, m_ConnectionPoint stays null and the add that called
 			// Init throws.
 			connectionPointContainer.FindConnectionPoint(ref connectionPointGuid, out cp);
-			m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint) cp;
+			m_ConnectionPoint = cp;
 
 			// The list starts empty each time Init runs. Each element is one advised helper
 			// carrying one delegate and its cookie.
@@ -43,7 +43,7 @@ namespace Inventor
 				// This uses the Enter overload with lockTaken, so the finally block releases the
 				// monitor only if it was actually acquired. An exception thrown inside Enter
 				// cannot lead to an Exit that was never matched.
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				// A null connection point means either that nothing was ever subscribed or that
 				// the last remove tore everything down. Both cases need a fresh Init.
@@ -69,7 +69,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -83,7 +83,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				// The list is null before the first add and after the final teardown. Removing in
 				// either state is a no-op.
@@ -129,7 +129,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -143,7 +143,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -163,7 +163,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -176,7 +176,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -209,7 +209,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -219,7 +219,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -239,7 +239,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -248,7 +248,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -281,7 +281,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -291,7 +291,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -311,7 +311,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -320,7 +320,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -353,7 +353,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -363,7 +363,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -383,7 +383,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -392,7 +392,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -425,7 +425,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -435,7 +435,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -455,7 +455,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -464,7 +464,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -497,7 +497,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -507,7 +507,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -527,7 +527,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -536,7 +536,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -569,7 +569,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -579,7 +579,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -599,7 +599,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -608,7 +608,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -641,7 +641,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -651,7 +651,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -671,7 +671,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -680,7 +680,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -713,7 +713,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -723,7 +723,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -743,7 +743,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -752,7 +752,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -785,7 +785,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -795,7 +795,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -815,7 +815,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -824,7 +824,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -857,7 +857,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -867,7 +867,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -887,7 +887,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -896,7 +896,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -929,7 +929,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -939,7 +939,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -959,7 +959,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -968,7 +968,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -1001,7 +1001,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -1011,7 +1011,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -1031,7 +1031,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -1040,7 +1040,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -1073,7 +1073,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -1083,7 +1083,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_ConnectionPoint == null )
 				{
@@ -1103,7 +1103,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -1112,7 +1112,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 
 				if ( m_aEventSinkHelpers != null )
 				{
@@ -1145,7 +1145,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
@@ -1167,7 +1167,7 @@ namespace Inventor
 			bool lockTaken = false;
 			try
 			{
-				System.Threading.Monitor.Enter((System.Object) this, ref lockTaken);
+				System.Threading.Monitor.Enter(this, ref lockTaken);
 				if ( m_ConnectionPoint != null )
 				{
 					foreach ( UserInputEventsSink_SinkHelper sinkHelper in m_aEventSinkHelpers )
@@ -1181,7 +1181,7 @@ namespace Inventor
 			}
 			finally
 			{
-				if (lockTaken) System.Threading.Monitor.Exit((System.Object) this);
+				if (lockTaken) System.Threading.Monitor.Exit(this);
 			}
 		}
 
