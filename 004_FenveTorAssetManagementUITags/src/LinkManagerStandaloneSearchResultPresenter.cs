@@ -23,7 +23,7 @@ namespace FenveTor.AssetManagement.UI.Tags
         /// Called on each refresh so the search always uses the current screen values; the
         /// exclusion set may be null, which excludes nothing.
         /// </summary>
-        public delegate void SearchParametersRetriever(out string tagId, out string description, out string tagType, out HashSet<string> documentNamesToBeExcluded);
+        public delegate void SearchParametersRetriever(out string tagId, out string description, out string tagType, out HashSet<string> documentIdsToBeExcluded);
 
         private static readonly log4net.ILog logger = log4net.LogManager.GetLogger(typeof(LinkManagerStandaloneSearchResultPresenter));
 

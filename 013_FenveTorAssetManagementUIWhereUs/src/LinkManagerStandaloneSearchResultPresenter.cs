@@ -27,7 +27,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             out string documentName,
             out string description,
             out string documentTypeDisplayName,
-            out HashSet<string> documentNamesToBeExcluded);
+            out HashSet<string> documentIdsToBeExcluded);
 
         public LinkManagerStandaloneSearchResultPresenter(
             string currentDocumentName,
