@@ -372,13 +372,13 @@ namespace FenveTor.AssetManagement.UI.Tags {
             repository.Commit();
             Reinitialize();
             try {
-                int occasion = 30;
+                int portionSize = 30;
                 if(incomingReferenceIds.Count > 0) {
                     int index = 0;
                     while(index < incomingReferenceIds.Count) {
                         // Unlinking runs in batches of at most 30 IDs. For 65 IDs the batches are
                         // 30, 30 and 5, because the count is capped at what remains after index.
-                        IList<string> portion = incomingReferenceIds.GetRange(index, index + occasion < incomingReferenceIds.Count ? occasion : incomingReferenceIds.Count - index);
+                        IList<string> portion = incomingReferenceIds.GetRange(index, index + portionSize < incomingReferenceIds.Count ? portionSize : incomingReferenceIds.Count - index);
 
                         IEnumerator<string> idEtor = portion.GetEnumerator();
                         // Unlink yields one result per ID, in the order of the portion, and null
@@ -401,14 +401,14 @@ namespace FenveTor.AssetManagement.UI.Tags {
                         // committed.
                         repository.Commit();
                         Reinitialize();
-                        index += occasion;
+                        index += portionSize;
                     }
                 }
 
                 if(outgoingReferenceIds.Count > 0) {
                     int index = 0;
                     while(index < outgoingReferenceIds.Count) {
-                        IList<string> portion = outgoingReferenceIds.GetRange(index, index + occasion < outgoingReferenceIds.Count ? occasion : outgoingReferenceIds.Count - index);
+                        IList<string> portion = outgoingReferenceIds.GetRange(index, index + portionSize < outgoingReferenceIds.Count ? portionSize : outgoingReferenceIds.Count - index);
 
                         IEnumerator<string> idEtor = portion.GetEnumerator();
                         IEnumerator<Exception> exEtor = documentLinkManager.Unlink(portion, false, true).GetEnumerator();
@@ -423,7 +423,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
                         }
                         repository.Commit();
                         Reinitialize();
-                        index += occasion;
+                        index += portionSize;
                     }
                 }
             }
