@@ -159,7 +159,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
 
             // Values are loaded only when an object-indication property is configured. If the
             // property definition is not found, the set is left empty.
-            if((this.settings.tagSet!=null)&&(!MeridianObjectId.IsNullOrEmpty((MeridianObjectId)this.settings.tagSet.objectIndicationProperty))) {
+            if((this.settings.tagSet!=null)&&(!MeridianObjectId.IsNullOrEmpty(this.settings.tagSet.objectIndicationProperty))) {
 
                 using(BCPropertyDef objectIndicationPropDef = Utilities.GetPropertyDefByName(this.settings.tagSet.objectIndicationProperty, this.repository.Environment)) {
                     if(objectIndicationPropDef != null) {

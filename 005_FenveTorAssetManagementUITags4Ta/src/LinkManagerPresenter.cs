@@ -135,7 +135,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
             if (this.settings.tagSet != null)
                 this.searchScopeIsGlobal = this.settings.tagSet.globalSearchScope ?? false;
 
-            if (this.settings.tagSet != null && !MeridianObjectId.IsNullOrEmpty((MeridianObjectId)this.settings.tagSet.objectIndicationProperty))
+            if (this.settings.tagSet != null && !MeridianObjectId.IsNullOrEmpty(this.settings.tagSet.objectIndicationProperty))
             {
                 using (BCPropertyDef propertyDef = Utilities.GetPropertyDefByName(this.settings.tagSet.objectIndicationProperty, this.repository.Environment))
                     if (propertyDef != null)
