@@ -173,7 +173,7 @@ namespace FenveTor.AssetManagement.UI.Tags4Tag
                     navigationViewPropertyCollection = repository.NewPropertyDefCollection();
                     foreach(BCPropertyDef prop in navigationViewPropertyDefs)
                     {
-                        navigationViewPropertyCollection.Add((BCPropertyDef)prop);
+                        navigationViewPropertyCollection.Add(prop);
                     }
                     navigationViewPropertyCollection.Add(repository.GetPropertyDef(settings.tagSet.ObjectCategoryProperty.value));
                 }
