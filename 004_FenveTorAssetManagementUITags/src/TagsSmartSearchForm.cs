@@ -97,8 +97,7 @@ namespace FenveTor.AssetManagement.UI.Tags {
             this.foundBindingSource.DataSource = this.formPresenter.SearchResultPresenter.Data;
 
             //对象类型以下拉框的形式选择
-            var ObjectTypes = this.formPresenter.GetObjectIndicationPropertyValues();
-            this.objectTypeComboBox.DataSource = ObjectTypes;
+            this.objectTypeComboBox.DataSource = this.formPresenter.GetObjectIndicationPropertyValues();
 
             // Needs formPresenter, so it must stay after the assignments above.
             this.TuneButtons();
