@@ -153,39 +153,39 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             if (Settings.Default.LinkManagerForm_Size.Height != 0 && Settings.Default.LinkManagerForm_Size.Width != 0)
             {
                 Point point = Settings.Default.LinkManagerForm_Location;
-                Size size1 = Settings.Default.LinkManagerForm_Size;
+                Size size = Settings.Default.LinkManagerForm_Size;
                 Rectangle workingArea = Screen.GetWorkingArea(this);
                 // The window is moved to the working area's edge on any axis where it sticks out,
                 // and only then shrunk if it is still too big. Example: with a working area 0–1920
                 // wide, X 1500 and width 800 becomes X 0 and width 800; width 2500 becomes X 0 and
                 // width 1920.
-                if (point.X < workingArea.Left || point.X + size1.Width > workingArea.Right)
+                if (point.X < workingArea.Left || point.X + size.Width > workingArea.Right)
                 {
                     point = new Point(workingArea.Left, point.Y);
                 }
-                if (point.Y < workingArea.Top || point.Y + size1.Height > workingArea.Bottom)
+                if (point.Y < workingArea.Top || point.Y + size.Height > workingArea.Bottom)
                 {
                     point = new Point(point.X, workingArea.Top);
                 }
-                if (point.X + size1.Width > workingArea.Right)
+                if (point.X + size.Width > workingArea.Right)
                 {
-                    size1 = new Size(workingArea.Right - point.X, size1.Height);
+                    size = new Size(workingArea.Right - point.X, size.Height);
                 }
-                if (point.Y + size1.Height > workingArea.Bottom)
+                if (point.Y + size.Height > workingArea.Bottom)
                 {
-                    size1 = new Size(size1.Width, workingArea.Bottom - point.Y);
+                    size = new Size(size.Width, workingArea.Bottom - point.Y);
                 }
                 Location = point;
-                Size = size1;
+                Size = size;
             }
             documentNameTextBox.Text = Settings.Default.SearchParameter_DocumentName;
             descriptionTextBox.Text = Settings.Default.SearchParameter_Description;
             // FindStringExact returns -1 when the saved type is null or no longer listed; the
             // current selection is then kept.
-            int num = documentTypeComboBox.FindStringExact(Settings.Default.SearchParameter_DocumentType);
-            if (num >= 0)
+            int documentTypeIndex = documentTypeComboBox.FindStringExact(Settings.Default.SearchParameter_DocumentType);
+            if (documentTypeIndex >= 0)
             {
-                documentTypeComboBox.SelectedIndex = num;
+                documentTypeComboBox.SelectedIndex = documentTypeIndex;
             }
             // Restoring widths raises ColumnWidthChanged. The lock stops these restored widths
             // from being copied to the other grid and saved over its own restored state.
@@ -239,11 +239,11 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             // Paging stops once the presenter reports that every result has been fetched.
             nextButton.Enabled = !formPresenter.SearchResultPresenter.AllFetched;
 
-            bool flag = formPresenter.UserIsPrivilegedToEditLinks;
+            bool linkEditIsAllowed = formPresenter.UserIsPrivilegedToEditLinks;
             // Unlinking needs the edit privilege and at least one selected row; the presenter then
             // decides for the rows actually selected. Grid rows not backed by a DataRowView are
             // skipped.
-            if (referencedDataGridView.SelectedRows.Count < 1 || !flag)
+            if (referencedDataGridView.SelectedRows.Count < 1 || !linkEditIsAllowed)
             {
                 removeLinkButton.Enabled = false;
             }
@@ -262,7 +262,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             }
 
             // Linking follows the same rules as unlinking, applied to the selected search results.
-            if (foundDataGridView.SelectedRows.Count < 1 || !flag)
+            if (foundDataGridView.SelectedRows.Count < 1 || !linkEditIsAllowed)
             {
                 createLinkButton.Enabled = false;
             }
