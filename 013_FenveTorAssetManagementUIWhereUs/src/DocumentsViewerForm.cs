@@ -104,8 +104,6 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
 
         /// <summary>
         /// These are window-menu command IDs and are kept far below the system command range.
-        /// WndProc matches 1000 and 1001 as literals, so changing these two constants does not
-        /// change which cases handle them.
         /// </summary>
         private const uint AboutViewerMenuID = 1000;
 
@@ -895,14 +893,12 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 switch (m.WParam.ToInt32())
                 {
                     // About Viewer menu
-                    case 1000:
-                        // 1000 equals AboutViewerMenuID.
+                    case (int)AboutViewerMenuID:
                         this.axAMViewX1.AboutBox();
                         break;
                     // Viewer options menu
-                    case 1001:
-                        // 1001 equals ViewerOptionsMenuID; the viewer gets this window's handle as
-                        // an int.
+                    case (int)ViewerOptionsMenuID:
+                        // The viewer gets this window's handle as an int.
                         this.axAMViewX1.ViewOpts(this.Handle.ToInt32());
                         break;
                     // show content menu
