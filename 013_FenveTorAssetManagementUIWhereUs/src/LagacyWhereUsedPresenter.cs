@@ -138,11 +138,11 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             {
                 try
                 {
-                    using (var tag = documentCollection[docIndex])
+                    using (var document = documentCollection[docIndex])
                     {
                         // The row index advances before Path is read. A failure reading Path
                         // leaves that row's path empty, and the exception is swallowed.
-                        table.Rows[positioner++][column] = tag.Path;
+                        table.Rows[positioner++][column] = document.Path;
                     }
                 }
                 catch { }
