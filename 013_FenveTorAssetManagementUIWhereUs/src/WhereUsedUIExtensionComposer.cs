@@ -129,11 +129,11 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             {
                 try
                 {
-                    var tagDocObj = metadata.EvaluateScriptExpression(Names.Scripts.UseMainTag);
+                    var useMainTag = metadata.EvaluateScriptExpression(Names.Scripts.UseMainTag);
                     // When the script returns true, the page is added to the cabinet class and to
                     // folder types. A non-bool result makes the cast throw, which surfaces as an
                     // AssetManagementException carrying only the message.
-                    if (tagDocObj != null && (bool)tagDocObj)
+                    if (useMainTag != null && (bool)useMainTag)
                     {
                         AddExtensionToClass(environment, extension, ObjectKind.FScabinet);
                         UIExtensionsHelper.AddToFolderTypes(extension, null, environment);
