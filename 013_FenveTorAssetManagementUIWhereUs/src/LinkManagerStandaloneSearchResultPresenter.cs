@@ -293,8 +293,8 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 }
                 // The description is split on AND surrounded by whitespace, ignoring case. For
                 // example "pump and valve" becomes two equality filters, "pump" and "valve".
-                string[] strings1 = Regex.Split(description, @"\sAND\s", RegexOptions.IgnoreCase);
-                foreach (var s1 in strings1)
+                string[] words = Regex.Split(description, @"\sAND\s", RegexOptions.IgnoreCase);
+                foreach (var word in words)
                 {
                     var propertyFilter = searchQuery.NewPropertyFilter();
                     
@@ -303,7 +303,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                         propertyFilter.Property = descriptionPropertyDef;
                     }
                     propertyFilter.Operator = OperatorKind.koEqual;
-                    propertyFilter.Value = s1;
+                    propertyFilter.Value = word;
                 }
 
 
