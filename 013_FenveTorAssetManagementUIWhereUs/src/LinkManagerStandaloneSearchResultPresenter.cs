@@ -105,8 +105,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             });
 
             // Each fetched row is passed to PostprocessRow, which can mark the row for removal.
-            NewRowPostProcessorDelegate rowPreprocessor = this.PostprocessRow;
-            this.NewRowPostProcessor = rowPreprocessor;
+            this.NewRowPostProcessor = this.PostprocessRow;
         }
 
         /// <summary>
