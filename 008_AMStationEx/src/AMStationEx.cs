@@ -94,21 +94,21 @@ internal partial class AssetDialogModule
 			// Allocates room for the characters plus one terminator in bytes: a path of 10 UTF-16
 			// chars ends 20 bytes past the start, so 20 >> 1 = 10, then 10 * 2 + 2 = 22 bytes. If
 			// malloc returns null, m_pwcPath stays null and RegisterResolver later does nothing.
-			char* ptr2 = (char*)malloc((uint)(int)(((nint)ptr - (nint)pwcPath >> 1) * 2 + 2));
-			s->m_pwcPath = ptr2;
-			if (ptr2 != null)
+			char* pathCopy = (char*)malloc((uint)(int)(((nint)ptr - (nint)pwcPath >> 1) * 2 + 2));
+			s->m_pwcPath = pathCopy;
+			if (pathCopy != null)
 			{
-				char* ptr3 = pwcPath;
-				char* ptr4 = ptr2;
+				char* source = pwcPath;
+				char* target = pathCopy;
 				short num;
 				// The terminator is copied as well, because the loop tests the value only after
 				// storing it.
 				do
 				{
-					num = *(short*)ptr3;
-					*(short*)ptr4 = num;
-					ptr3 = (char*)((nint)ptr3 + 2);
-					ptr4 = (char*)((nint)ptr4 + 2);
+					num = *(short*)source;
+					*(short*)target = num;
+					source = (char*)((nint)source + 2);
+					target = (char*)((nint)target + 2);
 				}
 				while (num != 0);
 			}
@@ -196,9 +196,9 @@ internal partial class AssetDialogModule
 			// The same delegate instance saved at registration must be removed; a new delegate
 			// built from the method would not match the subscribed one.
 			AppDomain.CurrentDomain.AssemblyResolve -= resolveEventHandler;
-			CManagStrBase* ptr2 = &s->m_csEMan;
-			FreeHandleSlot(ptr2, &s->m_hResHandl);
-			FreeHandleSlot(ptr2, &s->m_hResHandlRef);
+			CManagStrBase* stringHelper = &s->m_csEMan;
+			FreeHandleSlot(stringHelper, &s->m_hResHandl);
+			FreeHandleSlot(stringHelper, &s->m_hResHandlRef);
 		}
 	}
 
