@@ -5,7 +5,7 @@ Imports System.Xml.Serialization
 
 Namespace KronoProxy
 
-    ' The pieces of the service description that none of the Reference*.vb files holds: the request
+    ' The pieces of the service description that none of the other Reference*.vb files holds: the request
     ' base, the data types the replies carry, the element-choice enums and the completion delegates.
 
     ''' <summary>
