@@ -62,7 +62,6 @@ Imports FenveTor.InnoCielo.Meridian.Server
                     End If
                 End If
 
-                '#15
                 Dim targetCollab2 As String = ""
                 Dim _2dDate As Date = Nothing
                 Using tp As New BCServiceProvider(Repository)
@@ -355,7 +354,6 @@ Imports FenveTor.InnoCielo.Meridian.Server
 
 
                     'SECOND, insert into TRANSFERS table, to which workareas this goes
-                    '#17 -----------------------------------------------
                     Using tblTransfers As BCSTable = m.Vault.Table("Transfers")
 
                         Dim InsertRow As Boolean = True
@@ -392,7 +390,6 @@ Imports FenveTor.InnoCielo.Meridian.Server
 
                             ElseIf TransferOwnership Then
                                 'Data for delete is (DocumentID,TargetShare,Pending,TransferOwnership)
-                                '#18 -----------------------------------------------
                                 insCols = New String() {"MainDocumentID", "Pending", "TransferOwnership"}
                                 insVals = New Object() {DocID, -1, -1}
                                 'Look if a table has a row
@@ -401,7 +398,6 @@ Imports FenveTor.InnoCielo.Meridian.Server
                                 'CHeck to prevent surprises
                                 If exist_values.Length > 0 Then
                                     'Delete the row
-                                    '#19 -----------------------------------------------
                                     tblTransfers.DeleteValues(insCols, insVals)
                                     InsertRow = True
                                 End If
@@ -418,7 +414,6 @@ Imports FenveTor.InnoCielo.Meridian.Server
                                 iCols = New String() {"MainDocumentID", "WorkPackageID", "TargetShare", "BriefcasePath", "Pending", "OnSchedule", "TransferDate", "Success", "TransferOwnership", "Enlist", "DocName", "NotificationEMail", "NotificationMessage", "Options", "ActionDate"}
                                 iVals = New Object() {DocID, WorkPackgeID, TargetShare, ALLALIOBrefcaseName, Pending, OnSchedule, TransferDate, Success, TransferOwnership, Enlistment, FileName, EMailAddress, EMailText, Options, _tstamp}
                             End If
-                            '#20 -----------------------------------------------
                             tblTransfers.AddValues(iCols, iVals)
                         End If
 
@@ -496,7 +491,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
                     End If
 
                     '2014-06-20
-                    '#6, same transaction ---------------------------------------
+                    'same transaction ---------------------------------------
                     'The insert into Transfers removes the row
                     'and delete and insertintotransfer has to be called in same Trnasaction
                     'lastpropertyupdate has to be set here 
@@ -548,7 +543,6 @@ Imports FenveTor.InnoCielo.Meridian.Server
 
     End Function
 
-    '#16 
     Public Function AddTransfer( _
                     ByVal vault As BCSVault, _
                     ByVal DocumentID As String, _
@@ -732,7 +726,6 @@ Imports FenveTor.InnoCielo.Meridian.Server
                                         _key_indexes(i1) = i
                                     End If
                                 Next
-                                '#2
                             Next
 
                             'As long as values like to copy contain key columns
