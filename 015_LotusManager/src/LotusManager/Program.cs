@@ -162,24 +162,24 @@ namespace LotusManager
     private static void SetLogFiles()
     {
       String tempLog;
-      string amAutomationMessageLog = Path.GetDirectoryName(new Uri(System.Reflection.Assembly.GetEntryAssembly().GetName().CodeBase).LocalPath);
+      string logFolder = Path.GetDirectoryName(new Uri(System.Reflection.Assembly.GetEntryAssembly().GetName().CodeBase).LocalPath);
       // If the executable folder is read-only, logs go to
       // ApplicationData\<AppOutputDirectory>\Logs instead of <exe folder>\Logs.
-      if (!Util.IsWriteAllowed(amAutomationMessageLog))
+      if (!Util.IsWriteAllowed(logFolder))
       {
-        amAutomationMessageLog = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData);
-        amAutomationMessageLog = Path.Combine(amAutomationMessageLog, Util.AppOutputDirectory);
+        logFolder = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData);
+        logFolder = Path.Combine(logFolder, Util.AppOutputDirectory);
       }
-      amAutomationMessageLog = Path.Combine(amAutomationMessageLog, "Logs");
-      foreach (log4net.Appender.IAppender amAutomationMessageLogs in log4net.LogManager.GetRepository().GetAppenders())
+      logFolder = Path.Combine(logFolder, "Logs");
+      foreach (log4net.Appender.IAppender appender in log4net.LogManager.GetRepository().GetAppenders())
       {
-        if (amAutomationMessageLogs is log4net.Appender.FileAppender)
+        if (appender is log4net.Appender.FileAppender)
         {
-          log4net.Appender.FileAppender fa = (log4net.Appender.FileAppender)amAutomationMessageLogs;
+          log4net.Appender.FileAppender fa = (log4net.Appender.FileAppender)appender;
           // This keeps only the bare file name, so the File.Exists and File.Delete below resolve
           // it against the current working directory.
           tempLog = Path.GetFileName(fa.File);  //save current log file name
-          fa.File = Path.Combine(amAutomationMessageLog, Path.GetFileName(fa.File));
+          fa.File = Path.Combine(logFolder, Path.GetFileName(fa.File));
           // The appender reopens its file only when ActivateOptions is called, so setting File
           // alone would keep writing to the old path.
           fa.ActivateOptions();
