@@ -221,15 +221,13 @@ namespace LotusManagerUI
                     btnExport.Enabled = true;
                 }
             }
-            var caption = String.Format(Properties.Resources.Main_FormCaption, v);
-            this.Text = caption;
+            this.Text = String.Format(Properties.Resources.Main_FormCaption, v);
         }
 
         private void btnVault_Click(object sender, EventArgs e)
         {
             var userSettings = new UserSettings();
-            var ok = AmmFacade.BrowseContext(ref userSettings, (int)Handle);
-            if (ok)
+            if (AmmFacade.BrowseContext(ref userSettings, (int)Handle))
             {
                 try
                 {
