@@ -519,8 +519,7 @@ Public Class KronodocWebService
         tkt.username = userid
         tkt.ipaddress = ipaddress
         tkt.norequest = "1"
-        Dim resp As TAuthenticationTicket() = svc.IssueAuthenticationTicket(tkt).Response.AuthenticationTicket
-        Return resp
+        Return svc.IssueAuthenticationTicket(tkt).Response.AuthenticationTicket
     End Function
     Private Function pathToArray(ByVal path As String) As String()
         ' The path is split on backslashes only, and empty segments are dropped. For example,
