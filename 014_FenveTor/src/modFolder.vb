@@ -162,7 +162,7 @@ Module modFolder
         Do
             Dim t As String
             Dim id As String = dr.PathToID(path)
-            Dim folder As Server.BCFolder = CType(CType(dr.GetFSObject(id), Object), BCFolder)
+            Dim folder As Server.BCFolder = CType(dr.GetFSObject(id), BCFolder)
             If TypeOf folder Is BCProject Then
                 Dim prj = CType(folder, BCProject)
                 t = "*" + prj.ProjectDefinition.Name
