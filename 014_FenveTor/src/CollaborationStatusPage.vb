@@ -897,13 +897,13 @@ Public Class CollaborationStatusPage
 
             Dim sUserName As String
             Dim sPassword As String
-            Dim v0 As String
+            Dim sGlobalID As String
 
             sUserName = CStr(GetShareParameter(rmtShare, "UserName"))
             sPassword = PlainTextPassword(CStr(GetShareParameter(rmtShare, "UserPassword")))
             sVaultName = CStr(GetShareParameter(rmtShare, "VaultName"))
 
-            v0 = GetDocumentGlobalID()
+            sGlobalID = GetDocumentGlobalID()
 
             Dim sEMail As String
             Dim sName As String
@@ -919,8 +919,8 @@ Public Class CollaborationStatusPage
             Dim portaldoc As Boolean = tableALLALIOShares.IsPortalShare(ExtensionHost, rmtShare)
             If Not portaldoc Then
                 Dim svresid As Object = Nothing
-                If Not CallRemoteWpIDEx(rmtShare, v0, svresid) Then
-                    svresid = CallRemote(ExtensionHost, sRootUrl, sVaultName, sUserName, sPassword, "", 0, "ALLALIODocumentWpID", v0)
+                If Not CallRemoteWpIDEx(rmtShare, sGlobalID, svresid) Then
+                    svresid = CallRemote(ExtensionHost, sRootUrl, sVaultName, sUserName, sPassword, "", 0, "ALLALIODocumentWpID", sGlobalID)
                 End If
                 ' A non-empty work area ID is appended to the vault name for CallRemote. Example:
                 ' "Vault1&workarea=WP42".
@@ -966,8 +966,8 @@ Public Class CollaborationStatusPage
                 End If
                 Dim v1 As Object = Nothing
 
-                If Not CallRemoteOwnershipEx(AllalioRequestOwnershipFunction_S2S, rmtShare, collaborationList, v0, sWorkAreaID, sEMail, sMessageText, m_bNoRefs, v1) Then
-                    v1 = CallRemote(ExtensionHost, sRootUrl, sVaultName, sUserName, sPassword, v0, 1, AllalioRequestOwnershipFunction, _
+                If Not CallRemoteOwnershipEx(AllalioRequestOwnershipFunction_S2S, rmtShare, collaborationList, sGlobalID, sWorkAreaID, sEMail, sMessageText, m_bNoRefs, v1) Then
+                    v1 = CallRemote(ExtensionHost, sRootUrl, sVaultName, sUserName, sPassword, sGlobalID, 1, AllalioRequestOwnershipFunction, _
                             New Object() {collaborationList, sEMail, sMessageText, sWorkAreaID, m_bNoRefs})
                 End If
 
@@ -1641,15 +1641,15 @@ Public Class CollaborationStatusPage
         End If
 
 
-        Dim v1 As Object
+        Dim userName As Object
 
 
-        Dim v4 As Object
-        Dim v5 As String
+        Dim vaultName As Object
+        Dim password As String
 
-        v1 = GetShareParameter(rmtShare, "UserName")
-        v5 = PlainTextPassword(CStr(GetShareParameter(rmtShare, "UserPassword")))
-        v4 = GetShareParameter(rmtShare, "VaultName")
+        userName = GetShareParameter(rmtShare, "UserName")
+        password = PlainTextPassword(CStr(GetShareParameter(rmtShare, "UserPassword")))
+        vaultName = GetShareParameter(rmtShare, "VaultName")
 
         v6 = GetDocumentProperty("AMDocumentPropertySet._GlobalID")
         If v6 Is Nothing Or v6 = "" Then
@@ -1659,12 +1659,12 @@ Public Class CollaborationStatusPage
 
         Dim v7 As Object = Nothing
         If Not CallRemoteWpIDEx(rmtShare, globalID, v7) Then
-            v7 = CallRemote(ExtensionHost, sRootUrl, v4, v1, v5, "", 0, "ALLALIODocumentWpID", globalID)
+            v7 = CallRemote(ExtensionHost, sRootUrl, vaultName, userName, password, "", 0, "ALLALIODocumentWpID", globalID)
         End If
 
 
         If Not v7 Is Nothing AndAlso CStr(v7).Length > 0 Then
-            v4 = v4 & "&workarea=" & CStr(v7)
+            vaultName = vaultName & "&workarea=" & CStr(v7)
 
         End If
         Dim wpid As String = v7
@@ -1675,7 +1675,7 @@ Public Class CollaborationStatusPage
         If CallRemoteRequestToSendEx(AllalioRequestToSendNotifyFunction_S2S, rmtShare, sShare, wpid, v7) Then
 
         Else
-            v7 = CallRemote(ExtensionHost, sRootUrl, v4, v1, v5, globalID, 1, AllalioRequestToSendNotifyFunction, v6)
+            v7 = CallRemote(ExtensionHost, sRootUrl, vaultName, userName, password, globalID, 1, AllalioRequestToSendNotifyFunction, v6)
 
         End If
         Dim Caption As String = My.Resources.ALLALIOCollaborationStatusResources.CAPTION_Get_Latest_Revision
