@@ -494,9 +494,7 @@ Public Class AllalioEventsComposer
       kdcauthor = Me.ExtensionHost.ScriptObjects.Document.CreatedBy.Name
       ' A creator missing from the user database gives an empty e-mail.
       If userdb.Users.IndexOf(kdcauthor) <> -1 Then
-        Dim kdcauthoremail As String
-        kdcauthoremail = userdb.Users(kdcauthor).Email
-        Return kdcauthoremail
+        Return userdb.Users(kdcauthor).Email
       End If
     End Using
     Return String.Empty
