@@ -437,7 +437,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
                                     If Not IsInGroup Then 'without group name
 
                                         If String.IsNullOrEmpty(ncs) Then ncs = ""
-                                        'ALLALIO-243 Normalise to have only one GROUP name based on the SCHEDULED funtion 
+                                        'Normalise to have only one GROUP name based on the SCHEDULED funtion 
                                         If InStr(ncs, TargetShare & ";") = 0 Then
                                             If ncs = "" Then ncs = GetThisVaultShareName() & ";"
                                             ncs = ncs & TargetShare & ";"
@@ -453,10 +453,10 @@ Imports FenveTor.InnoCielo.Meridian.Server
                                         If bAdd2 = True Then
                                             If ncs = "" Then
                                                 ncs = GetThisVaultShareName() & ";"
-                                                ncs = NormalizeShare2(ncs, GetThisVaultShareName())    'ALLALIO-243
+                                                ncs = NormalizeShare2(ncs, GetThisVaultShareName())
                                             End If
                                             ncs = ncs & TargetShare & ";"
-                                            ncs = NormalizeShare2(ncs, TargetShare)    'ALLALIO-243
+                                            ncs = NormalizeShare2(ncs, TargetShare)
                                             properties("ALLALIOCollaboratingShares").Value = SortDelimitedString(ncs)
                                             doc2.SaveProperties(properties)
                                         End If
