@@ -23,7 +23,7 @@ namespace FenveTor.AssetManagement.UICommon
 		private int nextFetchStart;
 		private int documentsCount;
 
-        #region ----- BCSLV_3 : Fetch 시 문서수 변경 -----
+        #region ----- Fetch 시 문서수 변경 -----
         private const string m_szComponentSec = @"AssetManagement";
         private const string m_szKeyName = @"ItemsToFind";
         #endregion
@@ -47,12 +47,12 @@ namespace FenveTor.AssetManagement.UICommon
 
 		protected AbstarctFragmentingDocumentSetPresenter()
 		{
-            #region ----- BCSLV_3 : Fetch 시 문서수 변경 -----
+            #region ----- Fetch 시 문서수 변경 -----
             this.defaultFetchSize = GetDefaultPageSize();
             #endregion
 		}
 
-        #region ----- BCSLV_3 : Fetch 시 문서수 변경 -----
+        #region ----- Fetch 시 문서수 변경 -----
         /// <summary>
         /// Reads the batch size from the DWord "ItemsToFind" value under the active product's
         /// component key. Falls back to 250 when no product is active, the key or value is missing,
@@ -215,7 +215,7 @@ namespace FenveTor.AssetManagement.UICommon
 				// count comes from the new value, or zero for null.
 				documents = null;
 				DataTableHolder.Table.Rows.Clear();
-                DataTableHolder.Table.AcceptChanges(); //< workaround for BCI-9565
+                DataTableHolder.Table.AcceptChanges();
 				FetchingReset();
 				documents = value;
 				documentsCount = documents != null ? documents.Count : 0;
@@ -254,7 +254,7 @@ namespace FenveTor.AssetManagement.UICommon
 				    DataRow tableRow = DataTableHolder.AddNewTableRow(row);
 
 					// Without a post-processor every added row counts as kept.
-					if(NewRowPostProcessor == null)  //BCI-2459 - major bug when NewRowPostProcessor == null
+					if(NewRowPostProcessor == null)
 					{
 						countNotRemoved++;
 					}
@@ -279,7 +279,6 @@ namespace FenveTor.AssetManagement.UICommon
 			}
 		}
 
-        //BCI-2459 - major bug when Meridian Work-Isolation is "-" in Options
         private int FetchNext(int fetchCount)
 		{
 			if (((IFragmentingDocumentSetPresenter)this).AllFetched)

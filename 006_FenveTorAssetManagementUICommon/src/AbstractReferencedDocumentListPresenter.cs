@@ -221,7 +221,7 @@ namespace FenveTor.AssetManagement.UICommon
 					s += AssetManagement_UI_Common.AbstractReferencedDocumentListPresenter_ErrorMessage_WrongReferenceDirection;
 					tableRow.RowError = s;
 				}
-				if (NewRowPostProcessor != null)    //<<BCI-3245
+				if (NewRowPostProcessor != null)
 				{
 					bool removeFromView;
 					NewRowPostProcessor(row, tableRow, out removeFromView);

@@ -208,7 +208,7 @@ namespace FenveTor.AssetManagement.UICommon
                 // Exclusions come from the repository, so they apply only when at least one
                 // definition exists.
                 Server.BCRepository repository = propertyDefs[0].Repository;
-                #region ----- BCSLV_2 : WorkIsolation 에서 작업 확인시 UnderRevisionBy , ToDoPerson 으로 재설정 -----
+                #region ----- WorkIsolation 에서 작업 확인시 UnderRevisionBy , ToDoPerson 으로 재설정 -----
 
                 var aStr = repository.WorkIsolationMode ? Names.ToDoPerson.name : Names.UnderRevisionBy.name;
                 if (!this.excludedColumns.Contains(aStr))
