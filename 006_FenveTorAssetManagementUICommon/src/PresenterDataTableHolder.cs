@@ -399,7 +399,7 @@ namespace FenveTor.AssetManagement.UICommon
                         if (idx > delIndex)
                             propertyToColumnMap[i] = idx - 1;
                         else if (idx == delIndex)
-                            propertyToColumnMap[i] = -1;
+                            propertyToColumnMap[i] = DroppedColumnIndex;
                     }
 
                     break;
