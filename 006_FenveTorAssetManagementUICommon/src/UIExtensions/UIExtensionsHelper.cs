@@ -329,7 +329,7 @@ namespace FenveTor.AssetManagement.UICommon.UIExtensions
                 // first failure ends the loop and leaves the remaining classes registered.
                 try
                 {
-                    ((IAMTableViewCollection)((IAMClass)owningClass.UnderlyingObject).UIExtensions).Remove(ref extensionNameObj);
+                    ((IAMClass)owningClass.UnderlyingObject).UIExtensions.Remove(ref extensionNameObj);
                 }
                 finally
                 {
