@@ -371,9 +371,8 @@ namespace FenveTor.AssetManagement.UICommon
                 throw new ArgumentException(AssetManagement_UI_Common.PresenterDataTableHolder_ColumnsCollectionChangeEventHandler_ErrorMessage_UnexpectedArgumentType);
             }
             DataColumn dc = (DataColumn)e.Element;
-            CollectionChangeAction action = e.Action;
 
-            switch (action)
+            switch (e.Action)
             {
                 case CollectionChangeAction.Add:
                     // Map entries at or after the insertion index shift up by one.

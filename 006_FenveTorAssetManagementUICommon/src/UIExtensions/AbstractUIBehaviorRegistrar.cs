@@ -114,8 +114,7 @@ namespace FenveTor.AssetManagement.UICommon.UIExtensions
                                     // The stored entry is fetched again so that the menu-items
                                     // flag can be added to what was actually registered.
                                     newComRef = metaStore.GetUIExtensionWithName(ExtensionName);
-                                    COMREF_FLAGS flags = newComRef.Flags;
-                                    newComRef.Flags = flags | COMREF_FLAGS.BCOMREF_WITH_MENUITEMS;
+                                    newComRef.Flags = newComRef.Flags | COMREF_FLAGS.BCOMREF_WITH_MENUITEMS;
                                 }
                                 finally
                                 {

@@ -105,8 +105,7 @@ namespace FenveTor.AssetManagement.UICommon.UIExtensions
                                     // The entry is read back after registration so the menu-items
                                     // flag is set on the stored reference.
                                     newComRef = metaStore.GetUIExtensionWithName(ExtensionName);
-                                    COMREF_FLAGS flags = newComRef.Flags;
-                                    newComRef.Flags = flags | COMREF_FLAGS.BCOMREF_WITH_MENUITEMS;
+                                    newComRef.Flags = newComRef.Flags | COMREF_FLAGS.BCOMREF_WITH_MENUITEMS;
                                 }
                                 finally
                                 {
