@@ -50,11 +50,11 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 			// its items.
 			this.presenter.SetUpdating += new SetUpdatingEventHandler<ApplicationLinkSet>((this as IForm<ApplicationLinkSet>).UpdateSet);
 
-			(this.filtersGridView as System.Windows.Forms.DataGridView).AutoGenerateColumns = false;
-			(this.outputDevicesGridView as System.Windows.Forms.DataGridView).AutoGenerateColumns = false;
-			(this.outputDriversGridView as System.Windows.Forms.DataGridView).AutoGenerateColumns = false;
-			(this.rwoColumnsGridView as System.Windows.Forms.DataGridView).AutoGenerateColumns = false;
-			(this.accountMappingsGridView as System.Windows.Forms.DataGridView).AutoGenerateColumns = false;
+			this.filtersGridView.AutoGenerateColumns = false;
+			this.outputDevicesGridView.AutoGenerateColumns = false;
+			this.outputDriversGridView.AutoGenerateColumns = false;
+			this.rwoColumnsGridView.AutoGenerateColumns = false;
+			this.accountMappingsGridView.AutoGenerateColumns = false;
 		}
 
 		/// <summary>
@@ -122,7 +122,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 						// and scrolled.
 						DataGridView dataGridView = (control as DataGridView);
 
-						(control as DataGridView).BackgroundColor = (this.ReadOnly) ? SystemColors.Control : SystemColors.Window;
+						dataGridView.BackgroundColor = (this.ReadOnly) ? SystemColors.Control : SystemColors.Window;
 						dataGridView.GridColor = (this.ReadOnly) ? SystemColors.GrayText : SystemColors.ControlLight;
 						dataGridView.DefaultCellStyle.BackColor = (this.ReadOnly) ? SystemColors.Control : SystemColors.Window;
 						dataGridView.DefaultCellStyle.ForeColor = (this.ReadOnly) ? SystemColors.GrayText : SystemColors.ControlText;
@@ -546,7 +546,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 					}
 					else
 					{
-						(@set as FenveTor.AssetManagement.Settings.ApplicationLink.ApplicationLinkSet).Name = dialog.NewName;
+						@set.Name = dialog.NewName;
 						this.configurationNameComboBox.BeginUpdate();
 						try
 						{

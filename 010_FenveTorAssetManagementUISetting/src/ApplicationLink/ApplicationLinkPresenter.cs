@@ -185,7 +185,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 			// Releases the editor if Release was never called.
 			if (this.setEditor != null)
 			{
-				((IDisposable)this.setEditor).Dispose();
+				this.setEditor.Dispose();
 				this.setEditor = null;
 			}
 			this.host = null;
@@ -203,7 +203,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 			// repository.
 			if (this.setEditor != null)
 			{
-				((IDisposable)this.setEditor).Dispose();
+				this.setEditor.Dispose();
 				this.setEditor = null;
 			}
 
@@ -222,7 +222,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 
 			if (this.setEditor != null)
 			{
-				((IDisposable)this.setEditor).Dispose();
+				this.setEditor.Dispose();
 				this.setEditor = null;
 			}
 			this.host = null;
@@ -700,7 +700,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 
 			// Loading fills setLoadingMessages with any messages the editor reports.
 			this.setEditor.Load(out this.setLoadingMessages);
-			setList = ((ISetEditor<List<ApplicationLinkSet>>)this.setEditor).Set;
+			setList = this.setEditor.Set;
 			if (setList == null)
 			{
 				setList = new List<ApplicationLinkSet>();
@@ -754,7 +754,7 @@ namespace FenveTor.AssetManagement.UI.Settings.ApplicationLink
 			}
 
 			this.GetUpdates();
-			((ISetEditor<List<ApplicationLinkSet>>)this.setEditor).Set = setList;
+			this.setEditor.Set = setList;
 			return this.setEditor.Validate(out errorMessages);
 		}
 
