@@ -55,9 +55,7 @@ namespace FenveTor.AssetManagement.UI.Settings.Environment
 
         private string GetUpdatedValue(TextBox textBox)
         {
-            string result = null;
-            result = textBox.Text;
-            return result;
+            return textBox.Text;
         }
 
         #endregion
