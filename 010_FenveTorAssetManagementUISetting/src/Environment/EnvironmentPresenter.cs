@@ -609,25 +609,25 @@ namespace FenveTor.AssetManagement.UI.Settings.Environment
         {
             // Unlike RefreshCollections, this environment object is not disposed here.
             BCEnvironment environment = host.Repository.Environment;
-            BCComRef assignedExt2RefInfo = FenveTor.AssetManagement.UICommon.UIExtensions.UIExtensionsHelper.GetUIExtensionByName(typeof(WhereUsedUIExtension).Name, environment);
-            if (assignedExt2RefInfo != null)
+            BCComRef whereUsedExtensionRef = FenveTor.AssetManagement.UICommon.UIExtensions.UIExtensionsHelper.GetUIExtensionByName(typeof(WhereUsedUIExtension).Name, environment);
+            if (whereUsedExtensionRef != null)
             {
-                WhereUsedUIExtensionComposer.ResetRegistration(assignedExt2RefInfo, environment);
+                WhereUsedUIExtensionComposer.ResetRegistration(whereUsedExtensionRef, environment);
             }
-            BCComRef assignedExt1TagInfo = FenveTor.AssetManagement.UICommon.UIExtensions.UIExtensionsHelper.GetUIExtensionByName(typeof(TagsUIExtension).Name, environment);
-            if (assignedExt1TagInfo != null)
+            BCComRef tagsExtensionRef = FenveTor.AssetManagement.UICommon.UIExtensions.UIExtensionsHelper.GetUIExtensionByName(typeof(TagsUIExtension).Name, environment);
+            if (tagsExtensionRef != null)
             {
-                TagsUIExtensionComposer.ResetRegistration(assignedExt1TagInfo, environment);
+                TagsUIExtensionComposer.ResetRegistration(tagsExtensionRef, environment);
             }
-            BCComRef assignedExt4TagInfo = FenveTor.AssetManagement.UICommon.UIExtensions.UIExtensionsHelper.GetUIExtensionByName(typeof(TagsSmartSearchUIExtension).Name, environment);
-            if (assignedExt4TagInfo != null)
+            BCComRef tagsSmartSearchExtensionRef = FenveTor.AssetManagement.UICommon.UIExtensions.UIExtensionsHelper.GetUIExtensionByName(typeof(TagsSmartSearchUIExtension).Name, environment);
+            if (tagsSmartSearchExtensionRef != null)
             {
-                TagsSmartSearchUIExtensionComposer.ResetRegistration(assignedExt4TagInfo, environment);
+                TagsSmartSearchUIExtensionComposer.ResetRegistration(tagsSmartSearchExtensionRef, environment);
             }
-            BCComRef assignedExt2TagInfo = FenveTor.AssetManagement.UICommon.UIExtensions.UIExtensionsHelper.GetUIExtensionByName(typeof(Tags4TagUIExtension).Name, environment);
-            if (assignedExt2TagInfo != null)
+            BCComRef tags4TagExtensionRef = FenveTor.AssetManagement.UICommon.UIExtensions.UIExtensionsHelper.GetUIExtensionByName(typeof(Tags4TagUIExtension).Name, environment);
+            if (tags4TagExtensionRef != null)
             {
-                Tags4TagUIExtensionComposer.ResetRegistration(assignedExt2TagInfo, environment);
+                Tags4TagUIExtensionComposer.ResetRegistration(tags4TagExtensionRef, environment);
             }
         }
         #endregion
