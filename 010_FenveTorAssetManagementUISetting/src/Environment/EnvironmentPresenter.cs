@@ -531,12 +531,12 @@ namespace FenveTor.AssetManagement.UI.Settings.Environment
                     {
                         if (_DocumentType != null)
                         {
-                            String propertyName = _DocumentType.Name;
+                            String documentTypeName = _DocumentType.Name;
                             // The same prefix filter as for properties applies here. A document
                             // type is keyed by its short name, not its full name.
-                            if(!propertyName.StartsWith("_") && !propertyName.StartsWith("*") && !propertyName.StartsWith("%"))
+                            if(!documentTypeName.StartsWith("_") && !documentTypeName.StartsWith("*") && !documentTypeName.StartsWith("%"))
                             {
-                                DocumentTypes.Add(new MeridianObjectIdDisplayableItem<MeridianDocumentTypeId>((MeridianDocumentTypeId)propertyName, _DocumentType.DisplayName));
+                                DocumentTypes.Add(new MeridianObjectIdDisplayableItem<MeridianDocumentTypeId>((MeridianDocumentTypeId)documentTypeName, _DocumentType.DisplayName));
                             }
                         }
                     }
