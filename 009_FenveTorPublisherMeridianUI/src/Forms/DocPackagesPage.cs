@@ -90,7 +90,7 @@ namespace FenveTor.Publisher.MeridianUI.Forms
 
                 // A current object that is not a BCDocument throws here and ends in the catch
                 // below.
-                var documentID = ((BCDocument)(this.ExtensionHost.CurrentObject as BCDocument)).GlobalID;
+                var documentID = (this.ExtensionHost.CurrentObject as BCDocument).GlobalID;
 
                 var list = rsh.CollectionsService.GetPackagesForDocument(
                     repo, documentID, 0, int.MaxValue
@@ -170,7 +170,7 @@ namespace FenveTor.Publisher.MeridianUI.Forms
 
                 // The url is still null if the failure came before it was built.
                 string msg = string.Format(PublisherMeridianUIResources.ShowPackagesFailed, url, x.Message);
-                MessageBox.Show((IWin32Window)this.ExtensionHost,
+                MessageBox.Show(this.ExtensionHost,
                              msg, this.Caption, 
                              MessageBoxButtons.OK, MessageBoxIcon.Error
                 );
