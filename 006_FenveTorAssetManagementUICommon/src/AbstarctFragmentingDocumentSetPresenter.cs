@@ -60,7 +60,7 @@ namespace FenveTor.AssetManagement.UICommon
         /// </summary>
         private int GetDefaultPageSize()
         {
-            int iTemp = 250;
+            int iPageSize = 250;
             string szProductName = Common.RegistryHelper.GetActiveProductName();
             if (szProductName != null)
             {
@@ -79,22 +79,22 @@ namespace FenveTor.AssetManagement.UICommon
                             object value = key.GetValue(m_szKeyName);
                             if (value != null)
                             {
-                                iTemp = (int)value;
-                                if (iTemp < 10)
-                                    iTemp = 250;
+                                iPageSize = (int)value;
+                                if (iPageSize < 10)
+                                    iPageSize = 250;
                             }
                         }
                     }
                     catch 
                     {
-                        iTemp = 250;
+                        iPageSize = 250;
                     }
 
                     key.Close();
                     key = null;
                 }
             }
-            return iTemp;
+            return iPageSize;
         }
         #endregion
 		#endregion //Public constructors
