@@ -731,7 +731,7 @@ namespace FenveTor.AssetManagement.Models
                 {
                     foreach (var values in referencedDocuments.GetMultipleRowColumns(0, -1))
                     {
-                        var objectId = values[0].ToString();
+                        var objectId = values[(int)AutoProperties.ObjectId].ToString();
                         var row = table.NewTagRow();
                         row.ObjectId = objectId;
                         tableRowByObjectId[objectId] = row;
@@ -796,13 +796,13 @@ namespace FenveTor.AssetManagement.Models
             if (tagIds.Count() > 0)
                 foreach (var values in GetObjectsByTagIds(tagIds, propertyCollection.PropertyDefinitions).GetMultipleRowColumns(0, -1))
                 {
-                    var objectId = (string)values[0];
+                    var objectId = (string)values[(int)AutoProperties.ObjectId];
 
                     // Records already loaded as linked are skipped, so each object id yields one
                     // row.
                     if (!tableRowByObjectId.ContainsKey(objectId))
                     {
-                        var row = table.NewTagRow() as AutoCadTagSynchronizerDataSet.TagRow;
+                        var row = table.NewTagRow();
                         row.ObjectId = objectId;
                         tableRowByObjectId.Add(row.ObjectId, row);
                         row.ObjectName = values[(int)AutoProperties.DisplayName].ToString();
@@ -878,7 +878,7 @@ namespace FenveTor.AssetManagement.Models
                 // repeated drawing tag finds that row and adds no second one.
                 if (tagGroupMembers.Count <= 0)
                 {
-                    tagGroupMembers.Add(table.NewTagRow() as AutoCadTagSynchronizerDataSet.TagRow);
+                    tagGroupMembers.Add(table.NewTagRow());
                 }
 
                 // Every row in the group, whether linked record, found record or placeholder, is
@@ -954,11 +954,11 @@ namespace FenveTor.AssetManagement.Models
 
                     if (!string.IsNullOrEmpty(tagId))
                     {
-                        repository.SavePropertyValue(result, (string)(MeridianObjectId)settings.tagSet.idProperty, tagId);
+                        repository.SavePropertyValue(result, (string)settings.tagSet.idProperty, tagId);
                     }
                     if (!string.IsNullOrEmpty(tagType))
                     {
-                        repository.SavePropertyValue(result, (string)(MeridianObjectId)settings.tagSet.objectIndicationProperty, tagType);
+                        repository.SavePropertyValue(result, (string)settings.tagSet.objectIndicationProperty, tagType);
                     }
 
                     using (var ServiceProvider = new MeridianAdClient.BCServiceProvider(repository, _services, hostWindow))
@@ -1044,9 +1044,9 @@ namespace FenveTor.AssetManagement.Models
 
             row.ObjectId = objectDocument.ID;
             row.ObjectName = objectDocument.DisplayName;
-            var value = repository.LoadPropertyValue(objectDocument, (string)(MeridianObjectId)settings.tagSet.idProperty, MeridianAdServer.PropertyDefFlags.NameAsLabel);
+            var value = repository.LoadPropertyValue(objectDocument, (string)settings.tagSet.idProperty, MeridianAdServer.PropertyDefFlags.NameAsLabel);
             var id = (string)(value is DBNull ? null : value);
-            value = repository.LoadPropertyValue(objectDocument, (string)(MeridianObjectId)settings.tagSet.objectIndicationProperty, MeridianAdServer.PropertyDefFlags.NameAsLabel);
+            value = repository.LoadPropertyValue(objectDocument, (string)settings.tagSet.objectIndicationProperty, MeridianAdServer.PropertyDefFlags.NameAsLabel);
             var indication = (string)(value is DBNull ? null : value);
             if (id != row.Id || indication != row.Type)
             {
@@ -1073,7 +1073,7 @@ namespace FenveTor.AssetManagement.Models
             {
                 // When the last record of this id and type leaves the group, a plain row for the
                 // drawing's tag is added to the table.
-                var fileTag = table.NewTagRow() as AutoCadTagSynchronizerDataSet.TagRow;
+                var fileTag = table.NewTagRow();
                 fileTag.Id = row.Id;
                 fileTag.Type = row.Type;
                 fileTag.ExistsInFile = true;
@@ -1296,14 +1296,14 @@ namespace FenveTor.AssetManagement.Models
         private void RecalculateStatusMultiDocumentTagType(string tagId, HashSet<string> documentTagTypesForTagId, Dictionary<string, IList<AutoCadTagSynchronizerDataSet.TagRow>> tagIdRowsByTagType)
         {
             var objectsFoundCount = 0;
-            string objectId = null;
+            string objectTagType = null;
             foreach (var tableRowsByTagType in tagIdRowsByTagType)
             {
                 IList<AutoCadTagSynchronizerDataSet.TagRow> rows = tableRowsByTagType.Value;
 
-                if (rows.Count > 1 && !rows.First().IsObjectIdNull() && !String.IsNullOrEmpty(rows.First().ObjectId))
+                if (rows.Count > 0 && !rows.First().IsObjectIdNull() && !String.IsNullOrEmpty(rows.First().ObjectId))
                 {
-                    objectId = rows.First().ObjectId;
+                    objectTagType = tableRowsByTagType.Key;
                     objectsFoundCount++;
 
                     // Counting stops at two, because the branches below only tell zero, one and
@@ -1313,14 +1313,14 @@ namespace FenveTor.AssetManagement.Models
                 }
 
             }
-            // No group counted, so every row, records included, shows OnlyInDocument.
+            // No group counted, so every row shows OnlyInDocument.
             if (objectsFoundCount == 0)
             {
                 RecalculateStatusMultiDocumentTagTypeObjectNotExists(tagIdRowsByTagType);
             }
             else if (objectsFoundCount == 1)
             {
-                RecalculateStatusMultiDocumentTagTypeSingleObjectTagType(documentTagTypesForTagId, objectId, tagIdRowsByTagType);
+                RecalculateStatusMultiDocumentTagTypeSingleObjectTagType(documentTagTypesForTagId, objectTagType, tagIdRowsByTagType);
             }
             else
             {
@@ -1725,7 +1725,7 @@ namespace FenveTor.AssetManagement.Models
 
                 // The tag document type and the tag id property must both be configured before the
                 // search runs.
-                if (settings.tagSet == null || MeridianObjectId.IsNullOrEmpty((MeridianObjectId)settings.tagSet.documentType))
+                if (settings.tagSet == null || MeridianObjectId.IsNullOrEmpty(settings.tagSet.documentType))
                 {
                     throw new AssetManagementException(AssetManagement_Models.AutoCadTagSynchronizerPresenter_ErrorMsg_ObjectDocumentTypeIsNotSelected);
                 }
@@ -1733,7 +1733,7 @@ namespace FenveTor.AssetManagement.Models
                 searchQueryDefinition.DocumentTypeFilters.Add(tagDocumentType);
 
                 // Property "tag id" must be filled
-                if (settings.tagSet == null || MeridianObjectId.IsNullOrEmpty((MeridianObjectId)settings.tagSet.idProperty))
+                if (settings.tagSet == null || MeridianObjectId.IsNullOrEmpty(settings.tagSet.idProperty))
                 {
                     throw new AssetManagementException(AssetManagement_Models.AutoCadTagSynchronizerPresenter_ErrorMsg_TagIdPropertyIsNotSelected);
                 }
@@ -1744,7 +1744,7 @@ namespace FenveTor.AssetManagement.Models
                     throw new AssetManagementException(
                                             String.Format(
                                                 AssetManagement_Models.AutoCadTagSynchronizerPresenter_ErrorMsg_CannotGetTagIdPropertyDefinition,
-                                                (string)((MeridianObjectId)settings.tagSet.idProperty)
+                                                (string)settings.tagSet.idProperty
                                                 )
                                             );
                 }

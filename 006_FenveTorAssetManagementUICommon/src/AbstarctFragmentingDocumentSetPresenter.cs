@@ -23,7 +23,7 @@ namespace FenveTor.AssetManagement.UICommon
 		private int nextFetchStart;
 		private int documentsCount;
 
-        #region ----- BCSLV_3 : Fetch 시 문서수 변경 -----
+        #region ----- Fetch 시 문서수 변경 -----
         private const string m_szComponentSec = @"AssetManagement";
         private const string m_szKeyName = @"ItemsToFind";
         #endregion
@@ -47,12 +47,12 @@ namespace FenveTor.AssetManagement.UICommon
 
 		protected AbstarctFragmentingDocumentSetPresenter()
 		{
-            #region ----- BCSLV_3 : Fetch 시 문서수 변경 -----
+            #region ----- Fetch 시 문서수 변경 -----
             this.defaultFetchSize = GetDefaultPageSize();
             #endregion
 		}
 
-        #region ----- BCSLV_3 : Fetch 시 문서수 변경 -----
+        #region ----- Fetch 시 문서수 변경 -----
         /// <summary>
         /// Reads the batch size from the DWord "ItemsToFind" value under the active product's
         /// component key. Falls back to 250 when no product is active, the key or value is missing,
@@ -60,7 +60,7 @@ namespace FenveTor.AssetManagement.UICommon
         /// </summary>
         private int GetDefaultPageSize()
         {
-            int iTemp = 250;
+            int iPageSize = 250;
             string szProductName = Common.RegistryHelper.GetActiveProductName();
             if (szProductName != null)
             {
@@ -79,22 +79,22 @@ namespace FenveTor.AssetManagement.UICommon
                             object value = key.GetValue(m_szKeyName);
                             if (value != null)
                             {
-                                iTemp = (int)value;
-                                if (iTemp < 10)
-                                    iTemp = 250;
+                                iPageSize = (int)value;
+                                if (iPageSize < 10)
+                                    iPageSize = 250;
                             }
                         }
                     }
                     catch 
                     {
-                        iTemp = 250;
+                        iPageSize = 250;
                     }
 
                     key.Close();
                     key = null;
                 }
             }
-            return iTemp;
+            return iPageSize;
         }
         #endregion
 		#endregion //Public constructors
@@ -215,7 +215,7 @@ namespace FenveTor.AssetManagement.UICommon
 				// count comes from the new value, or zero for null.
 				documents = null;
 				DataTableHolder.Table.Rows.Clear();
-                DataTableHolder.Table.AcceptChanges(); //< workaround for BCI-9565
+                DataTableHolder.Table.AcceptChanges();
 				FetchingReset();
 				documents = value;
 				documentsCount = documents != null ? documents.Count : 0;
@@ -254,7 +254,7 @@ namespace FenveTor.AssetManagement.UICommon
 				    DataRow tableRow = DataTableHolder.AddNewTableRow(row);
 
 					// Without a post-processor every added row counts as kept.
-					if(NewRowPostProcessor == null)  //BCI-2459 - major bug when NewRowPostProcessor == null
+					if(NewRowPostProcessor == null)
 					{
 						countNotRemoved++;
 					}
@@ -279,7 +279,6 @@ namespace FenveTor.AssetManagement.UICommon
 			}
 		}
 
-        //BCI-2459 - major bug when Meridian Work-Isolation is "-" in Options
         private int FetchNext(int fetchCount)
 		{
 			if (((IFragmentingDocumentSetPresenter)this).AllFetched)

@@ -208,7 +208,7 @@ namespace FenveTor.AssetManagement.UICommon
                 // Exclusions come from the repository, so they apply only when at least one
                 // definition exists.
                 Server.BCRepository repository = propertyDefs[0].Repository;
-                #region ----- BCSLV_2 : WorkIsolation 에서 작업 확인시 UnderRevisionBy , ToDoPerson 으로 재설정 -----
+                #region ----- WorkIsolation 에서 작업 확인시 UnderRevisionBy , ToDoPerson 으로 재설정 -----
 
                 var aStr = repository.WorkIsolationMode ? Names.ToDoPerson.name : Names.UnderRevisionBy.name;
                 if (!this.excludedColumns.Contains(aStr))
@@ -371,9 +371,8 @@ namespace FenveTor.AssetManagement.UICommon
                 throw new ArgumentException(AssetManagement_UI_Common.PresenterDataTableHolder_ColumnsCollectionChangeEventHandler_ErrorMessage_UnexpectedArgumentType);
             }
             DataColumn dc = (DataColumn)e.Element;
-            CollectionChangeAction action = e.Action;
 
-            switch (action)
+            switch (e.Action)
             {
                 case CollectionChangeAction.Add:
                     // Map entries at or after the insertion index shift up by one.
@@ -399,7 +398,7 @@ namespace FenveTor.AssetManagement.UICommon
                         if (idx > delIndex)
                             propertyToColumnMap[i] = idx - 1;
                         else if (idx == delIndex)
-                            propertyToColumnMap[i] = -1;
+                            propertyToColumnMap[i] = DroppedColumnIndex;
                     }
 
                     break;

@@ -94,21 +94,21 @@ internal partial class AssetDialogModule
 			// Allocates room for the characters plus one terminator in bytes: a path of 10 UTF-16
 			// chars ends 20 bytes past the start, so 20 >> 1 = 10, then 10 * 2 + 2 = 22 bytes. If
 			// malloc returns null, m_pwcPath stays null and RegisterResolver later does nothing.
-			char* ptr2 = (char*)malloc((uint)(int)(((nint)ptr - (nint)pwcPath >> 1) * 2 + 2));
-			s->m_pwcPath = ptr2;
-			if (ptr2 != null)
+			char* pathCopy = (char*)malloc((uint)(int)(((nint)ptr - (nint)pwcPath >> 1) * 2 + 2));
+			s->m_pwcPath = pathCopy;
+			if (pathCopy != null)
 			{
-				char* ptr3 = pwcPath;
-				char* ptr4 = ptr2;
+				char* source = pwcPath;
+				char* target = pathCopy;
 				short num;
 				// The terminator is copied as well, because the loop tests the value only after
 				// storing it.
 				do
 				{
-					num = *(short*)ptr3;
-					*(short*)ptr4 = num;
-					ptr3 = (char*)((nint)ptr3 + 2);
-					ptr4 = (char*)((nint)ptr4 + 2);
+					num = *(short*)source;
+					*(short*)target = num;
+					source = (char*)((nint)source + 2);
+					target = (char*)((nint)target + 2);
 				}
 				while (num != 0);
 			}
@@ -126,13 +126,13 @@ internal partial class AssetDialogModule
 			try
 			{
 				s->m_pTagStorage = pcTagStorage;
-				cj(s, pwcFileName, pcTagStorage);
+				ShowTagSyncForm(s, pwcFileName, pcTagStorage);
 			}
 			catch (Exception ex)
 			{
 				// Managed exceptions are not allowed to escape back into native callers; they are
-				// handed to cg with the main window handle.
-				cg(s, s->m_hMain, ex);
+				// handed to ReportException with the main window handle.
+				ReportException(s, s->m_hMain, ex);
 			}
 			return;
 		}
@@ -147,7 +147,7 @@ internal partial class AssetDialogModule
 		}
 		catch (Exception ex)
 		{
-			cg(s, s->m_hMain, ex);
+			ReportException(s, s->m_hMain, ex);
 		}
 	}
 
@@ -156,11 +156,11 @@ internal partial class AssetDialogModule
 		RegisterResolver(s);
 		try
 		{
-			ch(s);
+			ReleaseTagSyncForm(s);
 		}
 		catch (Exception ex)
 		{
-			cg(s, s->m_hMain, ex);
+			ReportException(s, s->m_hMain, ex);
 		}
 	}
 
@@ -196,9 +196,9 @@ internal partial class AssetDialogModule
 			// The same delegate instance saved at registration must be removed; a new delegate
 			// built from the method would not match the subscribed one.
 			AppDomain.CurrentDomain.AssemblyResolve -= resolveEventHandler;
-			CManagStrBase* ptr2 = &s->m_csEMan;
-			bv(ptr2, &s->m_hResHandl);
-			bv(ptr2, &s->m_hResHandlRef);
+			CManagStrBase* stringHelper = &s->m_csEMan;
+			FreeHandleSlot(stringHelper, &s->m_hResHandl);
+			FreeHandleSlot(stringHelper, &s->m_hResHandlRef);
 		}
 	}
 
@@ -216,7 +216,7 @@ internal partial class AssetDialogModule
 			autoCadTagSyncForm?.Close();
 			// The handle slot is released after Close so a second close call finds zero and does
 			// nothing.
-			bv(&s->m_csEMan, (void**)ptr);
+			FreeHandleSlot(&s->m_csEMan, (void**)ptr);
 		}
 	}
 }
@@ -318,7 +318,7 @@ public partial class CTagObject : IIcTagObject
 				{
 					throw new Exception("The drawing is read only.");
 				}
-				if (m_psTagPropName == (string)null)
+				if (m_psTagPropName == null)
 				{
 					throw new Exception("The tag value is read only.");
 				}
@@ -402,7 +402,7 @@ public partial class CTagObject : IIcTagObject
 	{
 		bool result = false;
 		// The predefined names are compared ordinally ignoring case; a null name never matches.
-		if (psName != (string)null && string.Compare(psName, "_PREDEF_NAME_FOR_LAYER_", StringComparison.OrdinalIgnoreCase) == 0)
+		if (psName != null && string.Compare(psName, "_PREDEF_NAME_FOR_LAYER_", StringComparison.OrdinalIgnoreCase) == 0)
 		{
 			result = true;
 		}
@@ -413,7 +413,7 @@ public partial class CTagObject : IIcTagObject
 	private bool IsDispNameProperty(string psName)
 	{
 		bool result = false;
-		if (psName != (string)null && string.Compare(psName, "_PREDEF_NAME_FOR_TYPE_DISP_NAME_", StringComparison.OrdinalIgnoreCase) == 0)
+		if (psName != null && string.Compare(psName, "_PREDEF_NAME_FOR_TYPE_DISP_NAME_", StringComparison.OrdinalIgnoreCase) == 0)
 		{
 			result = true;
 		}

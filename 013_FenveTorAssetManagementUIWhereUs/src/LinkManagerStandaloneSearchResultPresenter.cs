@@ -27,7 +27,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             out string documentName,
             out string description,
             out string documentTypeDisplayName,
-            out HashSet<string> documentNamesToBeExcluded);
+            out HashSet<string> documentIdsToBeExcluded);
 
         public LinkManagerStandaloneSearchResultPresenter(
             string currentDocumentName,
@@ -105,8 +105,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
             });
 
             // Each fetched row is passed to PostprocessRow, which can mark the row for removal.
-            NewRowPostProcessorDelegate rowPreprocessor = this.PostprocessRow;
-            this.NewRowPostProcessor = rowPreprocessor;
+            this.NewRowPostProcessor = this.PostprocessRow;
         }
 
         /// <summary>
@@ -293,8 +292,8 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                 }
                 // The description is split on AND surrounded by whitespace, ignoring case. For
                 // example "pump and valve" becomes two equality filters, "pump" and "valve".
-                string[] strings1 = Regex.Split(description, @"\sAND\s", RegexOptions.IgnoreCase);
-                foreach (var s1 in strings1)
+                string[] words = Regex.Split(description, @"\sAND\s", RegexOptions.IgnoreCase);
+                foreach (var word in words)
                 {
                     var propertyFilter = searchQuery.NewPropertyFilter();
                     
@@ -303,7 +302,7 @@ namespace FenveTor.AssetManagement.UI.WhereUsed
                         propertyFilter.Property = descriptionPropertyDef;
                     }
                     propertyFilter.Operator = OperatorKind.koEqual;
-                    propertyFilter.Value = s1;
+                    propertyFilter.Value = word;
                 }
 
 
