@@ -451,9 +451,9 @@ Public Class AllalioEventsComposer
           ' The workflow log travels only when the SyncWorkflowLog script expression is True;
           ' otherwise an empty string is written.
           If Script_IsSyncWorkflowLog() Then
-            Dim repobj As BCDocument = Me.ExtensionHost.Repository.GetFSObject(Me.ExtensionHost.ScriptObjects.Document.ID)
-            e.PropertyValue = repobj.Workflow.Log
-            repobj = Nothing
+            Using repobj As BCDocument = Me.ExtensionHost.Repository.GetFSObject(Me.ExtensionHost.ScriptObjects.Document.ID)
+              e.PropertyValue = repobj.Workflow.Log
+            End Using
           Else
             e.PropertyValue = ""
           End If
@@ -554,10 +554,12 @@ Public Class AllalioEventsComposer
       If e.Mode <> SBriefcaseImportMode.Force AndAlso Not (IsLockedInALLALIO()) Then
         ExtensionHost.BatchOperation.FailCurrent(String.Format("Document '{0}' is not locked in ALLALIO, there might be an owner conflict. " & _
                                                        "Import will be skipped.", ExtensionHost.ScriptObjects.Document.Path))
+        Exit Sub
       End If
 
       If e.Mode <> SBriefcaseImportMode.Force AndAlso IsDisableSync(ExtensionHost) Then
         ExtensionHost.BatchOperation.FailCurrent(String.Format("synchronization is disabled for document '{0}' - skip import.", ExtensionHost.ScriptObjects.Document.Path))
+        Exit Sub
       End If
 
       If IsCDWF() AndAlso ExtensionHost.ScriptObjects.Document.IsUnderRevision Then
