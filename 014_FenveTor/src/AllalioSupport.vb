@@ -213,7 +213,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
 
                     Dim ret As Object = Nothing
                     If String.IsNullOrEmpty(GlobalID) And FunctionArguments Is Nothing Then
-                        xs.CallRemote(VaultName, FunctionName)
+                        ret = xs.CallRemote(VaultName, FunctionName)
                     ElseIf FunctionArguments Is Nothing Then
                         ret = xs.CallRemote(VaultName, FunctionName, GlobalID)
                     Else
@@ -408,8 +408,8 @@ Imports FenveTor.InnoCielo.Meridian.Server
                             Dim iCols As Object
                             Dim iVals As Object
                             If Len(NextToDoPerson) > 0 Then
-                                iCols = New String() {"MainDocumentID", "WorkPackageID", "TargetShare", "BriefcasePath", "Pending", "OnSchedule", "TransferDate", "Success", "TransferOwnership", "Enlist", "DocName", "NotificationEMail", "NotificationMessage", "Options", "NextToDoPerson", "NextManager", "Comment"}
-                                iVals = New Object() {DocID, WorkPackgeID, TargetShare, ALLALIOBrefcaseName, Pending, OnSchedule, TransferDate, Success, TransferOwnership, Enlistment, FileName, EMailAddress, EMailText, Options, NextToDoPerson, NextManager, Comment}
+                                iCols = New String() {"MainDocumentID", "WorkPackageID", "TargetShare", "BriefcasePath", "Pending", "OnSchedule", "TransferDate", "Success", "TransferOwnership", "Enlist", "DocName", "NotificationEMail", "NotificationMessage", "Options", "NextToDoPerson", "NextManager", "Comment", "ActionDate"}
+                                iVals = New Object() {DocID, WorkPackgeID, TargetShare, ALLALIOBrefcaseName, Pending, OnSchedule, TransferDate, Success, TransferOwnership, Enlistment, FileName, EMailAddress, EMailText, Options, NextToDoPerson, NextManager, Comment, _tstamp}
                             Else
                                 iCols = New String() {"MainDocumentID", "WorkPackageID", "TargetShare", "BriefcasePath", "Pending", "OnSchedule", "TransferDate", "Success", "TransferOwnership", "Enlist", "DocName", "NotificationEMail", "NotificationMessage", "Options", "ActionDate"}
                                 iVals = New Object() {DocID, WorkPackgeID, TargetShare, ALLALIOBrefcaseName, Pending, OnSchedule, TransferDate, Success, TransferOwnership, Enlistment, FileName, EMailAddress, EMailText, Options, _tstamp}
@@ -438,7 +438,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
 
                                         If String.IsNullOrEmpty(ncs) Then ncs = ""
                                         'Normalise to have only one GROUP name based on the SCHEDULED funtion 
-                                        If InStr(ncs, TargetShare & ";") = 0 Then
+                                        If InStr(";" & ncs, ";" & TargetShare & ";") = 0 Then
                                             If ncs = "" Then ncs = GetThisVaultShareName() & ";"
                                             ncs = ncs & TargetShare & ";"
                                             properties("ALLALIOCollaboratingShares").Value = SortDelimitedString(ncs)
@@ -550,7 +550,8 @@ Imports FenveTor.InnoCielo.Meridian.Server
                     ByVal RemoteShare As String, _
                     ByVal WorkPackgeID As String) As Boolean
 
-        Dim prev(,) As Object = vault.Table("Transfers").Select("[Pending],[OnSchedule],[TransferOwnership]", "MainDocumentID=? AND WorkPackageID=? AND TargetShare=?", Nothing, Nothing, Nothing, New Object() {DocumentID, WorkPackgeID, RemoteShare})
+        Using tblTransfers As BCSTable = vault.Table("Transfers")
+        Dim prev(,) As Object = tblTransfers.Select("[Pending],[OnSchedule],[TransferOwnership]", "MainDocumentID=? AND WorkPackageID=? AND TargetShare=?", Nothing, Nothing, Nothing, New Object() {DocumentID, WorkPackgeID, RemoteShare})
 
         Dim Pending, OnSchedule, TransferOwnership As Boolean
         If prev.Length > 0 Then
@@ -558,16 +559,17 @@ Imports FenveTor.InnoCielo.Meridian.Server
             OnSchedule = prev(1, 0)
             TransferOwnership = prev(2, 0)
             If Not Pending Or (Pending And OnSchedule And Not TransferOwnership) Then
-                vault.Table("Transfers").UpdateValues({"MainDocumentID", "WorkPackageID", "TargetShare"},
+                tblTransfers.UpdateValues({"MainDocumentID", "WorkPackageID", "TargetShare"},
                          {DocumentID, WorkPackgeID, RemoteShare}, {"[Pending]", "TransferOwnership", "Enlist", "OnSchedule", "ActionDate", "Success"},
                          New Object() {True, False, False, False, vault.ServerTimeGMT, False})
                 Return True
             End If
         Else
-            vault.Table("Transfers").AddValues({"MainDocumentID", "WorkPackageID", "TargetShare", "Pending", "OnSchedule", "TransferOwnership", "Enlist", "DocName", "ActionDate", "Success"},
+            tblTransfers.AddValues({"MainDocumentID", "WorkPackageID", "TargetShare", "Pending", "OnSchedule", "TransferOwnership", "Enlist", "DocName", "ActionDate", "Success"},
                                                 New Object() {DocumentID, WorkPackgeID, RemoteShare, True, False, False, False, DocumentName, vault.ServerTimeGMT, False})
             Return True
         End If
+        End Using
 
         Return False
 
@@ -702,6 +704,8 @@ Imports FenveTor.InnoCielo.Meridian.Server
                 If values.Length = 0 Then
                     Err.Raise(1, , String.Format("Could not get values from table '{0}' on share {1}", tableName, SourceShare))
                 End If
+            Else
+                Err.Raise(1, , String.Format("Could not get values from table '{0}' on share {1}: {2}", tableName, SourceShare, res))
             End If
 
             Using tp As New BCServiceProvider(Repository)
