@@ -147,6 +147,9 @@ Partial Public Class AllalioWorkAreaExtensionComposer
                     ' reached yet are not queued and the table cleanup is skipped.
                     MsgBox(String.Format("Exception on remote delete '{0}'", ex.Message))
                 End Try
+                ExtensionHost.ScriptObjects.Vault.Arguments.Item("CancelALLALIODocument") = False
+                ExtensionHost.ScriptObjects.Vault.Arguments.Item("CancelDocumentShares") = ""
+                ExtensionHost.ScriptObjects.Vault.Arguments.Item("CancelDocumentPath") = ""
             Else 'this is a remote undeleted version of the document that we want to delete. Set back the old property values in the remote file
                 'force update the properties of the original file so that the ALLALIO scan happens immediately
                 ALLALIOForceUpdate()
