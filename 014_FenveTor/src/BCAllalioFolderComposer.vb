@@ -210,6 +210,8 @@ Public Class BCAllalioFolderComposer
                 ' A snapshot of roles and access is taken when the dialog opens; CloseAssignRoles
                 ' compares it with the state on close.
                 AssignRolesOpenRoles = RolesToString(folder)
+            Else
+                DoAssignRoles = False
             End If
         End If
 
@@ -252,7 +254,7 @@ Public Class BCAllalioFolderComposer
             Dim thisvaultshare As String = tableThisVaultShareName.GetThisVaultShareName(ExtensionHost)
 
             Dim currentsharing As String = GetFolderCollaboratingSharesAsString()
-            Dim share As New frmFolderEnlist
+            Using share As New frmFolderEnlist
 
             ' This vault's own share is removed from the choices; it is added back to the stored
             ' value below.
@@ -331,6 +333,7 @@ Public Class BCAllalioFolderComposer
                     End If
                 End If
             End If
+            End Using
 
         Catch ex As Exception
             ' Any failure is only shown to the user; earlier changes are not undone.
