@@ -105,7 +105,11 @@ Public Class BCAllalioFolderPage
                 ThisVaultShareName = GetThisVaultShareName(ExtensionHost)
                 ' This vault is added back because the editable list never shows it, so it is
                 ' always part of the stored list when any share stays selected.
-                AllSharesList = SortDelimitedString(AppendToTheListOfShares(SharesListString, ThisVaultShareName))
+                If String.IsNullOrEmpty(SharesListString) Then
+                    AllSharesList = ""
+                Else
+                    AllSharesList = SortDelimitedString(AppendToTheListOfShares(SharesListString, ThisVaultShareName))
+                End If
                 Dim bRolesReplicationNeeded As Boolean = False
                 Using folder As BCSFolder = ExtensionHost.ScriptObjects.Folder
                     ' Role replication is requested only when the sync option itself changed, and
