@@ -236,9 +236,10 @@ Public Class CollaborationStatusExtensionComposer
                             foundIt = True
                         End If
 
-                        dialogForm.SetDesigner(Nothing)
-                        dialogForm = Nothing
                     End If
+                    dialogForm.SetDesigner(Nothing)
+                    dialogForm.Dispose()
+                    dialogForm = Nothing
                 Else    'batch command not the first
                     shareName = batch.Arguments("TransferTo")
                     foundIt = False
@@ -433,6 +434,7 @@ Public Class CollaborationStatusExtensionComposer
     Private Sub BeforeRevoke()
         Dim doc As BCVersionable = CType(ExtensionHost.CurrentObject, BCDocument).Versionable
         ' A single-version document under revision is its first copy.
+        bRevokeInitialCopy = False
         If doc.VersionCount = 1 Then
             If ExtensionHost.ScriptObjects.Document.IsUnderRevision Then
                 bRevokeInitialCopy = True
