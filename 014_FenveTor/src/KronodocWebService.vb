@@ -107,7 +107,7 @@ Public Class KronodocWebService
         Try
             Using service As New Kronodoc
                 Dim ipaddress As String = "this"
-                Dim serviceUri As New Uri(url)
+                Dim serviceUri As New Uri(If(String.IsNullOrEmpty(url), WebServiceUrl, url))
                 Dim authenticationtickets As Object = New Object
                 Try
                     authenticationtickets = IssueAuthTicket(service, ipaddress, userid)
@@ -444,7 +444,7 @@ Public Class KronodocWebService
         Return ""
     End Function
     Private Function PrepareCustomProperties(ByVal properties As Dictionary(Of String, Object)) As TCustomParameter()
-        Dim tns(properties.Count + 1) As TCustomParameter
+        Dim tns(properties.Count - 1) As TCustomParameter
         Dim tnIndex As Integer = 0
 
         For Each property_value As KeyValuePair(Of String, Object) In properties
