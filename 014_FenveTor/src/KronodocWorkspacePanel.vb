@@ -226,6 +226,7 @@ Public Class KronodocWorkspacePanel
         Catch ex As Exception
             MessageBoxShowError(ex.Message)
         Finally
+            If frmsel IsNot Nothing Then frmsel.Dispose()
             frmsel = Nothing
         End Try
     End Sub
@@ -296,7 +297,7 @@ Public Class KronodocWorkspacePanel
         End Using
 
         ExtensionHost.ScriptObjects.Client.Goto(ExtensionHost.ScriptObjects.Folder.ID)
-
+        Return True
     End Function
 
     Private Sub UpdateWebProjectStatus(ByVal projNumber As String, ByVal status As Integer)
@@ -428,7 +429,7 @@ Public Class KronodocWorkspacePanel
         For Each path As String In paths
             If path.StartsWith(PrjRoot) Then
                 'adjusting path
-                Dim tmpPath As String = Replace(path, PrjRoot, currentFolder)
+                Dim tmpPath As String = currentFolder & path.Substring(PrjRoot.Length)
                 Dim newPath As String = makeValidPath(tmpPath)
                 CreateFolder(ExtensionHost.Repository, newPath)
             End If
