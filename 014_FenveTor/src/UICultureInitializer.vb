@@ -34,13 +34,13 @@ Public Class UICultureInitializer
 
             ' The machine value "Active Product" names the subkey that holds
             ' CurrentVersion\Language.
-            Dim cycokey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Cyco")
+            Using cycokey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Cyco")
 
             If Not cycokey Is Nothing Then
                 Dim productcode As String = CStr(cycokey.GetValue("Active Product")) 'List of known keys: "RWH", "RWHSQL", "IWH"
 
                 If Not productcode Is Nothing Then
-                    Dim AMkey As RegistryKey = cycokey.OpenSubKey(productcode & "\CurrentVersion")
+                    Using AMkey As RegistryKey = cycokey.OpenSubKey(productcode & "\CurrentVersion")
 
                     If Not AMkey Is Nothing Then
                         Dim language As String = CStr(AMkey.GetValue("Language"))
@@ -59,8 +59,10 @@ Public Class UICultureInitializer
                             End If
                         End If
                     End If
+                    End Using
                 End If
             End If
+            End Using
 
         Catch ex As Exception
             'Does not throw an exception if early passage through these initialization routines fails.  
@@ -73,7 +75,7 @@ Public Class UICultureInitializer
     Public Shared Function GetCurrentUserMeridianLanguage() As String
         Try
 
-            Dim AMkey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Cyco\AutoManager Meridian\CurrentVersion")
+            Using AMkey As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Cyco\AutoManager Meridian\CurrentVersion")
 
             If Not AMkey Is Nothing Then
                 Dim language As String = CStr(AMkey.GetValue("Language"))
@@ -91,6 +93,7 @@ Public Class UICultureInitializer
 
                 End If
             End If
+            End Using
         Catch ex As Exception
             'Does not throw an exception if early passage through these initialization routines fails.  
             'This may happen when the Meridian ConfigurationWizard is running.
