@@ -10,9 +10,10 @@ Public Class frmDelistVault
                 Me.cmbTargetShare.Items.Add(Share)
             End If
         Next
-        ' If SharesList holds no non-empty name the list is empty, and setting index 0 throws
-        ' ArgumentOutOfRangeException.
-        Me.cmbTargetShare.SelectedIndex = 0
+        ' If SharesList holds no non-empty name the list is empty, and no item is selected.
+        If Me.cmbTargetShare.Items.Count > 0 Then
+            Me.cmbTargetShare.SelectedIndex = 0
+        End If
     End Sub
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
