@@ -24,12 +24,21 @@ Public Class frmEnlistVault
     End Function
 
     Private Sub AddSingleEMail(ByVal str As String)
-        ' Checks only the addresses read in SetDesigner; addresses added here are not appended to
+        ' Checks the addresses read in SetDesigner; addresses added here are appended to
         ' that list.
         If (Not String.IsNullOrEmpty(str) AndAlso Not AlreadyInArray(str)) Then
             m_ExtensionHost.ScriptObjects.Vault.Table("GCFEMails").AddValues("EMail", str)
+            ReDim Preserve m_EmailsArray(UBound(m_EmailsArray) + 1)
+            m_EmailsArray(UBound(m_EmailsArray)) = str
         End If
     End Sub
+
+    Private Function EmailInText(ByVal s As String) As Boolean
+        For Each part As String In Split(txtEMail.Text, ";")
+            If StrComp(Trim(part), s, vbTextCompare) = 0 Then Return True
+        Next
+        Return False
+    End Function
 
     Private Sub AddEmailsToTable()
         Dim emails() As String, i As Integer
@@ -171,7 +180,7 @@ Public Class frmEnlistVault
                 txtEMail.Text = s
             Else
                 'check if already in the list
-                If InStr(1, txtEMail.Text, s, vbTextCompare) Then
+                If EmailInText(s) Then
                     MsgBox(s & " is already in the list")
                 Else
                     If txtEMail.Text.EndsWith(";") Then
@@ -182,6 +191,7 @@ Public Class frmEnlistVault
                 End If
             End If
         End If
+        frm.Dispose()
         frm = Nothing
     End Sub
 #End Region
