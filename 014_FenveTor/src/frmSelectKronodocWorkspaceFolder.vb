@@ -192,11 +192,12 @@ Public Class frmSelectKronodocWorkspaceFolder
         For Each w As KronodocWebService.workspace In allWorks
             If Not String.IsNullOrEmpty(w.name) Then
                 Dim item As String = String.Format("{0}  ({1}){2}", w.name, w.Code, IIf(w.selectable, "", " " + My.Resources.FensaRixResources.Not_accessible))
-                cmbSelectWorkspace.Items.Add(item)
                 ' Index records the combo position of the item so FindIndex can map a selection
                 ' back to its workspace.
-                Dim i As Integer = cmbSelectWorkspace.Items.IndexOf(item)
-                allWorks(i).Index = i
+                Dim i As Integer = cmbSelectWorkspace.Items.Add(item)
+                w.Index = i
+            Else
+                w.Index = -1
             End If
         Next
 
