@@ -41,7 +41,7 @@ Module modExtensionCommon
     ' Manual handling does not enter in transfer ownership logic
     Function IsDisableSync(ByVal ext As IBCExtensionHost) As Boolean
         Try
-            Return Convert.ToBoolean(ext.ScriptObjects.Document.Properties("Custom.ALLALIODisableSync"))
+            Return Convert.ToBoolean(GetDocumentProperty(ext, "Custom.ALLALIODisableSync"))
         Catch e As ALLALIOPropertyNotDefinedException
             Return False
         End Try
