@@ -91,7 +91,7 @@ Module modProperties
         If IsArray(sz_tmp) Then
             For i = 0 To UBound(sz_tmp)
                 If Len(sz_tmp(i)) > 0 Then
-                    If InStr(1, MergeDelimitedStrings1, sz_tmp(i) & ";", CompareMethod.Text) = 0 Then
+                    If InStr(1, ";" & MergeDelimitedStrings1, ";" & sz_tmp(i) & ";", CompareMethod.Text) = 0 Then
                         MergeDelimitedStrings1 = MergeDelimitedStrings1 & sz_tmp(i) & ";"
                     End If
                 End If
