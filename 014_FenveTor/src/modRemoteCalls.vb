@@ -77,13 +77,15 @@ Public Module modRemoteCalls
                                          RemoteVaultDisplayName, RemoteBaseURL, iex.Message, iex.ErrorCode))
                     Return Nothing
                 End If
+            Else
+                Return ex.Message
             End If
         Catch ex As System.Net.WebException
             Return (ex.Message)
         Catch ex As InvalidOperationException
             Return My.Resources.ALLALIOCollaborationStatusResources.Collaboration_extension_not_compatible
         Catch ex As System.Web.Services.Protocols.SoapException
-            Return ex.Detail.InnerText.ToString
+            Return If(ex.Detail Is Nothing, ex.Message, ex.Detail.InnerText.ToString)
         Catch ex As Exception
             Return ex.Message
         End Try
