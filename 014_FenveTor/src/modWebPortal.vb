@@ -116,13 +116,15 @@ Module modWebPortal
 
     End Function
     Public Function IsSpInfoAvailable(ByVal docWebInfo As String, ByVal NewShareWebPortalInfo As String) As Boolean
-        ' Case-insensitive substring test, so a recorded "S1#A#B#C" also counts as containing a
-        ' pending "S1#A#B".
-        If InStr(1, docWebInfo, NewShareWebPortalInfo, vbTextCompare) > 0 Then
-            Return True
-        Else
-            Return False
-        End If
+        ' Case-insensitive test that must end on a "#" boundary or a whole entry, so a recorded
+        ' "S1#A#B#C" also counts as containing a pending "S1#A#B", but "S1#A#BX" does not.
+        Dim pos As Integer = InStr(1, docWebInfo, NewShareWebPortalInfo, vbTextCompare)
+        Do While pos > 0
+            Dim nextpos As Integer = pos + Len(NewShareWebPortalInfo)
+            If nextpos > Len(docWebInfo) OrElse Mid(docWebInfo, nextpos, 1) = "#" Then Return True
+            pos = InStr(pos + 1, docWebInfo, NewShareWebPortalInfo, vbTextCompare)
+        Loop
+        Return String.Equals(MergeDelimitedStrings1(NewShareWebPortalInfo, docWebInfo), docWebInfo, StringComparison.InvariantCultureIgnoreCase)
     End Function
     Public Function IsShareAvailableInSpInfo(ByVal docWebInfo As String, ByVal NewShareWebPortalInfo As String) As Boolean
 
