@@ -49,7 +49,7 @@ Public Module tableALLALIOShares
             Dim valshare As AllalioShareType
             ' A null or zero Type counts as Meridian. Any other value is taken as stored flags;
             ' for example, 6 is SharePoint plus Kronodoc.
-            If IsDBNull(result(8, 0)) OrElse CInt(result(8, 0)).Equals(0) Then
+            If IsDBNull(result(8, 0)) OrElse result(8, 0).ToString.Length.Equals(0) OrElse CInt(result(8, 0)).Equals(0) Then
                 valshare = AllalioShareType.Meridian
             Else
                 valshare = CInt(result(8, 0))
@@ -63,8 +63,8 @@ Public Module tableALLALIOShares
                 .user = result(5, 0).ToString
                 .password = PlainTextPassword(result(6, 0).ToString)
 
-                ' Any stored value above zero marks the share as hub.
-                .IsHub = CInt(result(7, 0)) > 0
+                ' Any nonzero stored value marks the share as hub.
+                .IsHub = CInt(result(7, 0)) <> 0
                 ' Empty text in Type also falls back to Meridian. A DBNull value also gives empty
                 ' text here.
                 If result(8, 0).ToString.Length.Equals(0) Then
