@@ -48,7 +48,7 @@ Module tableProjectWBS
 
             ' Values are matched to AllColumns by position, so their order must follow that array.
             Dim Values() As Object = _
-                {proj, folder, wsid, startfolderid, wsinfo}
+                {proj, folder, wsid, startfolderid, wsinfo, 1}
 
             ext.ScriptObjects.Vault.Table(ProjectWBS.TABLE) _
                 .AddValues(AllColumns, Values)
