@@ -62,8 +62,8 @@ Module tableTransfers
                                    Nothing, _
                                    New Object() {DocumentID, RemoteShare, True, True}).Length > 0 Then
                 ' Have to update Transfer of CheckOut
-                vault.Table(Transfers.TABLE).UpdateValues(New String() {Transfers.colDocumentID, Transfers.colTargetShare, Transfers.colEnlist}, _
-                                                    New Object() {DocumentID, RemoteShare, True}, _
+                vault.Table(Transfers.TABLE).UpdateValues(New String() {Transfers.colDocumentID, Transfers.colTargetShare, Transfers.colEnlist, Transfers.colPending}, _
+                                                    New Object() {DocumentID, RemoteShare, True, True}, _
                                                     New String() {Transfers.colTransferOwnership, "Options", "NextTodoPerson", "NextManager", "Comment", "TransferDate", "ActionDate"}, _
                                                     New Object() {True, strOptions, NextTodoPerson, NextManager, Comment, CritUpdate, vault.ServerTimeGMT})
             Else
