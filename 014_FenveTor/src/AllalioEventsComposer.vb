@@ -264,9 +264,9 @@ Public Class AllalioEventsComposer
             Dim stinfo As New StarInfo(Me.ExtensionHost)
 
             ' With no star configuration, the owning share is asked to add TargetShare unless the
-            ' collaborating list already contains it (case-insensitive substring).
+            ' collaborating list already contains it (case-insensitive, whole names).
             If stinfo.Config.Equals(Star.NoStar) Then
-              If Strings.InStr(1, collabCustomDocProperty, TargetShare, vbTextCompare) = 0 Then
+              If Strings.InStr(1, ";" & collabCustomDocProperty & ";", ";" & TargetShare & ";", vbTextCompare) = 0 Then
                 Dim shareowner As String = Me.GetOwnerShare
                 args = Me.AllalioCallRemote(shareowner, Me.ExtensionHost.ScriptObjects.Document.GlobalID, "ALLALIOAddShare", TargetShare)
               End If
@@ -2433,9 +2433,9 @@ Public Class AllalioEventsComposer
   ''' <returns></returns>
   ''' <remarks></remarks>
   Function IsEnlisted(ByVal TheSite As Object) As Object
-    ' Case-insensitive substring search for TheSite & ";" in Custom.ALLALIOCollaboratingShares. In
-    ' "SiteA;SiteB;" both names are found.
-    Return IIf(Strings.InStr(1, Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOCollaboratingShares"), TheSite & ";", CompareMethod.Text) = 0, False, True)
+    ' Case-insensitive search for the whole name TheSite in Custom.ALLALIOCollaboratingShares. In
+    ' "SiteA;SiteB;" both names are found, in "XSiteA;" SiteA is not.
+    Return IIf(Strings.InStr(1, ";" & Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOCollaboratingShares"), ";" & TheSite & ";", CompareMethod.Text) = 0, False, True)
   End Function
 
   Private Function ProjectCopyHasMasterCopy(ByVal DocID As String) As Boolean

@@ -842,7 +842,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
         If Len(groupName) > 0 Then
             Return InStr(1, CollaboratingShares, "$" & groupName & ";", 1) > 0
         Else
-            Return InStr(1, CollaboratingShares, SiteName & ";", 1) > 0
+            Return InStr(1, ";" & CollaboratingShares, ";" & SiteName & ";", 1) > 0
         End If
     End Function
 
