@@ -397,6 +397,7 @@ Public Class CollaborationStatusPage
                             End If
                         End If
                         frmTO.SetDesigner(Nothing)
+                        frmTO.Dispose()
                         frmTO = Nothing
                         RefreshCurrentDocument()
 
