@@ -96,18 +96,24 @@ Public Class EventTests
 
     <Fact>
     Public Sub ImportOfADocumentNotLockedForTheTransferIsSkipped()
-        Sites.Create("S7m", {"S7n"}, "S7m;S7n;")
-        Sites.Create("S7o", {"S7p"}, "S7o;S7p;", "$ALLALIO\S7p")
+        Sites.Create("S7m", {"S7n", "S7x"}, "S7m;S7n;S7x;")
+        Sites.Create("S7o", {"S7p", "S7y"}, "S7o;S7p;S7y;", "$ALLALIO\S7p")
         For Each site In {"S7m", "S7o"}
             Dim h = Host.Open(site, "D1")
             Dim composer = Host.Composer(New AllalioEvents, h)
             h.ScriptObjects.Vault.Arguments("ALLALIOBriefcaseTag") = "$ALLALIO::ICM"
             Dim briefcase As New BCSBriefcase("import.brc")
+            ' An ownership transfer from the sender resets the last transfer date of the other sites.
+            briefcase.Properties("ALLALIOTransferOwnership") = True
+            briefcase.Properties("ALLALIOSourceShare") = If(site = "S7m", "S7n", "S7p")
             composer.RaiseEvent("BeforeImportFromBriefcase", New CancelImportFromBriefcaseEventArgs With {.Briefcase = briefcase, .Mode = SBriefcaseImportMode.Auto})
+            Dim resets = Sites.Rows(site, "ALLALIOLastTransferDate").Select(Function(r) r("TargetShare"))
             If site = "S7m" Then
                 Assert.Contains("is not locked in ALLALIO", h.BatchOperation.Failures.Single())
+                Assert.Empty(resets)
             Else
                 Assert.Empty(h.BatchOperation.Failures)
+                Assert.Equal({"S7y"}, resets)
             End If
         Next
     End Sub

@@ -79,6 +79,16 @@ Public Class ManagementTests
         Dim row = Sites.Rows("S3g", "Transfers").Single()
         Assert.Equal("F1", row("MainDocumentID"))
         Assert.Equal("S3i", row("TargetShare"))
+        ' With no share checked, a folder that shares nothing stays out of the collaboration.
+        Sites.Create("S3j", {"S3k"})
+        Using d As New Dialogs
+            Dim page As New BCAllalioFolderPage With {.ExtensionHost = Host.Open("S3j", "F1")}
+            page.RaiseDataInitialize()
+            page.ReadOnly = False
+            page.RaiseDataValidated()
+        End Using
+        folder = Vault.Load(IO.Path.Combine(Sites.Folder, "S3j.xml")).Folders.Single(Function(f) f.Id = "F1")
+        Assert.Equal("", If(folder.GetProperty("ALLALIOFolderPropertySet.ALLALIOCollaboratingShares"), ""))
     End Sub
 
 End Class

@@ -106,12 +106,15 @@ Public Class PortalTests
     <Fact>
     Public Sub SyncCreatesTheWorkspaceFoldersUnderTheProject()
         Dim p = Link("Process")
+        kronodoc.Data.Add(New XElement("Folder", New XAttribute("id", "106"), New XAttribute("workspace", "12"),
+                                       New XAttribute("parent", "101"), New XAttribute("name", "Process Water")))
         Using d As New Dialogs
             Dialogs.Find(Of Button)(p, "btnSyncFolderStructureFromWorkspace").PerformClick()
             Assert.Empty(d.Messages)
         End Using
         Dim v = Vault.Load(IO.Path.Combine(Sites.Folder, site & ".xml"))
         Assert.Contains(v.Folders, Function(f) f.Name = "Pumps" AndAlso f.Parent = "F1")
+        Assert.Contains(v.Folders, Function(f) f.Name = "Process Water" AndAlso f.Parent = "F1")
         Assert.NotNull(Folder().GetProperty("ALLALIOFolderPropertySet.WebProjectSyncDate"))
     End Sub
 

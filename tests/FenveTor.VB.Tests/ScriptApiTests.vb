@@ -50,13 +50,17 @@ Public Class ScriptApiTests
 
     <Fact>
     Public Sub InitiateTransferAddsOnePendingRow()
-        Sites.Create("S5k", {"S5l"}, "S5k;S5l;")
+        Sites.Create("S5k", {"S5l", "XS5l"}, "S5k;XS5l;")
         Dim s = Support("S5k")
-        s.InitiateTransfer("D1", "S5l", False, True, True, "", "", "P-101.dwg")
+        s.InitiateTransfer("D1", "S5l", False, True, True, "", "", "P-101.dwg", NextToDoPerson:="admin")
         s.InitiateTransfer("D1", "S5l", False, True, True, "", "", "P-101.dwg")
         Dim row = Sites.Rows("S5k", "Transfers").Single()
         Assert.Equal(True, row("Pending"))
         Assert.Equal(True, row("Enlist"))
+        Assert.IsType(Of DateTime)(row("ActionDate"))
+        ' The target becomes a collaborating site although a longer share name ends with its name.
+        Dim doc = Vault.Load(IO.Path.Combine(Sites.Folder, "S5k.xml")).Documents.Single()
+        Assert.Equal("S5k;S5l;XS5l;", doc.GetProperty("Custom.ALLALIOCollaboratingShares"))
     End Sub
 
     <Fact>
@@ -73,6 +77,9 @@ Public Class ScriptApiTests
         Assert.Equal("", Support("S5m").UpdateTable("GCFEMails", "S5n", {"EMail"}, ""))
         Assert.Equal({"old@s5m.example", "one@s5n.example", "two@s5n.example"}.OrderBy(Function(x) x),
                      Sites.Rows("S5m", "GCFEMails").Select(Function(r) CStr(r("EMail"))).OrderBy(Function(x) x))
+        ' A remote call without document or arguments gives the remote answer; a failed one is named.
+        Assert.Equal(True, Support("S5m").CallRemote("S5n", "", "ALLALIOAvailableForCollaboration", Nothing))
+        Assert.Contains("Unknown share name: 'Nowhere'", Support("S5m").UpdateTable("GCFEMails", "Nowhere", {"EMail"}, ""))
     End Sub
 
 End Class
