@@ -483,7 +483,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
                 Using m As New BCSMetadata(tp)
                     Dim v As BCSVault = m.Vault
                     'Just check that if the site can be found from ALLALIOShares
-                    If CType(v.Table("ALLALIOShares"), BCSQuery).GetValues("ShareName", RemoteShare).Length = 0 Then
+                    If v.Table("ALLALIOShares").GetValues("ShareName", RemoteShare).Length = 0 Then
                         Return String.Format("Unknown share name: '{0}'", RemoteShare)
                     End If
                     If Not AddTransfer(v, DocumentID, "", RemoteShare, ThisVaultName) Then
@@ -625,7 +625,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
                             siteOptions.Append(" ")
                             siteOptions.Append(String.Format("NEXTOWNER={0}", account))
                             account = nextShare
-                        ElseIf CType(vault.Table("ALLALIOShares"), BCSQuery).GetValues("ShareName", account).Length = 0 Then
+                        ElseIf vault.Table("ALLALIOShares").GetValues("ShareName", account).Length = 0 Then
                             Return String.Format("Unknown share name: '{0}'", account)
                         End If
 
@@ -786,7 +786,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
         Using tp As New BCServiceProvider(Repository)
             Using m As New BCSMetadata(tp)
                 Using t As BCSTable = m.Vault.Table("ThisVaultShareName")
-                    Return CType(t, BCSQuery).GetValues()(0, 0).ToString
+                    Return t.GetValues()(0, 0).ToString
                 End Using
             End Using
         End Using
@@ -825,7 +825,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
             Using m As New BCSMetadata(tp)
                 Using t As BCSTable = m.Vault.Table("ALLALIOShares")
                     Dim v(,) As Object
-                    v = CType(t, BCSQuery).GetValues("[ShareName]", SiteName, "[GroupName]")
+                    v = t.GetValues("[ShareName]", SiteName, "[GroupName]")
                     If v.Length > 0 Then
                         Return v(0, 0).ToString
                     Else

@@ -527,7 +527,7 @@ Public Class CollaborationStatusExtensionComposer
     Private Overloads Function IsDocumentSent(ByVal ext As InnoCielo.Meridian.Extensions.IBCExtensionHost, ByVal DocID As String, ByVal ShareName As String, ByVal WorkPackageID As String, ByVal CurrentDate As Date) As Boolean
         ' Returns the TransferDate of rows matching document, work package and share. Only the
         ' first row is read below.
-        Dim sqlresults As Object(,) = CType(ext.ScriptObjects.Vault.Table("ALLALIOLastTransferDate"), InnoCielo.Meridian.Scripting.BCSQuery).GetValues( _
+        Dim sqlresults As Object(,) = ext.ScriptObjects.Vault.Table("ALLALIOLastTransferDate").GetValues( _
                             New String() {"[DocumentID]", "[WorkPackageID]", "[TargetShare]"}, _
                             New Object() {DocID, WorkPackageID, ShareName}, "[TransferDate]")
         If sqlresults.Length > 0 Then

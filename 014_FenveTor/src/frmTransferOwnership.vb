@@ -46,7 +46,7 @@ Public Class frmTransferOwnership
         m_ExtensionHost = ExtensionHost
         If m_ExtensionHost Is Nothing = False Then
             'read the e-mail table
-            retval = CType(m_ExtensionHost.ScriptObjects.Vault.Table("GCFEMails"), BCSQuery).GetValues(Nothing, Nothing, "EMail")
+            retval = m_ExtensionHost.ScriptObjects.Vault.Table("GCFEMails").GetValues(Nothing, Nothing, "EMail")
             'get the data to fill the array
             If retval.Length > 0 Then
                 ' The values are indexed (column, row), so only column 0 is read. For 3 rows

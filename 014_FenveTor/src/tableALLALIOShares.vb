@@ -40,7 +40,7 @@ Public Module tableALLALIOShares
     Public Function getShareDetails(ByVal ext As IBCExtensionHost, ByVal ShareName As String) As ALLALIOShare
         Try
             ' The result is indexed (column, row), and only row 0 is used if several rows match.
-            Dim result As Object(,) = DirectCast(DirectCast(ext.ScriptObjects.Vault.Table(AllalioSharesTable.TABLE_NAME), BCSQuery).GetValues(New String() {AllalioSharesTable.colSHARE}, New Object() {ShareName}, _
+            Dim result As Object(,) = DirectCast(ext.ScriptObjects.Vault.Table(AllalioSharesTable.TABLE_NAME).GetValues(New String() {AllalioSharesTable.colSHARE}, New Object() {ShareName}, _
                                                                                                                                  AllColumns), Object(,))
             ' This ApplicationException is not caught by the handlers below, so callers receive it
             ' unchanged.
@@ -87,7 +87,7 @@ Public Module tableALLALIOShares
     ''' </summary>
     Public Function GetShareParameter(ext As IBCExtensionHost, ShareName As String, ParamName As String) As Object
         Try
-            Dim result As System.Array = DirectCast(ext.ScriptObjects.Vault.Table(AllalioSharesTable.TABLE_NAME), BCSQuery).GetValues(New String() {AllalioSharesTable.colSHARE}, New String() {ShareName}, ParamName)
+            Dim result As System.Array = ext.ScriptObjects.Vault.Table(AllalioSharesTable.TABLE_NAME).GetValues(New String() {AllalioSharesTable.colSHARE}, New String() {ShareName}, ParamName)
             If result.Length < 1 Then Throw New ApplicationException(String.Format(My.Resources.ALLALIOCollaborationStatusResources.Unknown_share_name, ShareName))
             Return result(0, 0)
         Catch ex As ArgumentException
@@ -135,7 +135,7 @@ Public Module tableALLALIOShares
     Public Function GetAllKnownCollaboratingVaults(ext As IBCExtensionHost) As String
         Dim result As String = ""
         Try
-            Dim vr As System.Array = DirectCast(ext.ScriptObjects.Vault.Table(AllalioSharesTable.TABLE_NAME), BCSQuery).GetValues()
+            Dim vr As System.Array = ext.ScriptObjects.Vault.Table(AllalioSharesTable.TABLE_NAME).GetValues()
             If vr.Length > 0 Then
                 Dim i As Integer
                 For i = LBound(vr, 2) To UBound(vr, 2)
@@ -156,7 +156,7 @@ Public Module tableALLALIOShares
     ''' </summary>
     Public Function GetHubShare(ext As IBCExtensionHost) As String
         Try
-            Dim vr As Object(,) = DirectCast(DirectCast(ext.ScriptObjects.Vault.Table(AllalioSharesTable.TABLE_NAME), BCSQuery).GetValues(New String() {AllalioSharesTable.colISHUB}, New Object() {True}, _
+            Dim vr As Object(,) = DirectCast(ext.ScriptObjects.Vault.Table(AllalioSharesTable.TABLE_NAME).GetValues(New String() {AllalioSharesTable.colISHUB}, New Object() {True}, _
                                                                                                                              "ShareName"), Object(,))
             If vr.Length > 0 Then
                 Return vr(0, 0).ToString.Trim
@@ -174,7 +174,7 @@ Public Module tableALLALIOShares
     ''' </summary>
     Public Function GetHubShare(vault As BCSVault) As String
         Try
-            Dim vr As Object(,) = DirectCast(DirectCast(vault.Table(AllalioSharesTable.TABLE_NAME), BCSQuery).GetValues(New String() {AllalioSharesTable.colISHUB}, New Object() {True}, _
+            Dim vr As Object(,) = DirectCast(vault.Table(AllalioSharesTable.TABLE_NAME).GetValues(New String() {AllalioSharesTable.colISHUB}, New Object() {True}, _
                                                                                                             "ShareName"), Object(,))
             If vr.Length > 0 Then
                 Return vr(0, 0).ToString.Trim

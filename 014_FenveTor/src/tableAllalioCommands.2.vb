@@ -39,7 +39,7 @@ Friend Module tableAllalioCommands
             ' Pending true, a new server time and InTransit false rather than duplicated. Length
             ' counts every cell of the two-dimensional result, so any value above zero means at
             ' least one row.
-            If DirectCast(DirectCast(ext.ScriptObjects.Vault.Table(AllalioCommands.TABLE), BCSQuery).GetValues(cols, vals), Object(,)).Length > 0 Then
+            If DirectCast(ext.ScriptObjects.Vault.Table(AllalioCommands.TABLE).GetValues(cols, vals), Object(,)).Length > 0 Then
                 'Update...
                 ext.ScriptObjects.Vault.Table(AllalioCommands.TABLE). _
                     UpdateValues(cols, vals, _

@@ -35,7 +35,7 @@ Friend Module tableLastTransferDate
         ' name are what get stored.
         Dim doc As BCSDocument = ext.ScriptObjects.Document : Dim thisVault As BCSVault = ext.ScriptObjects.Vault
         Try
-            Dim vr As Object(,) = DirectCast(DirectCast(thisVault.Table(ALLALIOLastTransferDate.TABLE), BCSQuery).GetValues(New String() {"[" & ALLALIOLastTransferDate.coDoclID & "]", _
+            Dim vr As Object(,) = DirectCast(thisVault.Table(ALLALIOLastTransferDate.TABLE).GetValues(New String() {"[" & ALLALIOLastTransferDate.coDoclID & "]", _
                                                                                                                               "[" & ALLALIOLastTransferDate.colWorkPackageID & "]", _
                                                                                                                               "[" & ALLALIOLastTransferDate.colTargetShare & "]"}, _
                                                                                                                                       New Object() {doc.ID, WorkPackageID, ShareName}, "[" & ALLALIOLastTransferDate.coDoclID & "]"), Object(,))
@@ -91,7 +91,7 @@ Friend Module tableLastTransferDate
     Public Function IsInLastTransferDate(ext As IBCExtensionHost, ByVal ShareName As String, DocID As String) As Boolean
         ' The work package is ignored: any row for this document and share counts. Table errors
         ' are not translated here.
-        Dim vr As System.Array = DirectCast(ext.ScriptObjects.Vault.Table(ALLALIOLastTransferDate.TABLE), BCSQuery).GetValues(New String() {ALLALIOLastTransferDate.coDoclID, _
+        Dim vr As System.Array = ext.ScriptObjects.Vault.Table(ALLALIOLastTransferDate.TABLE).GetValues(New String() {ALLALIOLastTransferDate.coDoclID, _
                                                                                                                                         ALLALIOLastTransferDate.colTargetShare}, _
                                                                                                                           New Object() {DocID, ShareName}, _
                                                                                                                           New String() {ALLALIOLastTransferDate.colTargetShare, _

@@ -10,7 +10,7 @@ Friend Module tableThisVaultShareName
     '-----------------------------------------------------------------------------------------------------------------------------------
     Public Function GetThisVaultShareName(ByVal ext As IBCExtensionHost) As String
         Try
-            Dim vr As System.Array = DirectCast(ext.ScriptObjects.Vault.Table(ThisVaultShareName.TABLE), BCSQuery).GetValues()
+            Dim vr As System.Array = ext.ScriptObjects.Vault.Table(ThisVaultShareName.TABLE).GetValues()
             If vr.Length > 0 Then
                 Return vr(0, 0)
             End If
