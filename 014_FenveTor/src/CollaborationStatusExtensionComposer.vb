@@ -222,8 +222,8 @@ Public Class CollaborationStatusExtensionComposer
                     Dim dialogForm As New frmTransferOwnership
                     dialogForm.SetShareNames(sharesAsString)
                     dialogForm.SetDesigner(ExtensionHost)
-                    dialogForm.rbtnStandaloneDoc.Checked = True   'ID_1364
-                    dialogForm.rbtnWholeAssy.Enabled = False  'ID_1364
+                    dialogForm.rbtnStandaloneDoc.Checked = True
+                    dialogForm.rbtnWholeAssy.Enabled = False
                     dialogForm.ShowDialog(ExtensionHost)
                     If dialogForm.OK = True Then
                         shareName = dialogForm.cmbTargetShare.Text
