@@ -965,20 +965,20 @@ Public Class CollaborationStatusPage
                 If Not tableALLALIOShares.IsPortalShare(ExtensionHost, rmtShare) Then
                     collaborationList = String.Format("{0};{1}", strLocalVaultShareName, ExtensionHost.ScriptObjects.User.Name)
                 End If
-                Dim v1 As Object = Nothing
+                Dim reply As Object = Nothing
 
-                If Not CallRemoteOwnershipEx(AllalioRequestOwnershipFunction_S2S, rmtShare, collaborationList, sGlobalID, sWorkAreaID, sEMail, sMessageText, m_bNoRefs, v1) Then
-                    v1 = CallRemote(ExtensionHost, sRootUrl, sVaultName, sUserName, sPassword, sGlobalID, 1, AllalioRequestOwnershipFunction, _
+                If Not CallRemoteOwnershipEx(AllalioRequestOwnershipFunction_S2S, rmtShare, collaborationList, sGlobalID, sWorkAreaID, sEMail, sMessageText, m_bNoRefs, reply) Then
+                    reply = CallRemote(ExtensionHost, sRootUrl, sVaultName, sUserName, sPassword, sGlobalID, 1, AllalioRequestOwnershipFunction, _
                             New Object() {collaborationList, sEMail, sMessageText, sWorkAreaID, m_bNoRefs})
                 End If
 
                 Dim Caption As String = My.Resources.ALLALIOCollaborationStatusResources.CAPTION_Claim_ownership
                 ' An array reply shows its first element, any other non-Nothing reply is shown as
                 ' is, and Nothing shows the error text.
-                If Not v1 Is Nothing And IsArray(v1) Then
-                    MsgBox(v1(0), , Caption)
-                ElseIf Not v1 Is Nothing Then
-                    MsgBox(v1, , Caption)
+                If Not reply Is Nothing And IsArray(reply) Then
+                    MsgBox(reply(0), , Caption)
+                ElseIf Not reply Is Nothing Then
+                    MsgBox(reply, , Caption)
                 Else
                     MsgBox(My.Resources.ALLALIOCollaborationStatusResources.Error_on_attempt_to_request_ownership, MsgBoxStyle.Exclamation, Caption)
                 End If
@@ -1593,7 +1593,7 @@ Public Class CollaborationStatusPage
         Dim sLockID As String
 
 
-        Dim v6 As Object
+        Dim callArgument As Object
 
         Dim sShare As String
 
@@ -1652,38 +1652,38 @@ Public Class CollaborationStatusPage
         password = PlainTextPassword(CStr(GetShareParameter(rmtShare, "UserPassword")))
         vaultName = GetShareParameter(rmtShare, "VaultName")
 
-        v6 = GetDocumentProperty("AMDocumentPropertySet._GlobalID")
-        If v6 Is Nothing Or v6 = "" Then
-            v6 = GetCurrentObjectID()
+        callArgument = GetDocumentProperty("AMDocumentPropertySet._GlobalID")
+        If callArgument Is Nothing Or callArgument = "" Then
+            callArgument = GetCurrentObjectID()
         End If
-        Dim globalID As String = v6
+        Dim globalID As String = callArgument
 
-        Dim v7 As Object = Nothing
-        If Not CallRemoteWpIDEx(rmtShare, globalID, v7) Then
-            v7 = CallRemote(ExtensionHost, sRootUrl, vaultName, userName, password, "", 0, "ALLALIODocumentWpID", globalID)
+        Dim reply As Object = Nothing
+        If Not CallRemoteWpIDEx(rmtShare, globalID, reply) Then
+            reply = CallRemote(ExtensionHost, sRootUrl, vaultName, userName, password, "", 0, "ALLALIODocumentWpID", globalID)
         End If
 
 
-        If Not v7 Is Nothing AndAlso CStr(v7).Length > 0 Then
-            vaultName = vaultName & "&workarea=" & CStr(v7)
+        If Not reply Is Nothing AndAlso CStr(reply).Length > 0 Then
+            vaultName = vaultName & "&workarea=" & CStr(reply)
 
         End If
-        Dim wpid As String = v7
+        Dim wpid As String = reply
 
         ' Arguments for the direct call are the local share and the work area ID.
-        v6 = New Object() {sShare, wpid}
+        callArgument = New Object() {sShare, wpid}
 
-        If CallRemoteRequestToSendEx(AllalioRequestToSendNotifyFunction_S2S, rmtShare, sShare, wpid, v7) Then
+        If CallRemoteRequestToSendEx(AllalioRequestToSendNotifyFunction_S2S, rmtShare, sShare, wpid, reply) Then
 
         Else
-            v7 = CallRemote(ExtensionHost, sRootUrl, vaultName, userName, password, globalID, 1, AllalioRequestToSendNotifyFunction, v6)
+            reply = CallRemote(ExtensionHost, sRootUrl, vaultName, userName, password, globalID, 1, AllalioRequestToSendNotifyFunction, callArgument)
 
         End If
         Dim Caption As String = My.Resources.ALLALIOCollaborationStatusResources.CAPTION_Get_Latest_Revision
-        If Not v7 Is Nothing And IsArray(v7) Then
-            MsgBox(v7(0), , Caption)
-        ElseIf Not v7 Is Nothing Then
-            MsgBox(v7, , Caption)
+        If Not reply Is Nothing And IsArray(reply) Then
+            MsgBox(reply(0), , Caption)
+        ElseIf Not reply Is Nothing Then
+            MsgBox(reply, , Caption)
         Else
             MsgBox(My.Resources.ALLALIOCollaborationStatusResources.Error_on_attempt_to_get_latest_revision, MsgBoxStyle.Exclamation, Caption)
         End If
