@@ -1664,13 +1664,13 @@ Public Class AllalioEventsComposer
       transoptions.Append(sProject)
     End If
 
-    Dim st1 As New StarInfo(Me.ExtensionHost)
+    Dim stinfo As New StarInfo(Me.ExtensionHost)
     ' A spoke never sends ownership straight to another spoke. The real target goes into the
     ' options as "NEXTOWNER=<site>" and the transfer is addressed to the hub. Example: not
     ' enlisted, target SiteC, hub Hub1 gives options "CRITICALUPD NEXTOWNER=SiteC" sent to Hub1.
-    If st1.Config.Equals(Star.Spoke) AndAlso Not String.Equals(st1.HubShareName, TodoPersonSite, StringComparison.InvariantCultureIgnoreCase) Then
+    If stinfo.Config.Equals(Star.Spoke) AndAlso Not String.Equals(stinfo.HubShareName, TodoPersonSite, StringComparison.InvariantCultureIgnoreCase) Then
       transoptions.Append("NEXTOWNER=" & TodoPersonSite)
-      TodoPersonSite = st1.HubShareName
+      TodoPersonSite = stinfo.HubShareName
     End If
 
     TransferWorkflow(Person, TodoPersonSite, comments, bCriticalUpd, transoptions.ToString)

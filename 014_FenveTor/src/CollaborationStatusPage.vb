@@ -377,14 +377,14 @@ Public Class CollaborationStatusPage
                                 If frmTO.rbtnStandaloneDoc.Checked Then sSubClient = "NOREFS"
                                 'if the document is checked out in a Partner Portal project, it should be checked-in and checked-out to the admin user
                                 CheckDocumentOutOfProjectPortal(ExtensionHost, sTargetVault)
-                                Dim biwc As New StarInfo(ExtensionHost)
+                                Dim starData As New StarInfo(ExtensionHost)
                                 ' On a spoke, a transfer to any site other than the hub is routed
                                 ' through the hub. The real target travels in sSubClient. Example:
                                 ' a standalone transfer to SiteC gives "NOREFS NEXTOWNER=SiteC",
                                 ' and the record is queued for the hub.
-                                If biwc.Config.Equals(Star.Spoke) AndAlso Not String.Equals(biwc.HubShareName, sTargetVault, StringComparison.InvariantCultureIgnoreCase) Then
+                                If starData.Config.Equals(Star.Spoke) AndAlso Not String.Equals(starData.HubShareName, sTargetVault, StringComparison.InvariantCultureIgnoreCase) Then
                                     sSubClient &= If(String.IsNullOrEmpty(sSubClient), "", " ") & "NEXTOWNER=" & sTargetVault
-                                    sTargetVault = biwc.HubShareName
+                                    sTargetVault = starData.HubShareName
                                 End If
                                 tableTransfers.AddRecordToCreateBriefcase(Me.ExtensionHost, GetCurrentObjectID(), sTargetVault, True, _
                                     False, False, sEmail, sNotificationText, sSubClient, _
@@ -863,10 +863,10 @@ Public Class CollaborationStatusPage
             Dim TransferToHubOffline As Boolean = False
 
 
-            Dim biwc As New StarInfo(ExtensionHost)
+            Dim starData As New StarInfo(ExtensionHost)
             ' On a spoke in DesignH mode, a claim against any owner other than the hub goes
             ' through the hub, using the Hub script functions.
-            If biwc.Config.Equals(Star.Spoke) AndAlso (biwc.StarMode And StarModeType.DesignH) = StarModeType.DesignH AndAlso Not String.Equals(biwc.HubShareName, rmtShare, StringComparison.InvariantCultureIgnoreCase) Then
+            If starData.Config.Equals(Star.Spoke) AndAlso (starData.StarMode And StarModeType.DesignH) = StarModeType.DesignH AndAlso Not String.Equals(starData.HubShareName, rmtShare, StringComparison.InvariantCultureIgnoreCase) Then
                 transferWithinHubAndSpokes = True
             Else
                 sRootUrl = CStr(GetShareParameter(rmtShare, "RootURL"))
@@ -882,8 +882,8 @@ Public Class CollaborationStatusPage
 
             ' An offline owner seen from a spoke is also reached through the hub. The hub itself
             ' must then be online.
-            If transferWithinHubAndSpokes Or (bIsOffline AndAlso biwc.Config.Equals(Star.Spoke)) Then
-                rmtShare = biwc.HubShareName
+            If transferWithinHubAndSpokes Or (bIsOffline AndAlso starData.Config.Equals(Star.Spoke)) Then
+                rmtShare = starData.HubShareName
                 sRootUrl = CStr(GetShareParameter(rmtShare, "RootURL"))
                 If IsOffLineShare(sRootUrl) Then
                     Throw New ApplicationException(String.Format(My.Resources.ALLALIOCollaborationStatusResources.Is_an_offline_share, rmtShare, vbNewLine))
@@ -1616,8 +1616,8 @@ Public Class CollaborationStatusPage
         Dim bIsOfflineAndHasHub As Boolean = False
 
 
-        Dim biwc As New StarInfo(ExtensionHost)
-        If biwc.Config.Equals(Star.Spoke) AndAlso (biwc.StarMode And StarModeType.DesignH) = StarModeType.DesignH AndAlso Not String.Equals(biwc.HubShareName, rmtShare, StringComparison.InvariantCultureIgnoreCase) Then
+        Dim starData As New StarInfo(ExtensionHost)
+        If starData.Config.Equals(Star.Spoke) AndAlso (starData.StarMode And StarModeType.DesignH) = StarModeType.DesignH AndAlso Not String.Equals(starData.HubShareName, rmtShare, StringComparison.InvariantCultureIgnoreCase) Then
             transferWithinHubAndSpokes = True
         Else
             sRootUrl = CStr(GetShareParameter(rmtShare, "RootURL"))
@@ -1627,8 +1627,8 @@ Public Class CollaborationStatusPage
                 bIsOffline = IsOffLineShare(sRootUrl)
             End If
         End If
-        If transferWithinHubAndSpokes Or (bIsOffline AndAlso biwc.Config.Equals(Star.Spoke)) Then
-            rmtShare = biwc.HubShareName
+        If transferWithinHubAndSpokes Or (bIsOffline AndAlso starData.Config.Equals(Star.Spoke)) Then
+            rmtShare = starData.HubShareName
             sRootUrl = CStr(GetShareParameter(rmtShare, "RootURL"))
             If IsOffLineShare(sRootUrl) Then
                 Throw New ApplicationException(String.Format(My.Resources.ALLALIOCollaborationStatusResources.Is_an_offline_share, rmtShare, vbNewLine))
