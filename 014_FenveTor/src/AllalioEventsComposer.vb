@@ -264,9 +264,9 @@ Public Class AllalioEventsComposer
             Dim stinfo As New StarInfo(Me.ExtensionHost)
 
             ' With no star configuration, the owning share is asked to add TargetShare unless the
-            ' collaborating list already contains it (case-insensitive substring).
+            ' collaborating list already contains it (case-insensitive, whole names).
             If stinfo.Config.Equals(Star.NoStar) Then
-              If Strings.InStr(1, collabCustomDocProperty, TargetShare, vbTextCompare) = 0 Then
+              If Strings.InStr(1, ";" & collabCustomDocProperty & ";", ";" & TargetShare & ";", vbTextCompare) = 0 Then
                 Dim shareowner As String = Me.GetOwnerShare
                 args = Me.AllalioCallRemote(shareowner, Me.ExtensionHost.ScriptObjects.Document.GlobalID, "ALLALIOAddShare", TargetShare)
               End If
@@ -451,9 +451,9 @@ Public Class AllalioEventsComposer
           ' The workflow log travels only when the SyncWorkflowLog script expression is True;
           ' otherwise an empty string is written.
           If Script_IsSyncWorkflowLog() Then
-            Dim repobj As BCDocument = Me.ExtensionHost.Repository.GetFSObject(Me.ExtensionHost.ScriptObjects.Document.ID)
-            e.PropertyValue = repobj.Workflow.Log
-            repobj = Nothing
+            Using repobj As BCDocument = Me.ExtensionHost.Repository.GetFSObject(Me.ExtensionHost.ScriptObjects.Document.ID)
+              e.PropertyValue = repobj.Workflow.Log
+            End Using
           Else
             e.PropertyValue = ""
           End If
@@ -554,10 +554,12 @@ Public Class AllalioEventsComposer
       If e.Mode <> SBriefcaseImportMode.Force AndAlso Not (IsLockedInALLALIO()) Then
         ExtensionHost.BatchOperation.FailCurrent(String.Format("Document '{0}' is not locked in ALLALIO, there might be an owner conflict. " & _
                                                        "Import will be skipped.", ExtensionHost.ScriptObjects.Document.Path))
+        Exit Sub
       End If
 
       If e.Mode <> SBriefcaseImportMode.Force AndAlso IsDisableSync(ExtensionHost) Then
         ExtensionHost.BatchOperation.FailCurrent(String.Format("synchronization is disabled for document '{0}' - skip import.", ExtensionHost.ScriptObjects.Document.Path))
+        Exit Sub
       End If
 
       If IsCDWF() AndAlso ExtensionHost.ScriptObjects.Document.IsUnderRevision Then
@@ -1662,13 +1664,13 @@ Public Class AllalioEventsComposer
       transoptions.Append(sProject)
     End If
 
-    Dim st1 As New StarInfo(Me.ExtensionHost)
+    Dim stinfo As New StarInfo(Me.ExtensionHost)
     ' A spoke never sends ownership straight to another spoke. The real target goes into the
     ' options as "NEXTOWNER=<site>" and the transfer is addressed to the hub. Example: not
     ' enlisted, target SiteC, hub Hub1 gives options "CRITICALUPD NEXTOWNER=SiteC" sent to Hub1.
-    If st1.Config.Equals(Star.Spoke) AndAlso Not String.Equals(st1.HubShareName, TodoPersonSite, StringComparison.InvariantCultureIgnoreCase) Then
+    If stinfo.Config.Equals(Star.Spoke) AndAlso Not String.Equals(stinfo.HubShareName, TodoPersonSite, StringComparison.InvariantCultureIgnoreCase) Then
       transoptions.Append("NEXTOWNER=" & TodoPersonSite)
-      TodoPersonSite = st1.HubShareName
+      TodoPersonSite = stinfo.HubShareName
     End If
 
     TransferWorkflow(Person, TodoPersonSite, comments, bCriticalUpd, transoptions.ToString)
@@ -2431,9 +2433,9 @@ Public Class AllalioEventsComposer
   ''' <returns></returns>
   ''' <remarks></remarks>
   Function IsEnlisted(ByVal TheSite As Object) As Object
-    ' Case-insensitive substring search for TheSite & ";" in Custom.ALLALIOCollaboratingShares. In
-    ' "SiteA;SiteB;" both names are found.
-    Return IIf(Strings.InStr(1, Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOCollaboratingShares"), TheSite & ";", CompareMethod.Text) = 0, False, True)
+    ' Case-insensitive search for the whole name TheSite in Custom.ALLALIOCollaboratingShares. In
+    ' "SiteA;SiteB;" both names are found, in "XSiteA;" SiteA is not.
+    Return IIf(Strings.InStr(1, ";" & Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOCollaboratingShares"), ";" & TheSite & ";", CompareMethod.Text) = 0, False, True)
   End Function
 
   Private Function ProjectCopyHasMasterCopy(ByVal DocID As String) As Boolean

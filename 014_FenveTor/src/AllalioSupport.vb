@@ -213,7 +213,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
 
                     Dim ret As Object = Nothing
                     If String.IsNullOrEmpty(GlobalID) And FunctionArguments Is Nothing Then
-                        xs.CallRemote(VaultName, FunctionName)
+                        ret = xs.CallRemote(VaultName, FunctionName)
                     ElseIf FunctionArguments Is Nothing Then
                         ret = xs.CallRemote(VaultName, FunctionName, GlobalID)
                     Else
@@ -408,8 +408,8 @@ Imports FenveTor.InnoCielo.Meridian.Server
                             Dim iCols As Object
                             Dim iVals As Object
                             If Len(NextToDoPerson) > 0 Then
-                                iCols = New String() {"MainDocumentID", "WorkPackageID", "TargetShare", "BriefcasePath", "Pending", "OnSchedule", "TransferDate", "Success", "TransferOwnership", "Enlist", "DocName", "NotificationEMail", "NotificationMessage", "Options", "NextToDoPerson", "NextManager", "Comment"}
-                                iVals = New Object() {DocID, WorkPackgeID, TargetShare, ALLALIOBrefcaseName, Pending, OnSchedule, TransferDate, Success, TransferOwnership, Enlistment, FileName, EMailAddress, EMailText, Options, NextToDoPerson, NextManager, Comment}
+                                iCols = New String() {"MainDocumentID", "WorkPackageID", "TargetShare", "BriefcasePath", "Pending", "OnSchedule", "TransferDate", "Success", "TransferOwnership", "Enlist", "DocName", "NotificationEMail", "NotificationMessage", "Options", "NextToDoPerson", "NextManager", "Comment", "ActionDate"}
+                                iVals = New Object() {DocID, WorkPackgeID, TargetShare, ALLALIOBrefcaseName, Pending, OnSchedule, TransferDate, Success, TransferOwnership, Enlistment, FileName, EMailAddress, EMailText, Options, NextToDoPerson, NextManager, Comment, _tstamp}
                             Else
                                 iCols = New String() {"MainDocumentID", "WorkPackageID", "TargetShare", "BriefcasePath", "Pending", "OnSchedule", "TransferDate", "Success", "TransferOwnership", "Enlist", "DocName", "NotificationEMail", "NotificationMessage", "Options", "ActionDate"}
                                 iVals = New Object() {DocID, WorkPackgeID, TargetShare, ALLALIOBrefcaseName, Pending, OnSchedule, TransferDate, Success, TransferOwnership, Enlistment, FileName, EMailAddress, EMailText, Options, _tstamp}
@@ -438,7 +438,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
 
                                         If String.IsNullOrEmpty(ncs) Then ncs = ""
                                         'Normalise to have only one GROUP name based on the SCHEDULED funtion 
-                                        If InStr(ncs, TargetShare & ";") = 0 Then
+                                        If InStr(";" & ncs, ";" & TargetShare & ";") = 0 Then
                                             If ncs = "" Then ncs = GetThisVaultShareName() & ";"
                                             ncs = ncs & TargetShare & ";"
                                             properties("ALLALIOCollaboratingShares").Value = SortDelimitedString(ncs)
@@ -483,7 +483,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
                 Using m As New BCSMetadata(tp)
                     Dim v As BCSVault = m.Vault
                     'Just check that if the site can be found from ALLALIOShares
-                    If CType(v.Table("ALLALIOShares"), BCSQuery).GetValues("ShareName", RemoteShare).Length = 0 Then
+                    If v.Table("ALLALIOShares").GetValues("ShareName", RemoteShare).Length = 0 Then
                         Return String.Format("Unknown share name: '{0}'", RemoteShare)
                     End If
                     If Not AddTransfer(v, DocumentID, "", RemoteShare, ThisVaultName) Then
@@ -550,7 +550,8 @@ Imports FenveTor.InnoCielo.Meridian.Server
                     ByVal RemoteShare As String, _
                     ByVal WorkPackgeID As String) As Boolean
 
-        Dim prev(,) As Object = vault.Table("Transfers").Select("[Pending],[OnSchedule],[TransferOwnership]", "MainDocumentID=? AND WorkPackageID=? AND TargetShare=?", Nothing, Nothing, Nothing, New Object() {DocumentID, WorkPackgeID, RemoteShare})
+        Using tblTransfers As BCSTable = vault.Table("Transfers")
+        Dim prev(,) As Object = tblTransfers.Select("[Pending],[OnSchedule],[TransferOwnership]", "MainDocumentID=? AND WorkPackageID=? AND TargetShare=?", Nothing, Nothing, Nothing, New Object() {DocumentID, WorkPackgeID, RemoteShare})
 
         Dim Pending, OnSchedule, TransferOwnership As Boolean
         If prev.Length > 0 Then
@@ -558,16 +559,17 @@ Imports FenveTor.InnoCielo.Meridian.Server
             OnSchedule = prev(1, 0)
             TransferOwnership = prev(2, 0)
             If Not Pending Or (Pending And OnSchedule And Not TransferOwnership) Then
-                vault.Table("Transfers").UpdateValues({"MainDocumentID", "WorkPackageID", "TargetShare"},
+                tblTransfers.UpdateValues({"MainDocumentID", "WorkPackageID", "TargetShare"},
                          {DocumentID, WorkPackgeID, RemoteShare}, {"[Pending]", "TransferOwnership", "Enlist", "OnSchedule", "ActionDate", "Success"},
                          New Object() {True, False, False, False, vault.ServerTimeGMT, False})
                 Return True
             End If
         Else
-            vault.Table("Transfers").AddValues({"MainDocumentID", "WorkPackageID", "TargetShare", "Pending", "OnSchedule", "TransferOwnership", "Enlist", "DocName", "ActionDate", "Success"},
+            tblTransfers.AddValues({"MainDocumentID", "WorkPackageID", "TargetShare", "Pending", "OnSchedule", "TransferOwnership", "Enlist", "DocName", "ActionDate", "Success"},
                                                 New Object() {DocumentID, WorkPackgeID, RemoteShare, True, False, False, False, DocumentName, vault.ServerTimeGMT, False})
             Return True
         End If
+        End Using
 
         Return False
 
@@ -623,7 +625,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
                             siteOptions.Append(" ")
                             siteOptions.Append(String.Format("NEXTOWNER={0}", account))
                             account = nextShare
-                        ElseIf CType(vault.Table("ALLALIOShares"), BCSQuery).GetValues("ShareName", account).Length = 0 Then
+                        ElseIf vault.Table("ALLALIOShares").GetValues("ShareName", account).Length = 0 Then
                             Return String.Format("Unknown share name: '{0}'", account)
                         End If
 
@@ -702,6 +704,8 @@ Imports FenveTor.InnoCielo.Meridian.Server
                 If values.Length = 0 Then
                     Err.Raise(1, , String.Format("Could not get values from table '{0}' on share {1}", tableName, SourceShare))
                 End If
+            Else
+                Err.Raise(1, , String.Format("Could not get values from table '{0}' on share {1}: {2}", tableName, SourceShare, res))
             End If
 
             Using tp As New BCServiceProvider(Repository)
@@ -782,7 +786,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
         Using tp As New BCServiceProvider(Repository)
             Using m As New BCSMetadata(tp)
                 Using t As BCSTable = m.Vault.Table("ThisVaultShareName")
-                    Return CType(t, BCSQuery).GetValues()(0, 0).ToString
+                    Return t.GetValues()(0, 0).ToString
                 End Using
             End Using
         End Using
@@ -821,7 +825,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
             Using m As New BCSMetadata(tp)
                 Using t As BCSTable = m.Vault.Table("ALLALIOShares")
                     Dim v(,) As Object
-                    v = CType(t, BCSQuery).GetValues("[ShareName]", SiteName, "[GroupName]")
+                    v = t.GetValues("[ShareName]", SiteName, "[GroupName]")
                     If v.Length > 0 Then
                         Return v(0, 0).ToString
                     Else
@@ -838,7 +842,7 @@ Imports FenveTor.InnoCielo.Meridian.Server
         If Len(groupName) > 0 Then
             Return InStr(1, CollaboratingShares, "$" & groupName & ";", 1) > 0
         Else
-            Return InStr(1, CollaboratingShares, SiteName & ";", 1) > 0
+            Return InStr(1, ";" & CollaboratingShares, ";" & SiteName & ";", 1) > 0
         End If
     End Function
 

@@ -222,8 +222,8 @@ Public Class CollaborationStatusExtensionComposer
                     Dim dialogForm As New frmTransferOwnership
                     dialogForm.SetShareNames(sharesAsString)
                     dialogForm.SetDesigner(ExtensionHost)
-                    dialogForm.rbtnStandaloneDoc.Checked = True   'ID_1364
-                    dialogForm.rbtnWholeAssy.Enabled = False  'ID_1364
+                    dialogForm.rbtnStandaloneDoc.Checked = True
+                    dialogForm.rbtnWholeAssy.Enabled = False
                     dialogForm.ShowDialog(ExtensionHost)
                     If dialogForm.OK = True Then
                         shareName = dialogForm.cmbTargetShare.Text
@@ -236,9 +236,10 @@ Public Class CollaborationStatusExtensionComposer
                             foundIt = True
                         End If
 
-                        dialogForm.SetDesigner(Nothing)
-                        dialogForm = Nothing
                     End If
+                    dialogForm.SetDesigner(Nothing)
+                    dialogForm.Dispose()
+                    dialogForm = Nothing
                 Else    'batch command not the first
                     shareName = batch.Arguments("TransferTo")
                     foundIt = False
@@ -433,6 +434,7 @@ Public Class CollaborationStatusExtensionComposer
     Private Sub BeforeRevoke()
         Dim doc As BCVersionable = CType(ExtensionHost.CurrentObject, BCDocument).Versionable
         ' A single-version document under revision is its first copy.
+        bRevokeInitialCopy = False
         If doc.VersionCount = 1 Then
             If ExtensionHost.ScriptObjects.Document.IsUnderRevision Then
                 bRevokeInitialCopy = True
@@ -525,7 +527,7 @@ Public Class CollaborationStatusExtensionComposer
     Private Overloads Function IsDocumentSent(ByVal ext As InnoCielo.Meridian.Extensions.IBCExtensionHost, ByVal DocID As String, ByVal ShareName As String, ByVal WorkPackageID As String, ByVal CurrentDate As Date) As Boolean
         ' Returns the TransferDate of rows matching document, work package and share. Only the
         ' first row is read below.
-        Dim sqlresults As Object(,) = CType(ext.ScriptObjects.Vault.Table("ALLALIOLastTransferDate"), InnoCielo.Meridian.Scripting.BCSQuery).GetValues( _
+        Dim sqlresults As Object(,) = ext.ScriptObjects.Vault.Table("ALLALIOLastTransferDate").GetValues( _
                             New String() {"[DocumentID]", "[WorkPackageID]", "[TargetShare]"}, _
                             New Object() {DocID, WorkPackageID, ShareName}, "[TransferDate]")
         If sqlresults.Length > 0 Then

@@ -46,7 +46,7 @@ Public Class frmTransferOwnership
         m_ExtensionHost = ExtensionHost
         If m_ExtensionHost Is Nothing = False Then
             'read the e-mail table
-            retval = CType(m_ExtensionHost.ScriptObjects.Vault.Table("GCFEMails"), BCSQuery).GetValues(Nothing, Nothing, "EMail")
+            retval = m_ExtensionHost.ScriptObjects.Vault.Table("GCFEMails").GetValues(Nothing, Nothing, "EMail")
             'get the data to fill the array
             If retval.Length > 0 Then
                 ' The values are indexed (column, row), so only column 0 is read. For 3 rows
@@ -143,7 +143,7 @@ Public Class frmTransferOwnership
             If Len(Me.txtEMail.Text) = 0 Then
                 Me.txtEMail.Text = selection
             Else
-                If InStr(1, Me.txtEMail.Text, selection, vbTextCompare) <> 0 Then
+                If InStr(1, ";" & Me.txtEMail.Text & ";", ";" & selection & ";", vbTextCompare) <> 0 Then
                     MsgBox(selection + " is already in the list")
                 ElseIf Me.txtEMail.Text.EndsWith(";") Then
                     Me.txtEMail.Text = Me.txtEMail.Text & selection
@@ -154,6 +154,7 @@ Public Class frmTransferOwnership
 
         End If
 
+        dlg.Dispose()
         dlg = Nothing
 
     End Sub
