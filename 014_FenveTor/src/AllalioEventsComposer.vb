@@ -266,7 +266,7 @@ Public Class AllalioEventsComposer
             ' With no star configuration, the owning share is asked to add TargetShare unless the
             ' collaborating list already contains it (case-insensitive, whole names).
             If stinfo.Config.Equals(Star.NoStar) Then
-              If Strings.InStr(1, ";" & collabCustomDocProperty & ";", ";" & TargetShare & ";", vbTextCompare) = 0 Then
+              If Not ThereIsInTheListOfShares(WithNull(collabCustomDocProperty), TargetShare) Then
                 Dim shareowner As String = Me.GetOwnerShare
                 args = Me.AllalioCallRemote(shareowner, Me.ExtensionHost.ScriptObjects.Document.GlobalID, "ALLALIOAddShare", TargetShare)
               End If
@@ -2435,7 +2435,7 @@ Public Class AllalioEventsComposer
   Function IsEnlisted(ByVal TheSite As Object) As Object
     ' Case-insensitive search for the whole name TheSite in Custom.ALLALIOCollaboratingShares. In
     ' "SiteA;SiteB;" both names are found, in "XSiteA;" SiteA is not.
-    Return IIf(Strings.InStr(1, ";" & Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOCollaboratingShares"), ";" & TheSite & ";", CompareMethod.Text) = 0, False, True)
+    Return ThereIsInTheListOfShares(WithNull(Me.ExtensionHost.ScriptObjects.Document.Properties("Custom.ALLALIOCollaboratingShares")), TheSite)
   End Function
 
   Private Function ProjectCopyHasMasterCopy(ByVal DocID As String) As Boolean

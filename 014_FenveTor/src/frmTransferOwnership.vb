@@ -143,7 +143,7 @@ Public Class frmTransferOwnership
             If Len(Me.txtEMail.Text) = 0 Then
                 Me.txtEMail.Text = selection
             Else
-                If InStr(1, ";" & Me.txtEMail.Text & ";", ";" & selection & ";", vbTextCompare) <> 0 Then
+                If ThereIsInTheListOfShares(Me.txtEMail.Text, selection) Then
                     MsgBox(selection + " is already in the list")
                 ElseIf Me.txtEMail.Text.EndsWith(";") Then
                     Me.txtEMail.Text = Me.txtEMail.Text & selection
