@@ -440,7 +440,6 @@ Public Class CollaborationStatusExtensionComposer
                 bRevokeInitialCopy = True
             End If
         Else
-            bRevokeInitialCopy = False
             ' Transfers after this date count as "sent" for the revoke.
             WorkflowStartDate = doc.EffectivityStart
         End If

@@ -47,7 +47,7 @@ Public Module tableALLALIOShares
             If result.Length = 0 Then Throw New ApplicationException(String.Format(My.Resources.ALLALIOCollaborationStatusResources.Unknown_share_name, ShareName))
             Dim share = New ALLALIOShare
             Dim valshare As AllalioShareType
-            ' A null or zero Type counts as Meridian. Any other value is taken as stored flags;
+            ' A null, empty or zero Type counts as Meridian. Any other value is taken as stored flags;
             ' for example, 6 is SharePoint plus Kronodoc.
             If IsDBNull(result(8, 0)) OrElse result(8, 0).ToString.Length.Equals(0) OrElse CInt(result(8, 0)).Equals(0) Then
                 valshare = AllalioShareType.Meridian
@@ -65,13 +65,7 @@ Public Module tableALLALIOShares
 
                 ' Any nonzero stored value marks the share as hub.
                 .IsHub = CInt(result(7, 0)) <> 0
-                ' Empty text in Type also falls back to Meridian. A DBNull value also gives empty
-                ' text here.
-                If result(8, 0).ToString.Length.Equals(0) Then
-                    .type = AllalioShareType.Meridian
-                Else
-                    .type = valshare
-                End If
+                .type = valshare
             End With
             Return share
         Catch ex As ArgumentException
