@@ -194,8 +194,7 @@ Public Class frmSelectKronodocWorkspaceFolder
                 Dim item As String = String.Format("{0}  ({1}){2}", w.name, w.Code, IIf(w.selectable, "", " " + My.Resources.FensaRixResources.Not_accessible))
                 ' Index records the combo position of the item so FindIndex can map a selection
                 ' back to its workspace.
-                Dim i As Integer = cmbSelectWorkspace.Items.Add(item)
-                w.Index = i
+                w.Index = cmbSelectWorkspace.Items.Add(item)
             Else
                 w.Index = -1
             End If
