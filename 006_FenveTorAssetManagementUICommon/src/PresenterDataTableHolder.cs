@@ -365,12 +365,12 @@ namespace FenveTor.AssetManagement.UICommon
 
         private void ColumnsCollectionChangeEventHandler(object sender, CollectionChangeEventArgs e)
         {
-            // Throws for any element that is not a DataColumn.
-            if (!(e.Element is DataColumn))
+            // Throws for any element that is not a DataColumn; a Refresh (Columns.Clear) has none.
+            if (e.Action != CollectionChangeAction.Refresh && !(e.Element is DataColumn))
             {
                 throw new ArgumentException(AssetManagement_UI_Common.PresenterDataTableHolder_ColumnsCollectionChangeEventHandler_ErrorMessage_UnexpectedArgumentType);
             }
-            DataColumn dc = (DataColumn)e.Element;
+            DataColumn dc = e.Element as DataColumn;
 
             switch (e.Action)
             {
@@ -405,6 +405,7 @@ namespace FenveTor.AssetManagement.UICommon
                 case CollectionChangeAction.Refresh:
                     // тяжелый случай, грубый перерасчет /* heavy, little bit rough */ propertyToColumnMap
 
+                    propertyToColumnMap.Clear();
                     SyncColumns(PropertyDefs);
 
                     break;

@@ -303,6 +303,7 @@ namespace FenveTor.Tests
         };
 
         Assert.Equal(new[] { "P-101" }, find("P-1*", "", "*"));
+        ((ITagsSmartSearchFormPresenter)presenter).SearchResultPresenter.Data.Columns.Clear();
         Assert.Equal(new[] { "P-101" }, find("", "motor AND pump", "*"));
         Assert.Equal(new[] { "V-7" }, find("", "", "Valve"));
         Assert.Equal(250, find("X-*", "", "*").Length);
