@@ -32,6 +32,7 @@ namespace FenveTor.Tests
       using (IEnvironmentSetEditor editor = new EnvironmentEditor(repository))
       {
         editor.Load(out _);
+        Assert.False(editor.SetIsChanged);
         var set = editor.Set;
         Assert.Equal(new[] { "Tag", "Tags.TagId", "Tags.Description", "Tags.TagType" },
           new MeridianObjectId[] { set.tagSet.documentType, set.tagSet.idProperty, set.tagSet.descriptionProperty, set.tagSet.objectIndicationProperty }.Select(id => (string)id));
@@ -102,6 +103,7 @@ namespace FenveTor.Tests
       using (IApplicationLinkSetEditor editor = new AppLinkEditor(repository))
       {
         editor.Load(out _);
+        Assert.False(editor.SetIsChanged);
         var links = editor.Set;
         Assert.Equal(new[] { "Maximo", "SAP" }, links.Select(l => l.Name));
         Assert.Equal(new[] { "Server=db;Database=mx", "secret" }, new[] { links[0].DB.ConnectionString, links[0].DB.Password });

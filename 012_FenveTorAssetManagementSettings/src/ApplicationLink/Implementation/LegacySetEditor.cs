@@ -183,9 +183,9 @@ namespace FenveTor.AssetManagement.Settings.ApplicationLink.Implementation
                 // notified only once, after the new list is in place.
                 setChangedLocked = true;
                 list = clone(unchangedList);
-                SetIsChanged = false;
                 setChangedLocked = false;
                 raiseSetChanged();
+                SetIsChanged = false;
             }
             catch (Exception exception)
             {

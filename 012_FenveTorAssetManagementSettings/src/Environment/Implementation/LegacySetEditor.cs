@@ -248,9 +248,9 @@ namespace FenveTor.AssetManagement.Settings.Environment.Implementation
 				this.referenceSetEditor.Set = this.unchangedSet.referenceSet;
 				this.otherSetEditor.Set = this.unchangedSet.otherSet;
 				this.textsearchSetEditor.Set = this.unchangedSet.textsearchSet;
-				this.SetIsChanged = false;
 				this.setChangedLocked = false;
 				this.raiseSetChanged();
+				this.SetIsChanged = false;
 			}
 			catch (Exception e)
 			{
